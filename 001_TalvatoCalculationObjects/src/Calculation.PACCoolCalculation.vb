@@ -7,6 +7,7 @@ Partial Public Class PACCoolCalculation
     Inherits PACCalculationBase
 
 #Region "メンバー"
+    Private Const _ZERO As Decimal = 0D
 
 #End Region
 

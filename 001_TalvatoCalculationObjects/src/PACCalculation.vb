@@ -1011,11 +1011,12 @@ Public Class PACCalculation
                 End If
 
             Next
-            ' A unit reporting 0 makes the minimum 0. Ren6N3way and A2W6N3Way then substitute
+            ' A unit reporting 0 makes the minimum 0. Nor6N3way, Ren6N3way and A2W6N3Way then substitute
             ' a fixed value.
             If allPressureMin = 0 Then
                 Select Case _calculationMode
-                    Case PACCalculationModeKeys.Nor6N3way, allPressureMin = 3.5
+                    Case PACCalculationModeKeys.Nor6N3way
+                        allPressureMin = 3.5
                     Case PACCalculationModeKeys.Ren6N3way
                         allPressureMin = 3.1
                     Case PACCalculationModeKeys.A2W6N3Way

@@ -8,7 +8,7 @@ Partial Public Class PACCoolCalculation
     ''' <param name="calcSubCapaRaito">冷房能力合計比率</param>
     ''' <param name="calcSubInputRaito">冷房入力合計比率</param>
     ''' <remarks></remarks>
-    Private Sub CalculationOutsideTemperature35(ByVal calcSubCapaRaito As Decimal, ByVal calcSubInputRaito As Decimal)
+    Private Sub CalculationOutsideTemperature35_Uxpr5yvrf(ByVal calcSubCapaRaito As Decimal, ByVal calcSubInputRaito As Decimal)
 
         ' 外気温度条件 空気比熱
         _resultBase2.AirRatioCapacity = Formula_AirRateCapacity(_defaultOutsideTemperature.CoolDB)

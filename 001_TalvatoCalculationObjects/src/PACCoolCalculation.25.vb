@@ -356,6 +356,7 @@ Partial Public Class PACCoolCalculation
             _result.InputRatio_Correct2 = _inputRatio
             _result.InputRatio_Correct3 = _inputRatio
             _result.COP = _resultBase1.COP
+            _COP = _result.COP
 
 
             Return True

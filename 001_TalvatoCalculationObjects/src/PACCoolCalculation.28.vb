@@ -8,7 +8,7 @@ Partial Public Class PACCoolCalculation
     ''' the earlier stage. calcSubCapaRaito and calcSubInputRaito cap capacity and input ratios
     ''' when the indoor/outdoor capacity ratio exceeds 100.
     ''' </summary>
-    Private Sub CalculationOutsideTemperature35(ByVal calcSubCapaRaito As Decimal, ByVal calcSubInputRaito As Decimal)
+    Private Sub CalculationOutsideTemperature35_Uxkr5vrf(ByVal calcSubCapaRaito As Decimal, ByVal calcSubInputRaito As Decimal)
 
         _resultBase2.AirRatioCapacity = Formula_AirRateCapacity(_defaultOutsideTemperature.CoolDB)
         ' Totals are reset because each unit's value is accumulated into them.

@@ -421,15 +421,6 @@ Partial Public Class PACCoolCalculation
         ' 1.68 × 1.0 − 0.1 = 1.58, and (1.58 + 0.1) / (0.9 + 0.1) = 1.68.
         Me._preHighPressure_Ratio2point1 = 1.68D * (Me._preLowPressure + 0.1D) - 0.1D
     End Sub
-    Private _beforeRevisionCapacityRatioProperty As Decimal
-    Private Property BeforeRevisionCapacityRatio As Decimal
-        Get
-            Return Me._beforeRevisionCapacityRatioProperty
-        End Get
-        Set(value As Decimal)
-            Me._beforeRevisionCapacityRatioProperty = value
-        End Set
-    End Property
 
 
 End Class

@@ -3,8 +3,6 @@ Imports Talvato.CalculationObjects.PACCalculation
 Partial Public Class PACCoolCalculation
     Inherits PACCalculationBase
 
-    Private Property BeforeRevisionCapacityRatio As Decimal
-
     ''' <summary>
     ''' Corrects the 35 °C results to the requested outdoor temperature. calcSubCapaRaito and
     ''' calcSubInputRaito are the caps from the 19 °C sub-calculation, or 0 when none ran.

@@ -8,6 +8,7 @@ Partial Public Class PACHeatCalculation
     Inherits PACCalculationBase
 
 #Region "メンバー変数"
+    Private Const TAB As String = vbTab
 
 #End Region
 

@@ -1,11 +1,6 @@
 Partial Public Class PACHeatCalculation
     Inherits PACCalculationBase
 
-    ''' <summary>
-    ''' 定格能力余剰電力
-    ''' </summary>
-    Public ReadOnly Property ToRatedCapacitySurplusEnergy As Decimal
-
 
     ' ************************************************************
     '		   	ｽｸﾛｰﾙ室外ｘ台計算base1計算

@@ -12,11 +12,6 @@ Partial Public Class PACHeatCalculation
 
 #Region "プロパティ"
 
-    ''' <summary>
-    ''' This is set only by the final heating calculation through its backing field. It stays 0 when
-    ''' the capacity ratio is 0.
-    ''' </summary>
-    Public ReadOnly Property ToRatedCapacitySurplusEnergy As Decimal
 
 #End Region
 

@@ -5,7 +5,6 @@ Partial Public Class PACHeatCalculation
     '作成した結果を格納するオブジェクトの宣言
     '前段階の変数
 
-    Public ReadOnly Property ToRatedCapacitySurplusEnergy As Decimal
 
     ''' <summary>
     ''' Every path returns True. The outcome is left in _inputRatio, _capacityRatio and _COP,
