@@ -25,3 +25,6 @@ Imports System.Runtime.InteropServices
 'ビルドバージョン情報
 <Assembly: AssemblyVersion("3.0.0.33")>
 <Assembly: AssemblyFileVersion("3.0.0.33")>
+
+' The program's tests (tests/Belsara.ProgramTests) drive Root and the main window directly.
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("Belsara.ProgramTests")>

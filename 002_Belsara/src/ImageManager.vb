@@ -177,7 +177,7 @@ Public Class ImageManager
         If _images.Contains(imageName) Then
             Return DirectCast(_images(imageName), Image)
         Else
-            Return My.Resources.exclamation
+            Return Properties.Resources.exclamation
         End If
     End Function
 #End Region

@@ -7,7 +7,7 @@ Partial Friend Class MainWindow
     ''' Because these fields are Protected WithEvents, a derived form that assigns one of them also
     ''' rewires the handlers declared with Handles for it.
     ''' </summary>
-    Protected WithEvents _sdoWrapper As Belsara.DrawingObjects.SPGDSSdoWrapper
+    Protected WithEvents _sdoWrapper As SPGDSSdoWrapper
     '図面
     Protected WithEvents _sdo As Belsara.DrawingObjects.SdoRoot
     ''' <summary>

@@ -23,6 +23,15 @@ Partial Friend Class MainWindow
 
 #Region " プロパティ "
 
+    ''' <summary>
+    ''' 図面のラッパー。ドキュメントはこれを使って系統のページと図形を作ります。
+    ''' </summary>
+    Public ReadOnly Property SdoWrapper() As SPGDSSdoWrapper
+        Get
+            Return _sdoWrapper
+        End Get
+    End Property
+
 
 
 
@@ -138,6 +147,7 @@ Partial Friend Class MainWindow
         End If
         ' This runs last, so its settings win for any item that is also set above.
         RefreshEditMenuEnabled()
+        RefreshClientAreaState()
     End Sub
 
 
@@ -176,6 +186,64 @@ Partial Friend Class MainWindow
                 Next
             End If
         Next
+    End Sub
+
+    ''' <summary>
+    ''' タイトルを製品名とアクティブドキュメント名（未保存時は * 付き）で表示します。
+    ''' </summary>
+    Protected Sub RefreshTitle()
+        If _documents.ActiveItem Is Nothing Then
+            Me.Text = Application.ProductName
+        Else
+            Me.Text = _documents.ActiveItem.Text & If(_documents.ActiveItem.Saved, "", " *") & " - " & Application.ProductName
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' アクティブドキュメントの系統をタブに並べ、ページの無い系統にページを作ります。
+    ''' 新規ドキュメントで系統が無い場合は最初の系統を追加します。
+    ''' </summary>
+    Protected Sub RefreshSystemTabAndSdoPages(ByVal newDocument As Boolean)
+        Dim doc As Document = _root.ActiveDocument
+
+        For i As Integer = systemC1DockingTab.TabPages.Count - 1 To 0 Step -1
+            systemC1DockingTab.TabPages.Remove(systemC1DockingTab.TabPages(i))
+        Next
+        If doc Is Nothing Then Exit Sub
+
+        If newDocument AndAlso doc.TubingSystems.Count = 0 Then
+            doc.TubingSystems.Add(doc.TubingSystems.GetUniqueText(_root.TextManager.GetText(27200)))
+        End If
+
+        For Each ts As TubingSystem In doc.TubingSystems
+            If ts.SdoPage Is Nothing Then
+                ts.SdoPage = _sdoWrapper.AddSdoPage(ts, ts.TabPage)
+            End If
+            ts.TabPage.Text = ts.Text
+            systemC1DockingTab.TabPages.Add(ts.TabPage)
+        Next
+
+        If doc.ActiveSystem Is Nothing Then
+            If doc.TubingSystems.Count > 0 Then doc.TubingSystems.ItemAt(0).Activate()
+        Else
+            ' The system may have been activated before its tab was shown, so it is shown again.
+            _root_ActiveSystemChanged(doc.ActiveSystem)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' 表示メニューのチェック状態から、ツールボックス・エラーリスト・情報パネルの表示を切り替えます。
+    ''' </summary>
+    Protected Sub RefreshClientAreaState()
+        ' Without a document the start page (new, open, recent files) takes the client area.
+        Dim isDocumentExist As Boolean = _documents.ActiveItem IsNot Nothing
+        nonActiveDocumentPanel.Dock = DockStyle.Fill
+        nonActiveDocumentPanel.Visible = Not isDocumentExist
+        clientAreaPanel.Visible = isDocumentExist
+
+        toolgraphSplitContainer.Panel1Collapsed = Not viewToolboxMenuItem.Checked
+        grapherrorSplitContainer.Panel2Collapsed = Not viewErrorListMenuItem.Checked
+        mainSplitContainer.Panel2Collapsed = Not viewInfoMenuItem.Checked
     End Sub
 
 
@@ -332,9 +400,9 @@ Partial Friend Class MainWindow
                 OpenDocument(String.Empty, True, True)
             End If
             _root.ActiveDocument.Properties.SubjectName = propertyDialog.projectNameTextBox.Text
-            ' Only index 0 maps to 60 Hz. Any other index, including -1 for no selection, maps to
-            ' 50 Hz.
-            _root.ActiveDocument.Properties.Cycle = If(propertyDialog.frequencyComboBox.SelectedIndex = 0, CycleKeys.Cycle60Hz, CycleKeys.Cycle50Hz)
+            ' The dialog lists 50 Hz at index 0. Any other index, including -1 for no selection,
+            ' maps to 60 Hz.
+            _root.ActiveDocument.Properties.Cycle = If(propertyDialog.frequencyComboBox.SelectedIndex = 0, CycleKeys.Hz50, CycleKeys.Hz60)
             _root.ActiveDocument.Properties.GasTypeName = propertyDialog.gasTypeComboBox.Text
             _root.ActiveDocument.Properties.SubjectNote = propertyDialog.notesTextBox.Text
             ' NumericUpDown.Value is a Decimal, and Convert.ToInt32 rounds it to the nearest even
@@ -776,6 +844,67 @@ Partial Friend Class MainWindow
     Private Sub _documents_FileAccessHistryChanged(ByVal sender As Object, ByVal e As EventArgs)
         ' Rebuilds both the File menu history and the start tab's recent list.
         RefreshDocumentFileAccessHistrys()
+    End Sub
+
+    ''' <summary>
+    ''' アクティブな系統が変わった場合に、タブ・ページ・ツールボックス・情報表示を切り替えます。
+    ''' </summary>
+    Private Sub _root_ActiveSystemChanged(ByVal activeSystem As TubingSystem) Handles _root.ActiveSystemChanged
+        _activeSystem = activeSystem
+        _sdoWrapper.ActiveSystem = activeSystem
+
+        If activeSystem IsNot Nothing Then
+            If systemC1DockingTab.TabPages.Contains(activeSystem.TabPage) Then
+                systemC1DockingTab.SelectedTab = activeSystem.TabPage
+            End If
+            If activeSystem.SdoPage IsNot Nothing Then
+                activeSystem.SdoPage.Activate()
+            End If
+            activeSystem.RefreshUnitFunctionPoints(_sdoWrapper.InputMode)
+        End If
+
+        RefreshComponentTreeView()
+        RefreshMenuItems()
+        RefreshToolButtons()
+        UpdateTubeInfo()
+        UpdateJointList()
+        _activeSystem_ErrorListChanged()
+        RefreshVisibleTubeInfoTabpage2()
+    End Sub
+
+    ''' <summary>
+    ''' エラーリストをアクティブな系統のエラーで作り直します。
+    ''' </summary>
+    Private Sub _activeSystem_ErrorListChanged() Handles _activeSystem.ErrorListChanged
+        errorListView.BeginUpdate()
+        errorListView.Items.Clear()
+        If _activeSystem IsNot Nothing Then
+            For Each errorItem As ErrorListItem In _activeSystem.ErrorLists
+                Dim item As ListViewItem = errorListView.Items.Add(_activeSystem.Text)
+                Select Case errorItem.ErrorLevel
+                    Case ErrorLevelKeys.Information
+                        item.ImageKey = "information"
+                    Case ErrorLevelKeys.Exclamation
+                        item.ImageKey = "exclamation"
+                    Case ErrorLevelKeys.Critical
+                        item.ImageKey = "critical"
+                    Case ErrorLevelKeys.Check
+                        item.ImageKey = "icon_check"
+                End Select
+                item.SubItems.Add(errorItem.ErrorMessage.Replace(ControlChars.CrLf, " "))
+                item.ToolTipText = errorItem.ErrorMessage & If(errorItem.SubMessage.Length > 0, ControlChars.CrLf & errorItem.SubMessage, "")
+                item.Tag = errorItem
+            Next
+        End If
+        errorListView.EndUpdate()
+    End Sub
+
+    ''' <summary>
+    ''' 計算結果が変わった場合に、配管・継手の一覧と配管長チェックを更新します。
+    ''' </summary>
+    Private Sub _activeSystem_ResultChanged() Handles _activeSystem.ResultChanged
+        UpdateTubeInfo()
+        UpdateJointList()
     End Sub
 #End Region
 End Class

@@ -135,7 +135,7 @@ Partial Friend Class MainWindow
 			' Only image, text and label shapes count. Each type is added once, so selectedTypes
 			' works as a set of kinds, not a count of shapes.
 			For Each shape As SdoShape In page.Selection
-				If shape.ShapeType = SdoShapeTypes.ImageShape Then
+				If shape.ShapeType = SdoShapeTypes.イメージ Then
 					Dim objectType As ObjectTypeKeys = GetObjectType(shape.Tag)
 					If selectedTypes.Contains(objectType) = False Then
 						selectedTypes.Add(objectType)
@@ -150,12 +150,12 @@ Partial Friend Class MainWindow
                     If objectType = ObjectTypeKeys.ヘッダー Then
                         bl_ItemSingle = True
                     End If
-                ElseIf shape.ShapeType = SdoShapeTypes.TextShape Then
+                ElseIf shape.ShapeType = SdoShapeTypes.テキスト Then
 					Dim objectType As ObjectTypeKeys = GetObjectType(shape.Tag)
 					If selectedTypes.Contains(objectType) = False Then
 						selectedTypes.Add(objectType)
 					End If
-				ElseIf shape.ShapeType = SdoShapeTypes.ObjectLabelShape Then
+				ElseIf shape.ShapeType = SdoShapeTypes.テキスト Then
 					Dim objectType As ObjectTypeKeys = GetObjectType(shape.Tag)
 					If selectedTypes.Contains(objectType) = False Then
 						selectedTypes.Add(objectType)
@@ -316,7 +316,7 @@ Partial Friend Class MainWindow
 			Case InputModeTypes.電源配線
 				_sdoActivePage.ActiveLayerKey = 4
 		End Select
-		_sdoActivePage.ActionMode = SdoActionModes.CreateLine
+		_sdoActivePage.ActionMode = SdoActionModes.折線
 	End Sub
 
 	''' <summary>
@@ -374,7 +374,7 @@ Partial Friend Class MainWindow
             For Each shape As SdoShape In mar_Selection
                 Dim bl_Point As Boolean = False
 
-                If shape.ShapeType = SdoShapeTypes.ObjectLabelShape Then
+                If shape.ShapeType = SdoShapeTypes.テキスト Then
                     If TypeOf shape.Tag Is Comment Then
                         Dim cms_Point As Comment
                         cms_Point = shape.Tag
@@ -648,7 +648,7 @@ Partial Friend Class MainWindow
 				' The undo buffer must record the erase before Shapes.Remove runs, so the shape
 				' still exists when it is captured.
 				undoBuffer = _sdoActivePage.UndoBuffers.Add()
-				undoBuffer.AddShape(SdoUndoActionTypes.ErasingGraphics, shape.Key, False)
+				undoBuffer.AddShape(SdoUndoActionTypes.Delete, shape.Key, False)
 
 				_sdoActivePage.Shapes.Remove(shape, True)
 
@@ -667,7 +667,7 @@ Partial Friend Class MainWindow
                 ' Tag still find it.
                 tripleItem.Shape.Tag = tripleItem
 
-                undoBuffer.AddShape(SdoUndoActionTypes.AddingGraphics, tripleItem.Shape.Key, False)
+                undoBuffer.AddShape(SdoUndoActionTypes.Add, tripleItem.Shape.Key, False)
 
 				_sdoWrapper.SetRefreshFlg_All(True)
 
@@ -792,7 +792,7 @@ Partial Friend Class MainWindow
 	End Sub
 
 	Private Sub viewScrollMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles viewScrollMenuItem.Click
-		_sdoActivePage.OperationMode = SdoOperationModes.Scroll
+		_sdoActivePage.OperationMode = SdoOperationModes.HandScroll
 	End Sub
 
 	Private Sub renewalInfoMenuIten_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RenewalInfoMenuItem.Click
@@ -812,6 +812,237 @@ Partial Friend Class MainWindow
 
 	Private Sub infoClosePanel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles infoClosePanel.Click
 		viewInfoMenuItem.PerformClick()
+	End Sub
+
+#End Region
+
+#Region " System Argent "
+
+	''' <summary>
+	''' 系統を追加します。プロパティダイアログをキャンセルした場合は追加しません。
+	''' </summary>
+	Private Sub editSystemAddMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editSystemAddMenuItem.Click, systemAddMenuItem.Click
+		If _root.ActiveDocument Is Nothing Then Exit Sub
+		MenuClickPreRoutine()
+		Dim systems As TubingSystems = _root.ActiveDocument.TubingSystems
+		Dim ts As TubingSystem = systems.Add(systems.GetUniqueText(_root.TextManager.GetText(27200)))
+		Dim dialog As New DialogObjects.systemPropertyDialog(_root, ts)
+		If dialog.ShowDialog(Me) = DialogResult.OK Then
+			dialog.ReflectionInputData(ts)
+			RefreshSystemTabAndSdoPages(False)
+			ts.Activate()
+			RefreshTitle()
+		Else
+			systems.Remove(ts)
+		End If
+	End Sub
+
+	''' <summary>
+	''' アクティブな系統を確認の上で削除します。
+	''' </summary>
+	Private Sub editSystemDeleteMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editSystemDeleteMenuItem.Click, systemRemoveMenuItem.Click
+		If _activeSystem Is Nothing Then Exit Sub
+		MenuClickPreRoutine()
+		Dim ts As TubingSystem = _activeSystem
+		If MessageBox.Show(ts.Text, Application.ProductName, MessageBoxButtons.OKCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) <> DialogResult.OK Then Exit Sub
+
+		systemC1DockingTab.TabPages.Remove(ts.TabPage)
+		If ts.SdoPage IsNot Nothing Then _sdoWrapper.Pages.Remove(ts.SdoPage)
+		_root.ActiveDocument.TubingSystems.Remove(ts)
+		_root.ActiveDocument.TubingSystems.ActiveSystem = Nothing
+		RefreshSystemTabAndSdoPages(False)
+		RefreshTitle()
+		RefreshMenuItems()
+	End Sub
+
+	''' <summary>
+	''' アクティブな系統を図形ごと複写した系統を追加します。
+	''' </summary>
+	Private Sub editSystemCopyMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editSystemCopyMenuItem.Click, systemCopyMenuItem.Click
+		If _activeSystem Is Nothing Then Exit Sub
+		MenuClickPreRoutine()
+		Dim source As TubingSystem = _activeSystem
+		Dim systems As TubingSystems = _root.ActiveDocument.TubingSystems
+		Dim ts As TubingSystem = systems.Add(systems.GetUniqueText(source.Text))
+		Dim text As String = ts.Text
+		ts.SdoPage = _sdoWrapper.AddSdoPage(ts, ts.TabPage)
+		ts.Import(source, False, True)
+		ts.Text = text
+		RefreshSystemTabAndSdoPages(False)
+		ts.Activate()
+		_sdoWrapper.SetRefreshFlg_All(True)
+		_sdoWrapper.AfterEditProcedure(False)
+		_sdoActivePage.Draw()
+		RefreshTitle()
+	End Sub
+
+	''' <summary>
+	''' アクティブな系統のプロパティを編集します。
+	''' </summary>
+	Private Sub editSystemPropertyMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editSystemPropertyMenuItem.Click, systemPropertyMenuItem.Click, systemC1DockingTab.DoubleClick
+		If _activeSystem Is Nothing Then Exit Sub
+		MenuClickPreRoutine()
+		Dim ts As TubingSystem = _activeSystem
+		Dim oldBlockCount As Integer = ts.CanvasBlockCount
+		Dim dialog As New DialogObjects.systemPropertyDialog(_root, ts)
+		If dialog.ShowDialog(Me) = DialogResult.OK Then
+			dialog.ReflectionInputData(ts)
+			ts.TabPage.Text = ts.Text
+			If ts.CanvasBlockCount <> oldBlockCount Then
+				_sdoWrapper.RefreshDrawArea(ts.SdoPage)
+			End If
+			_sdoWrapper.AfterEditProcedure(True)
+			_sdoActivePage.Draw()
+			RefreshTitle()
+		End If
+	End Sub
+
+	Private Sub systemC1DockingTab_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles systemC1DockingTab.SelectedIndexChanged
+		' Only a system of the active document is activated; tabs of a closed document may still
+		' be selected while the tabs are rebuilt.
+		If _root.ActiveDocument IsNot Nothing AndAlso systemC1DockingTab.SelectedTab IsNot Nothing AndAlso TypeOf systemC1DockingTab.SelectedTab.Tag Is TubingSystem Then
+			Dim ts As TubingSystem = CType(systemC1DockingTab.SelectedTab.Tag, TubingSystem)
+			If _root.ActiveDocument.TubingSystems.IndexOf(ts) >= 0 Then ts.Activate()
+		End If
+	End Sub
+
+	Private Sub systemC1DockingTab_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles systemC1DockingTab.MouseClick
+		If e.Button = MouseButtons.Right AndAlso _activeSystem IsNot Nothing Then
+			systemTabContextMenuStrip.Show(systemC1DockingTab, e.Location)
+		End If
+	End Sub
+
+#End Region
+
+#Region " Drawing Argent "
+
+	''' <summary>
+	''' 機器ツリーのクリック：入力モードの切替、リンク・テキスト入力、機器の配置を開始します。
+	''' </summary>
+	Private Sub equipmentTreeView_NodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles equipmentTreeView.NodeMouseClick
+		If e.Button <> MouseButtons.Left OrElse e.Node.Tag Is Nothing Then Exit Sub
+		If _activeSystem Is Nothing OrElse _activeSystem.IsReadOnly Then Exit Sub
+		equipmentTreeView.SelectedNode = e.Node
+
+		If TypeOf e.Node.Tag Is InputModeTypes Then
+			Select Case CType(e.Node.Tag, InputModeTypes)
+				Case InputModeTypes.冷媒配管
+					viewRefrigerantTubingMenuItem.PerformClick()
+					editInputLineMenuItem.PerformClick()
+				Case InputModeTypes.操作配線
+					viewControlWiringMenuItem.PerformClick()
+					editInputLineMenuItem.PerformClick()
+				Case InputModeTypes.電源配線
+					viewPowerSupplyMenuItem.PerformClick()
+					editInputLineMenuItem.PerformClick()
+				Case InputModeTypes.リンク
+					_sdoWrapper.SdoWrapperActionMode = SPGDSSdoWrapper.SdoWrapperActionModeKeys.リンク入力
+				Case InputModeTypes.テキスト
+					_sdoWrapper.SdoWrapperActionMode = SPGDSSdoWrapper.SdoWrapperActionModeKeys.テキスト入力
+			End Select
+		Else
+			_sdoWrapper.StartUserShapeMode(e.Node.Tag)
+		End If
+	End Sub
+
+	Private Sub viewRefrigerantTubingToolButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles viewRefrigerantTubingToolButton.Click
+		viewRefrigerantTubingToolButton.Checked = True
+		viewRefrigerantTubingMenuItem.PerformClick()
+	End Sub
+
+	Private Sub viewControlWiringToolButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles viewControlWiringToolButton.Click
+		viewControlWiringToolButton.Checked = True
+		viewControlWiringMenuItem.PerformClick()
+	End Sub
+
+	Private Sub viewPowerSupplyWiringToolButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles viewPowerSupplyWiringToolButton.Click
+		viewPowerSupplyWiringToolButton.Checked = True
+		viewPowerSupplyMenuItem.PerformClick()
+	End Sub
+
+	''' <summary>
+	''' 入力モードが変わった場合に、表示メニューとツールボタンのチェックを合わせます。
+	''' </summary>
+	Private Sub _sdoWrapper_InputModeChanged(ByVal newMode As InputModeTypes) Handles _sdoWrapper.InputModeChanged
+		viewRefrigerantTubingMenuItem.Checked = (newMode = InputModeTypes.冷媒配管)
+		viewRefrigerantTubingToolButton.Checked = viewRefrigerantTubingMenuItem.Checked
+		viewControlWiringMenuItem.Checked = (newMode = InputModeTypes.操作配線)
+		viewControlWiringToolButton.Checked = viewControlWiringMenuItem.Checked
+		viewPowerSupplyMenuItem.Checked = (newMode = InputModeTypes.電源配線)
+		viewPowerSupplyWiringToolButton.Checked = viewPowerSupplyMenuItem.Checked
+	End Sub
+
+	''' <summary>
+	''' 表示ページが変わった場合に、ページとタブの選択を合わせます。
+	''' </summary>
+	Private Sub _sdoWrapper_ActivePageChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _sdoWrapper.ActivePageChanged
+		_sdoActivePage = _sdoWrapper.ActivePage
+		If _sdoActivePage IsNot Nothing AndAlso TypeOf _sdoActivePage.Tag Is TubingSystem Then
+			Dim tabPage As C1.Win.C1Command.C1DockingTabPage = CType(_sdoActivePage.Tag, TubingSystem).TabPage
+			If systemC1DockingTab.SelectedTab IsNot tabPage AndAlso systemC1DockingTab.TabPages.Contains(tabPage) Then
+				systemC1DockingTab.SelectedTab = tabPage
+			End If
+			zoomToolStripComboBox.Text = _sdoActivePage.Zoom.ToString("0") & "%"
+		End If
+		RefreshEditMenuEnabled()
+	End Sub
+
+	Private Sub _sdoWrapper_ActionModeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _sdoWrapper.ActionModeChanged, _sdoWrapper.ShapeSelected
+		RefreshEditMenuEnabled()
+	End Sub
+
+	Private Sub _sdoWrapper_ShowContextMenu(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _sdoWrapper.ShowContextMenu
+		RefreshEditMenuEnabled()
+		popupEditMenuStrip.Show(Control.MousePosition)
+	End Sub
+
+	Private Sub _sdoWrapper_RefreshStatusMessage(ByVal message As String) Handles _sdoWrapper.RefreshStatusMessage
+		messageStatusLabel.Text = message
+	End Sub
+
+	Private Sub _sdoWrapper_RefreshToolBox() Handles _sdoWrapper.RefreshToolBox
+		RefreshComponentTreeView()
+	End Sub
+
+	Private Sub _sdoWrapper_ZoomChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _sdoWrapper.ZoomChanged
+		' Only the displayed text changes, e.g. "125%".
+		zoomToolStripComboBox.Text = _sdoActivePage.Zoom.ToString("0") & "%"
+	End Sub
+
+	''' <summary>
+	''' 表示倍率：0 は全体表示、-1 は系統全体、その他は倍率（％）。
+	''' </summary>
+	Private Sub zoomToolStripComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles zoomToolStripComboBox.SelectedIndexChanged
+		Dim item As ZoomItem = TryCast(zoomToolStripComboBox.SelectedItem, ZoomItem)
+		If item Is Nothing OrElse _sdoActivePage Is Nothing Then Exit Sub
+		If item.ZoomValue = -1 Then
+			Dim size As Double = 200 * If(_activeSystem Is Nothing, 10, _activeSystem.CanvasBlockCount)
+			_sdoActivePage.ZoomArea(New SdoRectRegion(0, 0, size, size))
+		ElseIf item.ZoomAll Then
+			_sdoActivePage.ZoomAll()
+		Else
+			_sdoActivePage.SetZoom(item.ZoomValue)
+		End If
+	End Sub
+
+	''' <summary>
+	''' 倍率の直接入力：Enter で入力した数値（％）に拡大します。
+	''' </summary>
+	Private Sub zoomToolStripComboBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles zoomToolStripComboBox.KeyDown
+		If e.KeyCode = Keys.Enter Then
+			Dim value As Double
+			If _sdoActivePage IsNot Nothing AndAlso Double.TryParse(zoomToolStripComboBox.Text.Replace("%", "").Trim, value) AndAlso value > 0 Then
+				_sdoActivePage.SetZoom(value)
+			End If
+			e.Handled = True
+		End If
+	End Sub
+
+	Private Sub zoomToolStripComboBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles zoomToolStripComboBox.KeyPress
+		' Only digits, the percent sign, the decimal point and editing keys are typed in.
+		If Not Char.IsDigit(e.KeyChar) AndAlso e.KeyChar <> "%"c AndAlso e.KeyChar <> "."c AndAlso Not Char.IsControl(e.KeyChar) Then
+			e.Handled = True
+		End If
 	End Sub
 
 #End Region

@@ -517,4 +517,207 @@ Partial Class MainWindow
     End Sub
 #End Region
 
+#Region "配管情報"
+
+    ''' <summary>
+    ''' 配管サイズの一覧（リニューアル時は液管径ごとの一覧）をアクティブな系統で作り直し、配管長チェックを再描画します。
+    ''' UX1600 の系統では二つ目の一覧にも表示します。
+    ''' </summary>
+    Public Sub UpdateTubeInfo()
+        Dim isRenewal As Boolean = _activeSystem IsNot Nothing AndAlso _activeSystem.OperationMode = OperationModeKeys.リニューアル
+        Dim unitList As UnitListManager = Nothing
+        If _activeSystem IsNot Nothing Then
+            unitList = New UnitListManager(_root)
+            unitList.TubingSystems.Add(_activeSystem.Key, _activeSystem)
+            If _activeSystem.IsUXEquipment1600 Then
+                _activeSystem.RefreshEq1600TubesAndBranches()
+            End If
+            unitList.UpdateUnitList()
+        End If
+
+        If unitList Is Nothing Then
+            FillTubeListView(tubeListView, Nothing, False)
+            FillTubeListView(RenewalListView, Nothing, True)
+        ElseIf _activeSystem.IsUXEquipment1600 Then
+            FillTubeListView(tubeListView, unitList.Eq1600TubeList1, False)
+            FillTubeListView(RenewalListView, unitList.Eq1600TubeListR1, True)
+            FillTubeListView(tubeListView2, unitList.Eq1600TubeList2, False)
+            FillTubeListView(RenewalListView2, unitList.Eq1600TubeListR2, True)
+        Else
+            FillTubeListView(tubeListView, unitList.TubeList, False)
+            FillTubeListView(RenewalListView, unitList.TubeListRenewal, True)
+        End If
+
+        tubeListView.Visible = Not isRenewal
+        tubeListView2.Visible = Not isRenewal
+        RenewalListView.Visible = isRenewal
+        RenewalListView2.Visible = isRenewal
+        DiamJudgePanel.Visible = isRenewal
+        DiamJudgePanel2.Visible = isRenewal
+
+        tubingLengthCheckPictureBox.Invalidate()
+        tubingLengthCheckPictureBox2.Invalidate()
+        RefreshTubingSizeListViewPosition()
+    End Sub
+
+    ''' <summary>
+    ''' 一覧を作り直す。通常は記号・ガス管・吐出管・液管・長さ、リニューアルは液管径・配管長・追加冷媒・小計。
+    ''' </summary>
+    Private Sub FillTubeListView(ByVal view As ListView, ByVal items As SortedList(Of Integer, UnitListItem), ByVal renewal As Boolean)
+        view.BeginUpdate()
+        view.Items.Clear()
+        If items IsNot Nothing Then
+            For Each kvp As KeyValuePair(Of Integer, UnitListItem) In items
+                Dim length As Double = kvp.Value.Length(_activeSystem.Key)
+                If renewal Then
+                    Dim addCharge As Double = kvp.Value.AddCharge(_activeSystem.Key)
+                    Dim item As ListViewItem = view.Items.Add("")
+                    item.SubItems.Add(kvp.Value.ModelName)
+                    item.SubItems.Add(length.ToString("0.0"))
+                    item.SubItems.Add(addCharge.ToString("0.000"))
+                    item.SubItems.Add((length * addCharge).ToString("0.000"))
+                Else
+                    Dim master As FixedDataObjects.FixedTube = CType(kvp.Value.LinkObject, FixedDataObjects.FixedTube)
+                    Dim item As ListViewItem = view.Items.Add(master.Text)
+                    item.SubItems.Add(Localize.GetTubingSizeText(master.GasPipeSize))
+                    item.SubItems.Add(If(master.TubeType = TubeTypes._3Way, Localize.GetTubingSizeText(master.DischargePipeSize), "-"))
+                    item.SubItems.Add(Localize.GetTubingSizeText(master.LiquidPipeSize))
+                    item.SubItems.Add(length.ToString("0.0"))
+                    item.Tag = master
+                End If
+            Next
+        End If
+        view.EndUpdate()
+    End Sub
+
+    ''' <summary>
+    ''' UX1600 の系統の場合だけ、二つ目の結果タブと継手タブを表示します。
+    ''' </summary>
+    Public Sub RefreshVisibleTubeInfoTabpage2()
+        Dim show As Boolean = _activeSystem IsNot Nothing AndAlso _activeSystem.IsUXEquipment1600
+        If show Then
+            If Not InformationC1DockingTab.TabPages.Contains(_tempResultC1TabPage2) Then
+                InformationC1DockingTab.TabPages.Insert(InformationC1DockingTab.TabPages.IndexOf(resultC1TabPage) + 1, _tempResultC1TabPage2)
+            End If
+            If Not InformationC1DockingTab.TabPages.Contains(_tempBranchC1TabPage2) Then
+                InformationC1DockingTab.TabPages.Insert(InformationC1DockingTab.TabPages.IndexOf(branchC1TabPage) + 1, _tempBranchC1TabPage2)
+            End If
+        Else
+            If InformationC1DockingTab.TabPages.Contains(_tempResultC1TabPage2) Then
+                InformationC1DockingTab.TabPages.Remove(_tempResultC1TabPage2)
+            End If
+            If InformationC1DockingTab.TabPages.Contains(_tempBranchC1TabPage2) Then
+                InformationC1DockingTab.TabPages.Remove(_tempBranchC1TabPage2)
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' 配管長チェックの描画範囲の下に、配管サイズ一覧（リニューアル時は一覧と判定パネル）を並べます。
+    ''' 縦幅の狭い画面では一覧は専用タブにあるので動かしません。
+    ''' </summary>
+    Private Sub RefreshTubingSizeListViewPosition()
+        If _isLowWorkingAreaHeight Then Exit Sub
+        PlaceTubingSizeListView(tubingLengthCheckPictureBox, tubeListView, RenewalListView, DiamJudgePanel)
+        PlaceTubingSizeListView(tubingLengthCheckPictureBox2, tubeListView2, RenewalListView2, DiamJudgePanel2)
+    End Sub
+
+    Private Sub PlaceTubingSizeListView(ByVal checkBox As PictureBox, ByVal tubeView As ListView, ByVal renewalView As ListView, ByVal judgePanel As Panel)
+        ' Resize events arrive while InitializeComponent is still placing the controls.
+        If tubeView.Parent Is Nothing Then Exit Sub
+        Dim top As Integer = checkBox.Bottom + 3
+        Dim clientHeight As Integer = tubeView.Parent.ClientSize.Height
+        tubeView.Top = top
+        tubeView.Height = Math.Max(clientHeight - top - 3, 40)
+        renewalView.Top = top
+        renewalView.Height = _renewalListHeit
+        judgePanel.Top = renewalView.Bottom + 3
+    End Sub
+
+    ''' <summary>
+    ''' リニューアル：許容範囲外の配管数を表示します。
+    ''' </summary>
+    Public Sub PipseDiamJudgeCountRefresh(ByVal count As Integer)
+        JudgeOutPipeCountLabel.Text = count.ToString
+        JudgeOutPipeCountLabel2.Text = count.ToString
+        OutJudgePictureBox.Visible = count > 0
+        OutJudgePictureBox2.Visible = count > 0
+    End Sub
+
+    ''' <summary>
+    ''' リニューアル：冷凍機油の追加量を表示します。データに追加量が無いため単位だけを表示します。
+    ''' </summary>
+    Public Sub AddOilsRefresh()
+        AddOilCountLabel.Text = " cc"
+        AddOilCountLabel2.Text = " cc"
+    End Sub
+
+    ''' <summary>
+    ''' リニューアル：追加冷媒量の合計を表示します。
+    ''' </summary>
+    Public Sub AddFreezeGazRefresh()
+        Dim total As Double = 0
+        If _activeSystem IsNot Nothing Then
+            Dim unitList As New UnitListManager(_root)
+            unitList.TubingSystems.Add(_activeSystem.Key, _activeSystem)
+            unitList.UpdateUnitList()
+            total = unitList.TotalAddChargeRenewal + unitList.TotalOtherChargeRenewal
+        End If
+        totalFrzCountLabel.Text = total.ToString("0.0") & " kg"
+        totalFrzCountLabel2.Text = totalFrzCountLabel.Text
+    End Sub
+
+#End Region
+
+#Region "ツール"
+
+    ''' <summary>
+    ''' 表示中の入力モードの自動配管（冷媒配管・操作配線・電源配線）を行います。
+    ''' </summary>
+    Private Sub toolAutoTubingMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toolAutoTubingMenuItem.Click, toolAutoTubingToolButton.Click
+        If _activeSystem Is Nothing OrElse _activeSystem.IsReadOnly Then Exit Sub
+        MenuClickPreRoutine()
+        Me.Cursor = Cursors.WaitCursor
+        Select Case _sdoWrapper.InputMode
+            Case InputModeTypes.冷媒配管
+                _activeSystem.AutoTubing()
+            Case InputModeTypes.操作配線
+                _activeSystem.AutoControlWiring()
+            Case InputModeTypes.電源配線
+                _activeSystem.AutoPowerSupplyWiring()
+        End Select
+        _sdoWrapper.SetRefreshFlg_All(True)
+        _sdoWrapper.AfterEditProcedure(False)
+        _sdoActivePage.UndoBuffers.Clear()
+        _sdoActivePage.Selection.Clear()
+        _sdoActivePage.Draw()
+        RefreshEditMenuEnabled()
+        Me.Cursor = Cursors.Default
+    End Sub
+
+    ''' <summary>
+    ''' 確認の上、表示中の入力モードの配管・配線を全て削除します。
+    ''' </summary>
+    Private Sub toolClearMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toolClearMenuItem.Click, toolClearToolButton.Click
+        If _activeSystem Is Nothing OrElse _activeSystem.IsReadOnly Then Exit Sub
+        MenuClickPreRoutine()
+        If MessageBox.Show(toolClearMenuItem.Text.Replace("&", ""), Application.ProductName, MessageBoxButtons.OKCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) <> DialogResult.OK Then Exit Sub
+        Select Case _sdoWrapper.InputMode
+            Case InputModeTypes.冷媒配管
+                _activeSystem.ClearTubingObjects()
+            Case InputModeTypes.操作配線
+                _activeSystem.ClearControlWiringObjects()
+            Case InputModeTypes.電源配線
+                _activeSystem.ClearPowerWiringObjects()
+        End Select
+        _sdoWrapper.SetRefreshFlg_All(True)
+        _sdoWrapper.AfterEditProcedure(False)
+        _sdoActivePage.UndoBuffers.Clear()
+        _sdoActivePage.Selection.Clear()
+        _sdoActivePage.Draw()
+        RefreshEditMenuEnabled()
+    End Sub
+
+#End Region
+
 End Class

@@ -360,7 +360,7 @@ Partial Friend Class MainWindow
         For Each ssa As SdoShape In _sdoActivePage.Selection
             ' Only user-defined shapes tagged with a Tube are considered; other selected shapes
             ' are ignored.
-            If ssa.ShapeType = SdoShapeTypes.UserDefined AndAlso TypeOf (ssa.Tag) Is Tube Then
+            If ssa.ShapeType = SdoShapeTypes.直角ポリライン AndAlso TypeOf (ssa.Tag) Is Tube Then
                 targetTube = ssa.Tag
                 ' Only tubes whose size-up index still equals the manually set index are stepped.
                 ' A tube where the two differ is skipped entirely, with no width change and no
@@ -427,7 +427,7 @@ Partial Friend Class MainWindow
         For Each sdo1 As SdoShape In _sdoActivePage.Selection
             ' The first selected controller shape whose tag is one of the four controller types is
             ' used; later matches are ignored.
-            If sdo1.ShapeType = SdoShapeTypes.TS集合Controller Then
+            If sdo1.ShapeType = SdoShapeTypes.イメージ Then
                 If TypeOf sdo1.Tag Is IntelligentController Or _
                    TypeOf sdo1.Tag Is MultiController Or _
                    TypeOf sdo1.Tag Is SystemController Or _
@@ -500,7 +500,7 @@ Partial Friend Class MainWindow
         End If
     End Sub
 
-    Private Sub MainWindow_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub MainWindow_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize, mainSplitContainer.Resize, grapherrorSplitContainer.Resize
         ' The tubing size list view is repositioned on every resize of the window.
         RefreshTubingSizeListViewPosition()
     End Sub
@@ -607,6 +607,33 @@ Partial Friend Class MainWindow
             MessageBox.Show("室外機を設置してください。", Application.ProductName, MessageBoxButtons.OK,
                     MessageBoxIcon.Exclamation)
         End If
+    End Sub
+
+    Private Sub helpAboutMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles helpAboutMenuItem.Click
+        MenuClickPreRoutine()
+        _root.Dialogs.ShowAboutDialog()
+    End Sub
+
+    ''' <summary>
+    ''' エラーリストのダブルクリック：エラーの系統を表示し、関連する図形を選択します。
+    ''' </summary>
+    Private Sub errorListView_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles errorListView.MouseDoubleClick
+        Dim hit As ListViewHitTestInfo = errorListView.HitTest(e.Location)
+        If hit.Item Is Nothing OrElse Not TypeOf hit.Item.Tag Is ErrorListItem Then Exit Sub
+        Dim errorItem As ErrorListItem = DirectCast(hit.Item.Tag, ErrorListItem)
+
+        If errorItem.TubingSystem IsNot Nothing AndAlso errorItem.TubingSystem IsNot _activeSystem Then
+            errorItem.TubingSystem.Activate()
+        End If
+        If errorItem.RelatedObject IsNot Nothing AndAlso _sdoActivePage IsNot Nothing Then
+            Dim shape As SdoShape = TryCast(errorItem.RelatedObject.Shape, SdoShape)
+            If shape IsNot Nothing Then
+                _sdoActivePage.Selection.Clear()
+                _sdoActivePage.Selection.Add(shape)
+                RefreshEditMenuEnabled()
+            End If
+        End If
+        If _sdoActivePage IsNot Nothing Then _sdoActivePage.Draw()
     End Sub
 
 End Class

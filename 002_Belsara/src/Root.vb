@@ -206,6 +206,23 @@ Class Root
 
   End Sub
 
+  ''' <summary>
+  ''' The program's trace log; each line goes to the trace listeners under its source.
+  ''' </summary>
+  Friend Class Log
+    Public Sub LogInfo(ByVal message As String, ByVal source As String)
+      Trace.WriteLine(message, source)
+    End Sub
+  End Class
+
+  Private ReadOnly _log As New Log()
+
+  Friend ReadOnly Property L() As Log
+    Get
+      Return Me._log
+    End Get
+  End Property
+
   Public Property SplashScreen() As SplashScreen
     Get
       Return Me._splashScreen

@@ -52,7 +52,7 @@ Partial Friend Class SPGDSSdoWrapper
         End If
 
         '.Net対応
-        Dim orgBackInput As New Bitmap(My.Resources.FloatingWindowBackground, If(_3wayInput = True, _pipeEditWidth3Way, _pipeEditWidth2Way), _pipeEditHeight)
+        Dim orgBackInput As New Bitmap(Properties.Resources.FloatingWindowBackground, If(_3wayInput = True, _pipeEditWidth3Way, _pipeEditWidth2Way), _pipeEditHeight)
         Dim tubshp As Tube
         Dim gazSiz As Integer, gazX As Integer
         Dim gazY As Integer, gazCy As Double
@@ -560,16 +560,16 @@ Partial Friend Class SPGDSSdoWrapper
                 pt = New SdoPoint(pp.X, sTextShape.Pin.Y)
                 '2015/03/17 入力ボックスの幅を考慮して表示位置を再設定
                 Select Case sTextShape.PinType
-                    Case SdoShapePinTypes.spBottomCenter, SdoShapePinTypes.spMiddleCenter, SdoShapePinTypes.spTopCenter
+                    Case SdoShapePinTypes.CenterBottom, SdoShapePinTypes.CenterMiddle, SdoShapePinTypes.CenterTop
                         pt.X -= _sdoActivePage.ScreenGraphics.GetWorldWidth(_textBox.Width \ 2)
-                    Case SdoShapePinTypes.spBottomRight, SdoShapePinTypes.spMiddleRight, SdoShapePinTypes.spTopRight
+                    Case SdoShapePinTypes.RightBottom, SdoShapePinTypes.RightMiddle, SdoShapePinTypes.RightTop
                         pt.X -= _sdoActivePage.ScreenGraphics.GetWorldWidth(_textBox.Width)
                 End Select
                 Select Case sTextShape.PinType
-                    Case SdoShapePinTypes.spBottomLeft, SdoShapePinTypes.spBottomCenter, SdoShapePinTypes.spBottomRight
-                    Case SdoShapePinTypes.spMiddleLeft, SdoShapePinTypes.spMiddleCenter, SdoShapePinTypes.spMiddleRight
+                    Case SdoShapePinTypes.LeftBottom, SdoShapePinTypes.CenterBottom, SdoShapePinTypes.RightBottom
+                    Case SdoShapePinTypes.LeftMiddle, SdoShapePinTypes.CenterMiddle, SdoShapePinTypes.RightMiddle
                         pt.Y += 9
-                    Case SdoShapePinTypes.spTopLeft, SdoShapePinTypes.spTopCenter, SdoShapePinTypes.spTopRight
+                    Case SdoShapePinTypes.LeftTop, SdoShapePinTypes.CenterTop, SdoShapePinTypes.RightTop
                         pt.Y += 18
                 End Select
                 '既存の配管長情報テキストが無い場合の調整処理

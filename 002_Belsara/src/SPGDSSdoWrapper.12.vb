@@ -12,21 +12,6 @@ Partial Friend Class SPGDSSdoWrapper
     Inherits SdoWrapperBase
 
     ''' <summary>
-    ''' ツールヒントに表示するテキスト
-    ''' </summary>
-    Private _toolTipText As String
-
-    ''' <summary>
-    ''' ツールチップ表示時間
-    ''' </summary>
-    Private Const _toolTipShowTime As Integer = 4000
-
-    ''' <summary>
-    ''' ツールチップ
-    ''' </summary>
-    Private WithEvents _toolTip As System.Windows.Forms.ToolTip
-
-    ''' <summary>
     ''' マウス移動時の処理（ツールチップ表示）
     ''' </summary>
     Private Sub SetToolTipText(ByVal sender As Object, ByVal e As SdoMouseEventArgs)
@@ -509,6 +494,33 @@ Partial Friend Class SPGDSSdoWrapper
 #End If
 
 
+    End Sub
+
+    ''' <summary>
+    ''' ツールチップの大きさ（太字のタイトルとテキストに余白を加える）
+    ''' </summary>
+    Private Sub _toolTip_Popup(ByVal sender As Object, ByVal e As System.Windows.Forms.PopupEventArgs) Handles _toolTip.Popup
+        Using titleFont As New Font(SystemFonts.DefaultFont, FontStyle.Bold)
+            Dim titleSize As Size = TextRenderer.MeasureText(Me._toolTip.ToolTipTitle, titleFont)
+            Dim textSize As Size = TextRenderer.MeasureText(Me._toolTipText, SystemFonts.DefaultFont)
+            e.ToolTipSize = New Size(CInt(Math.Max(titleSize.Width, textSize.Width) + _tooltipMarginH),
+                                     CInt(titleSize.Height + textSize.Height + _tooltipMarginV * 2))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' ツールチップの描画（OwnerDraw）
+    ''' </summary>
+    Private Sub _toolTip_Draw(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawToolTipEventArgs) Handles _toolTip.Draw
+        e.DrawBackground()
+        e.DrawBorder()
+        Using titleFont As New Font(SystemFonts.DefaultFont, FontStyle.Bold)
+            Dim x As Integer = CInt(_tooltipMarginH / 2)
+            Dim y As Integer = CInt(_tooltipMarginV)
+            TextRenderer.DrawText(e.Graphics, Me._toolTip.ToolTipTitle, titleFont, New Point(x, y), SystemColors.InfoText)
+            y += TextRenderer.MeasureText(Me._toolTip.ToolTipTitle, titleFont).Height
+            TextRenderer.DrawText(e.Graphics, Me._toolTipText, SystemFonts.DefaultFont, New Point(x, y), SystemColors.InfoText)
+        End Using
     End Sub
 
     ''' <summary>

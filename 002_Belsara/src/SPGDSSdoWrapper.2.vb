@@ -31,7 +31,7 @@ Partial Friend Class SPGDSSdoWrapper
             ' The text dialog is used only when every selected shape is a rectangle shape. The
             ' first other type ends the scan with False, and an empty selection stays False.
             For Each shape As SdoShape In Me._sdoActivePage.Selection
-                If shape.ShapeType = SdoShapeTypes.sdoRectShape Then
+                If shape.ShapeType = SdoShapeTypes.テキスト Then
                     bTextProperty = True
                 Else
                     bTextProperty = False
@@ -66,7 +66,7 @@ Partial Friend Class SPGDSSdoWrapper
                 ' For Each and restarts the scan, so enumeration never continues over a
                 ' changed collection.
                 For Each shape As SdoShape In Me._sdoActivePage.Selection
-                    If shape.ShapeType = SdoShapeTypes.sdoImageShape Then
+                    If shape.ShapeType = SdoShapeTypes.イメージ Then
                         Select Case GetObjectType(shape.Tag)
                             Case ObjectTypeKeys.室外機, ObjectTypeKeys.室内機, ObjectTypeKeys.氷蓄熱ユニット
                                 '処理なし
@@ -84,7 +84,7 @@ Partial Friend Class SPGDSSdoWrapper
                 Next
             Loop While bDeleted1
             For Each shape As SdoShape In Me._sdoActivePage.Selection
-                If shape.ShapeType = SdoShapeTypes.sdoImageShape Then
+                If shape.ShapeType = SdoShapeTypes.イメージ Then
                     objectType = GetObjectType(shape.Tag)
                     ' Types are compared against the first selected shape. Any second type
                     ' yields Merge, which has no shared dialog.
@@ -344,7 +344,7 @@ Partial Friend Class SPGDSSdoWrapper
 
         ' Only the first moved shape decides whether the check runs. If it is not an image
         ' shape of a unit or controller type, every shape is accepted.
-        If e.Shapes(0).ShapeType = SdoShapeTypes.sdoImageShape Then
+        If e.Shapes(0).ShapeType = SdoShapeTypes.イメージ Then
 
             posShape = e.Shapes(0)
 
@@ -383,7 +383,7 @@ Partial Friend Class SPGDSSdoWrapper
                     ' Snaps the pin to the centre of its 200-unit grid cell. A pin at X 450
                     ' gives 450 \ 200 = 2, so 2 * 200 + 100 = 500.
                     portPos = New SdoPoint((CLng(moveShape.Pin.X) \ 200) * 200 + 100, (CLng(moveShape.Pin.Y) \ 200) * 200 + 100)
-                    changShape = SearchSdoShapeEx(Me._sdoActivePage, portPos, ReservedLayerKeys.None, SdoShapeTypes.sdoImageShape, Nothing)
+                    changShape = SearchSdoShapeEx(Me._sdoActivePage, portPos, ReservedLayerKeys.None, SdoShapeTypes.イメージ, Nothing)
 
                     '折り返し地点に他のイメージシェイプが無いかをチェック
                     Do While Not changShape Is Nothing
@@ -394,7 +394,7 @@ Partial Friend Class SPGDSSdoWrapper
                         If Not changShape Is moveShape Then
                             Exit Do
                         Else
-                            changShape = SearchSdoShapeEx(Me._sdoActivePage, moveShape.Pin, ReservedLayerKeys.None, SdoShapeTypes.sdoImageShape, changShape)
+                            changShape = SearchSdoShapeEx(Me._sdoActivePage, moveShape.Pin, ReservedLayerKeys.None, SdoShapeTypes.イメージ, changShape)
                         End If
                     Loop
 
@@ -440,7 +440,7 @@ Partial Friend Class SPGDSSdoWrapper
 
         ' The modify entry is added before the points are cleared so undo can restore shape1's
         ' old path.
-        undo.AddShape(SdoUndoActionTypes.sdoActionModify, shape1.Key, False)
+        undo.AddShape(SdoUndoActionTypes.Edit, shape1.Key, False)
         shape1.Vertexes.Clear()
         Dim i As Integer
         For i = sttVertexNo To endVertexNo Step readAddNo
@@ -501,7 +501,7 @@ Partial Friend Class SPGDSSdoWrapper
         End If
 
         ' The delete is recorded before removal so undo can bring shape2 back.
-        undo.AddShape(SdoUndoActionTypes.sdoActionDelete, shape2.Key, False)
+        undo.AddShape(SdoUndoActionTypes.Delete, shape2.Key, False)
 
         ' Objects connected to shape2 are removed before shape2 leaves the collection.
         RemoveLineConnectedObject(shape2)
@@ -541,7 +541,7 @@ Partial Friend Class SPGDSSdoWrapper
                 cutLine = Me.SpgAddSdoPolylineShape(shapes, InputModeTypes.None, 0)
                 ' The create entry is recorded right after the shape is added, before any
                 ' points go in.
-                undo.AddShape(SdoUndoActionTypes.sdoActionCreate, cutLine.Key, False)
+                undo.AddShape(SdoUndoActionTypes.Add, cutLine.Key, False)
                 ' The shared point starts cutLine: the vertex itself when onVertex, otherwise
                 ' splitPt. Example: A-B-C-D split at P between B and C (VertexNo 1) gives
                 ' A-B-P and P-C-D. Split on C (VertexNo 2), it gives A-B-C and C-D.
@@ -558,7 +558,7 @@ Partial Friend Class SPGDSSdoWrapper
 
                 ' The modify entry comes before Clear so undo restores the full original
                 ' polyline.
-                undo.AddShape(SdoUndoActionTypes.sdoActionModify, polyline.Key, False)
+                undo.AddShape(SdoUndoActionTypes.Edit, polyline.Key, False)
                 polyline.Vertexes.Clear()
                 For idx = 0 To VertexNo
                     polyline.Vertexes.Add(vertexes.Item(idx))

@@ -37,12 +37,12 @@ Partial Class SPGDSSdoWrapper
             Do
                 edit = False
                 For Each shape As Belsara.DrawingObjects.SdoShape In shapes
-                    If shape.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.Group AndAlso shape.LayerKey = 11 Then
+                    If shape.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.イメージ AndAlso shape.LayerKey = 11 Then
                         Select Case Talvato.SpgGlobalModule.GetObjectType(shape.Tag)
                             Case Talvato.SpgGlobalModule.ObjectTypeKeys.電磁弁
                                 Dim tubeMidPoint As Belsara.DrawingObjects.SdoPoint = shape.Pin
                                 For Each tube As Belsara.DrawingObjects.SdoShape In shapes
-                                    If tube.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.Polyline AndAlso tube.LayerKey = 1 Then
+                                    If tube.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.直角ポリライン AndAlso tube.LayerKey = 1 Then
                                         Dim startPin As Boolean = False
                                         Dim vertexIndex As Integer = Me.PointOnSdoPolyline(tubeMidPoint, tube, startPin)
                                         ' A negative index means the point is not on this
@@ -71,7 +71,7 @@ Partial Class SPGDSSdoWrapper
         Do
             edit = False
             For Each shape1 As Belsara.DrawingObjects.SdoShape In shapes
-                If shape1.LayerKey = CInt(layerKey) AndAlso shape1.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.Polyline Then
+                If shape1.LayerKey = CInt(layerKey) AndAlso shape1.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.直角ポリライン Then
                     ' startpin 0 tests the first vertex and 1 tests the last.
                     For startpin As Integer = 0 To 1
                         Dim nearby As Belsara.DrawingObjects.SdoShape = Nothing
@@ -87,7 +87,7 @@ Partial Class SPGDSSdoWrapper
                         '最初に線分の分割を行う
                         For Each shape2 As Belsara.DrawingObjects.SdoShape In shapes
                             If shape2.LayerKey = CInt(layerKey) AndAlso
-                                shape2.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.Polyline AndAlso
+                                shape2.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.直角ポリライン AndAlso
                                 DirectCast(shape2, Object) IsNot DirectCast(shape1, Object) Then
 
                                 ' SplitSdoPolyline is called only after PointOnSdoPolyline
@@ -126,7 +126,7 @@ Partial Class SPGDSSdoWrapper
                                 ' Refrigerant pipes are not joined at a point where an
                                 ' accessory group holds a solenoid valve or a reducer, so
                                 ' those fittings stay at a tube end.
-                                Dim acc As Belsara.DrawingObjects.SdoShape = SearchSdoShapeEx(Me._sdoActivePage, pinPoint, Talvato.SpgGlobalModule.ReservedLayerKeys.Accessories, Belsara.DrawingObjects.SdoShapeTypes.Group, Nothing)
+                                Dim acc As Belsara.DrawingObjects.SdoShape = SearchSdoShapeEx(Me._sdoActivePage, pinPoint, Talvato.SpgGlobalModule.ReservedLayerKeys.Accessories, Belsara.DrawingObjects.SdoShapeTypes.イメージ, Nothing)
                                 If DirectCast(acc, Object) Is Nothing OrElse Not TypeOf acc.Tag Is Belsara.DocumentObjects.SolenoidValve And
                                     Not TypeOf acc.Tag Is Belsara.DocumentObjects.Reducer Then
                                     If Me.CombineSdoPolyline(shapes, shape1, nearby, targetUndoBuffer) Then
@@ -191,7 +191,7 @@ Partial Class SPGDSSdoWrapper
         For Each shape4 As Belsara.DrawingObjects.SdoShape In shapes
 
             If shape4.LayerKey = CInt(layerKey) AndAlso
-                        shape4.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.Polyline Then
+                        shape4.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.直角ポリライン Then
                 ' The index starts at 1 so that Item(index - 1) is always valid. A vertex is
                 ' removed when it equals the previous one, or when it is the middle of three
                 ' points sharing the same X or the same Y. For example, (0,0),(5,0),(10,0)
@@ -202,7 +202,7 @@ Partial Class SPGDSSdoWrapper
                         shape4.Vertexes.Item(shapeVertexIndex).Equals(shape4.Vertexes.Item(shapeVertexIndex - 1)) Then
                         ' Each removal adds its own Modify entry before the vertex list
                         ' changes.
-                        targetUndoBuffer.AddShape(Belsara.DrawingObjects.SdoUndoActionTypes.Modify, shape4.Key, False)
+                        targetUndoBuffer.AddShape(Belsara.DrawingObjects.SdoUndoActionTypes.Edit, shape4.Key, False)
                         shape4.Vertexes.Remove(shapeVertexIndex)
                         shape4.Refresh()
 
@@ -217,7 +217,7 @@ Partial Class SPGDSSdoWrapper
                       shape4.Vertexes.Item(shapeVertexIndex).X = shape4.Vertexes.Item(shapeVertexIndex + 1).X Or
                       shape4.Vertexes.Item(shapeVertexIndex - 1).Y = shape4.Vertexes.Item(shapeVertexIndex).Y And
                       shape4.Vertexes.Item(shapeVertexIndex).Y = shape4.Vertexes.Item(shapeVertexIndex + 1).Y) Then
-                        targetUndoBuffer.AddShape(Belsara.DrawingObjects.SdoUndoActionTypes.Modify, shape4.Key, False)
+                        targetUndoBuffer.AddShape(Belsara.DrawingObjects.SdoUndoActionTypes.Edit, shape4.Key, False)
                         shape4.Vertexes.Remove(shapeVertexIndex)
                         shape4.Refresh()
 
@@ -487,7 +487,7 @@ Partial Class SPGDSSdoWrapper
         If Me._activeSystem.TripleBranches.Count = 0 Then
 
             For Each StraighLine As Belsara.DrawingObjects.SdoShape In shapes
-                If StraighLine.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.Polyline Then
+                If StraighLine.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.直角ポリライン Then
 
                     Dim ptLine As Belsara.DrawingObjects.SdoPolylineShape = DirectCast(StraighLine, Belsara.DrawingObjects.SdoPolylineShape)
                     For i As Integer = 0 To ptLine.Vertexes.Count - 2
@@ -496,7 +496,7 @@ Partial Class SPGDSSdoWrapper
                             Do
                                 edit = False
                                 For Each OUIU As Belsara.DrawingObjects.SdoShape In Me._sdoActivePage.Shapes
-                                    If OUIU.LayerKey = 10 And OUIU.ShapeType = SdoShapeTypes.Group _
+                                    If OUIU.LayerKey = 10 And OUIU.ShapeType = SdoShapeTypes.イメージ _
                                         And (OUIU.Pin.X >= ptLine.Vertexes.Item(i).X And OUIU.Pin.X <= ptLine.Vertexes.Item(i + 1).X _
                                         Or OUIU.Pin.X <= ptLine.Vertexes.Item(i).X And OUIU.Pin.X >= ptLine.Vertexes.Item(i + 1).X) Then
 
@@ -525,7 +525,7 @@ Partial Class SPGDSSdoWrapper
 
                                                         For Each shape As Belsara.DrawingObjects.SdoShape In Me._sdoActivePage.Shapes
                                                             If shape.LayerKey = 1 AndAlso _
-                                                                shape.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.Polyline Then
+                                                                shape.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.直角ポリライン Then
                                                                 Dim pline As Belsara.DrawingObjects.SdoPolylineShape = DirectCast(shape, Belsara.DrawingObjects.SdoPolylineShape)
                                                                 For j As Integer = 0 To pline.Vertexes.Count - 2
                                                                     Dim p1 As Belsara.DrawingObjects.SdoPoint = pline.Vertexes.Item(j)
@@ -550,7 +550,7 @@ Partial Class SPGDSSdoWrapper
                                                             ' This uses the page's active undo buffer, which
                                                             ' must already exist; unlike CollectPolygonShapes,
                                                             ' no buffer is created here.
-                                                            Me._sdoActivePage.UndoBuffers.ActiveItem.AddShape(SdoUndoActionTypes.Create, newLine.Key, False)
+                                                            Me._sdoActivePage.UndoBuffers.ActiveItem.AddShape(SdoUndoActionTypes.Add, newLine.Key, False)
                                                             ' Adding a line changes the page's shape collection,
                                                             ' so the unit scan restarts.
                                                             edit = True

@@ -18,7 +18,7 @@ Partial Friend Class SPGDSSdoWrapper
         ' existing layer-2 wiring already covers that span.
         For Each shape As SdoShape In shapes
             Select Case shape.ShapeType
-                Case SdoShapeTypes.sdoShapeTypePolyline
+                Case SdoShapeTypes.直角ポリライン
                     Dim plShape As SdoPolylineShape = CType(shape, SdoPolylineShape)
                     'オートルーティング
                     For i As Integer = 0 To plShape.Vertexes.Count - 2     '始点、終点間の最短距離を計算
@@ -33,7 +33,7 @@ Partial Friend Class SPGDSSdoWrapper
                                 con_or_ind_found = False
                                 '室内機と室外機の中で一番近い物を探す
                                 For Each con_or_ind As SdoShape In _sdoActivePage.Shapes
-                                    If con_or_ind.LayerKey = 10 And con_or_ind.ShapeType = SdoShapeTypes.sdoShapeTypeGroup Then
+                                    If con_or_ind.LayerKey = 10 And con_or_ind.ShapeType = SdoShapeTypes.イメージ Then
                                         '室内機か室内機統括?
                                         Select Case Talvato.SpgGlobalModule.GetObjectType(con_or_ind.Tag)
                                             Case ObjectTypeKeys.室内機, ObjectTypeKeys.室外機
@@ -63,7 +63,7 @@ Partial Friend Class SPGDSSdoWrapper
                                                         '制御線のオートルーティングを行っている線と操作線が重なっているか?
                                                         Dim ol_found As Boolean = False
                                                         For Each sub_shape As SdoShape In _sdoActivePage.Shapes
-                                                            If sub_shape.LayerKey = 2 AndAlso sub_shape.ShapeType = SdoShapeTypes.sdoShapeTypePolyline Then
+                                                            If sub_shape.LayerKey = 2 AndAlso sub_shape.ShapeType = SdoShapeTypes.直角ポリライン Then
                                                                 Dim sub_plShape As SdoPolylineShape = CType(sub_shape, SdoPolylineShape)
 
                                                                 For sub_i As Integer = 0 To sub_plShape.Vertexes.Count - 2
@@ -88,7 +88,7 @@ Partial Friend Class SPGDSSdoWrapper
                                                             ' Records the guide line as an Add action in the
                                                             ' current undo item, so one undo step also removes
                                                             ' it.
-                                                            _sdoActivePage.UndoBuffers.ActiveItem.AddShape(SdoUndoActionTypes.sdoUndoActionTypeAdd, _
+                                                            _sdoActivePage.UndoBuffers.ActiveItem.AddShape(SdoUndoActionTypes.Add, _
                                                                                                            guide_pl.Key, False)
                                                             con_or_ind_found = True
                                                             ' Leaves the page-shape loop right after adding to
@@ -157,22 +157,22 @@ Partial Friend Class SPGDSSdoWrapper
         For Each shape As SdoShape In e.Shapes
             ' Only groups on layer 10 set refreshGroup here, and only polylines on layer 1 set
             ' refreshBranch.
-            If shape.LayerKey = 10 AndAlso shape.ShapeType = SdoShapeTypes.sdoShapeTypeGroup Then
+            If shape.LayerKey = 10 AndAlso shape.ShapeType = SdoShapeTypes.イメージ Then
                 '配管、操作線、電源線が追加される場合があった為、室内外機、マルチコントローラ等が追加された場合のみ処理を行う
                 refreshGroup = True
-            ElseIf shape.LayerKey = 1 AndAlso shape.ShapeType = SdoShapeTypes.sdoShapeTypePolyline Then
+            ElseIf shape.LayerKey = 1 AndAlso shape.ShapeType = SdoShapeTypes.直角ポリライン Then
                 refreshBranch = True
             End If
         Next
 
-        If e.ActionType = Belsara.DrawingObjects.ShapeEventActionTypes.sdoShapeEventActionInsert Then
+        If e.ActionType = Belsara.DrawingObjects.ShapeEventActionTypes.Paste Then
             '図形挿入？
             _sdoActivePage.Selection.Clear()
             '配置されたもの全て選択
             For Each shape As SdoShape In e.Shapes
                 If (shape.LayerKey = 10 Or
                     shape.LayerKey = 12) AndAlso
-                    shape.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.sdoShapeTypeGroup Then
+                    shape.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.イメージ Then
 
                     ' objTypeKey keeps the type of the first matching group only. Later groups in
                     ' the same insert do not change it.
@@ -250,7 +250,7 @@ Partial Friend Class SPGDSSdoWrapper
                     _sdoActivePage.UndoBuffers.Enabled = True
                     _sdoActivePage.UndoBuffers.RemoveLast()
                 End If
-                _sdoActivePage.ActionMode = SdoActionModes.sdoActionModeSelect
+                _sdoActivePage.ActionMode = SdoActionModes.選択
                 If refreshGroup Then
                     '室外機、室内機だった場合、ツールボックスの表示を更新する
                     If objTypeKey = ObjectTypeKeys.室内機 Then
@@ -278,7 +278,7 @@ Partial Friend Class SPGDSSdoWrapper
         End If
 
         ' Deletions get no automatic tubing or wiring.
-        If e.ActionType <> ShapeEventActionTypes.sdoShapeEventActionDelete Then
+        If e.ActionType <> ShapeEventActionTypes.Delete Then
 
             Select Case _inputMode
                 Case InputModeTypes.冷媒配管
@@ -300,7 +300,7 @@ Partial Friend Class SPGDSSdoWrapper
 
         If _shapeAddChainStopFlg = True Then
             _shapeAddChainStopFlg = False
-            _sdoActivePage.ActionMode = SdoActionModes.sdoActionModeSelect
+            _sdoActivePage.ActionMode = SdoActionModes.選択
         End If
 
         If refreshBranch = True Then

@@ -40,7 +40,7 @@ Partial Friend Class SPGDSSdoWrapper
         ' here unchecked.
         For Each oShape As SdoShape In e.Shapes
             Select Case oShape.ShapeType
-                Case SdoShapeTypes.ImageShape
+                Case SdoShapeTypes.イメージ
                     ' The ShapeType guard is what lets this implicit cast from SdoShape succeed
                     ' under Option Strict Off.
                     Dim oNewShape As SdoImageShape = oShape
@@ -132,7 +132,7 @@ Partial Friend Class SPGDSSdoWrapper
                 _shapeAddChainStopFlg = True    '図面クリックによる機器追加を中止するためのフラグをセットする。
                 ' Leaves the add action mode so the user is not left placing further copies after
                 ' the warning.
-                _sdoActivePage.ActionMode = SdoActionModes.None
+                _sdoActivePage.ActionMode = SdoActionModes.選択
                 Exit Sub
             End If
         Next
@@ -164,7 +164,7 @@ Partial Friend Class SPGDSSdoWrapper
                             If Not _activeSystem.Check_T1Multi_IndoorUnitConflicts(e.Shapes) Then
                                 e.Cancel = True
                                 _shapeAddChainStopFlg = True
-                                _sdoActivePage.ActionMode = SdoActionModes.None
+                                _sdoActivePage.ActionMode = SdoActionModes.選択
                                 Exit Sub
                             End If
                         End If
@@ -174,7 +174,7 @@ Partial Friend Class SPGDSSdoWrapper
                 If Not _activeSystem.Check_HighFresh(False, e.Shapes) Then
                     e.Cancel = True
                     _shapeAddChainStopFlg = True
-                    _sdoActivePage.ActionMode = SdoActionModes.None
+                    _sdoActivePage.ActionMode = SdoActionModes.選択
                     Exit Sub
                 End If
 
@@ -185,13 +185,13 @@ Partial Friend Class SPGDSSdoWrapper
                     If Not _activeSystem.Check_GHP_FloorMultiMix(False, e.Shapes) Then
                         e.Cancel = True
                         _shapeAddChainStopFlg = True
-                        _sdoActivePage.ActionMode = SdoActionModes.None
+                        _sdoActivePage.ActionMode = SdoActionModes.選択
                         Exit Sub
                     End If
                     If Not _activeSystem.Check_GHP_DirectExpansionCoil(False, e.Shapes) Then
                         e.Cancel = True
                         _shapeAddChainStopFlg = True
-                        _sdoActivePage.ActionMode = SdoActionModes.None
+                        _sdoActivePage.ActionMode = SdoActionModes.選択
                         Exit Sub
                     End If
                 End If
@@ -203,7 +203,7 @@ Partial Friend Class SPGDSSdoWrapper
         _shapeAddChainStopFlg = False
         For Each oShape As SdoShape In e.Shapes
             Select Case oShape.ShapeType
-                Case SdoShapeTypes.ImageShape
+                Case SdoShapeTypes.イメージ
                     Dim oNewShape As SdoImageShape = oShape
                     If TypeOf oShape.Tag Is ShapeTagItem Then
                         Dim t As ShapeTagItem = oNewShape.Tag
@@ -420,7 +420,7 @@ Partial Friend Class SPGDSSdoWrapper
                                 ' A solenoid valve must sit on a refrigerant tubing polyline at
                                 ' the snapped point. Otherwise, a message is shown and the add is
                                 ' cancelled.
-                                Dim foundShape As SdoShape = Me.SearchSdoShapeEx(_sdoActivePage, pt, ReservedLayerKeys.RefrigerantTubing, SdoShapeTypes.PolylineShape, Nothing)
+                                Dim foundShape As SdoShape = Me.SearchSdoShapeEx(_sdoActivePage, pt, ReservedLayerKeys.RefrigerantTubing, SdoShapeTypes.直角ポリライン, Nothing)
                                 If Not foundShape Is Nothing Then
                                     '電磁弁直下に接続された機器の合計容量が、テーブル８の封入可能量の最大値を超えている場合
 
@@ -506,7 +506,7 @@ Partial Friend Class SPGDSSdoWrapper
                                 Dim pt As New SdoPoint(Math.Round(oNewShape.Pin.X / 10) * 10, Math.Round(oNewShape.Pin.Y / 10) * 10)
                                 ' A reducer, like a solenoid valve, must land on refrigerant
                                 ' tubing.
-                                Dim foundShape As SdoShape = Me.SearchSdoShapeEx(_sdoActivePage, pt, ReservedLayerKeys.RefrigerantTubing, SdoShapeTypes.PolylineShape, Nothing)
+                                Dim foundShape As SdoShape = Me.SearchSdoShapeEx(_sdoActivePage, pt, ReservedLayerKeys.RefrigerantTubing, SdoShapeTypes.直角ポリライン, Nothing)
                                 If Not foundShape Is Nothing Then
                                     Dim oUnit As Reducer = _activeSystem.Reducers.Add
                                     oUnit.Shape = oNewShape
@@ -851,12 +851,12 @@ Partial Friend Class SPGDSSdoWrapper
                     ' Refreshed once for every image shape, including types that were only passed
                     ' over above.
                     oNewShape.Refresh()
-                Case SdoShapeTypes.TextShape
+                Case SdoShapeTypes.テキスト
                     'コメントの追加
                     Dim bCommentDeleted As Boolean = False
                     '20140204 不具合修正 No.302 配管をコピー＆ペーストしたとき、コメントも一緒に貼り付けられるように対応
                     'rejectの時コピペ可能に対応
-                    If e.ActionType = ShapeEventActionTypes.Import Then
+                    If e.ActionType = ShapeEventActionTypes.Paste Then
                         ' On import, normal comments owned by a tube are removed from the page and
                         ' not registered in the system.
                         If TypeOf oShape.Tag Is Comment Then
@@ -902,12 +902,12 @@ Partial Friend Class SPGDSSdoWrapper
 
                         'パレットから配置した場合は、配置直後にテキスト編集を行う
 
-                        If e.ActionType = ShapeEventActionTypes.Drop Then
+                        If e.ActionType = ShapeEventActionTypes.Paste Then
                             ' A palette drop opens the text editor straight away. An empty result
                             ' or a cancelled edit cancels the add, so blank comments are never
                             ' kept.
                             If Me.EditFreeText(oShape.Pin, oShape) Then
-                                If oShape.Text.Length = 0 Then
+                                If DirectCast(oShape, SdoTextShape).Text.Length = 0 Then
                                     e.Cancel = True
                                 Else
                                     oShape.ZOrder(0)
@@ -920,7 +920,7 @@ Partial Friend Class SPGDSSdoWrapper
                             oShape.ZOrder(0)
                         End If
                     End If
-                Case SdoShapeTypes.PolylineShape
+                Case SdoShapeTypes.直角ポリライン
                     '配管
                     Me.InitializeSpgSdoPolylineShape(oShape, InputModeTypes.None, 0)
                     Select Case _inputMode

@@ -22,7 +22,7 @@ Partial Friend Class SPGDSSdoWrapper
         For Each s As SdoShape In e.Shapes
             ' Symbol shapes on layer key 10 mark a change that needs a toolbox refresh. Tube
             ' shapes on layer key 1 mark a branch refresh.
-            If s.LayerKey = 10 AndAlso s.ShapeType = SdoShapeTypes.ReservedSymbolShape Then
+            If s.LayerKey = 10 AndAlso s.ShapeType = SdoShapeTypes.イメージ Then
                 toolBoxRefresh = True
                 If TypeOf s.Tag Is OutdoorUnit Then
                     ' Deleting any outdoor unit drops the unit set, even one outside the set.
@@ -30,7 +30,7 @@ Partial Friend Class SPGDSSdoWrapper
                         _activeSystem.SetOutdoorUnit = Nothing
                     End If
                 End If
-            ElseIf s.LayerKey = 1 AndAlso s.ShapeType = SdoShapeTypes.TubeShape Then
+            ElseIf s.LayerKey = 1 AndAlso s.ShapeType = SdoShapeTypes.直角ポリライン Then
                 branchRefresh = True
             ElseIf TypeOf (s.Tag) Is Reducer Then
                 Dim r As Reducer = DirectCast(s.Tag, Reducer)
@@ -48,7 +48,7 @@ Partial Friend Class SPGDSSdoWrapper
 
         ' Deletions raised as part of a move skip polygon collection here, because the
         ' ShapeMoved handler collects polygons itself.
-        If e.ActionType <> ShapeEventActionTypes.Moved Then
+        If e.ActionType <> ShapeEventActionTypes.Edit Then
             Select Case _inputMode
                 Case InputModeTypes.冷媒配管
                     CollectPolygonShapes(_sdoActivePage.Shapes, Talvato.SpgGlobalModule.ReservedLayerKeys.RefrigerantTubing, Nothing)
@@ -107,7 +107,7 @@ Partial Friend Class SPGDSSdoWrapper
                     If _activeSystem.SetOutdoorUnit IsNot Nothing Then
                         Dim i As Integer = 0
                         For Each s As SdoShape In e.Shapes
-                            If s.ShapeType = SdoShapeTypes.ReservedSymbolShape AndAlso TypeOf s.Tag Is OutdoorUnit Then
+                            If s.ShapeType = SdoShapeTypes.イメージ AndAlso TypeOf s.Tag Is OutdoorUnit Then
                                 ' Counts only selected outdoor units whose key is in the set,
                                 ' so other selected shapes do not affect the partial-set test.
                                 If _activeSystem.SetOutdoorUnit.SetOutdoorUnits.Contains(DirectCast(s.Tag, OutdoorUnit).Key) Then
@@ -135,7 +135,7 @@ Partial Friend Class SPGDSSdoWrapper
 
         For Each s As SdoShape In e.Shapes
             Select Case s.ShapeType
-                Case SdoShapeTypes.ReservedSymbolShape
+                Case SdoShapeTypes.イメージ
                     If TypeOf (s.Tag) Is OutdoorUnit Then
                         Dim o As OutdoorUnit = DirectCast(s.Tag, OutdoorUnit)
                         If _activeSystem.OutdoorUnits.Contains(o.Key) Then
@@ -258,7 +258,7 @@ Partial Friend Class SPGDSSdoWrapper
                         End If
                         '2014/09/01追加終わり
                     End If
-                Case SdoShapeTypes.TextShape
+                Case SdoShapeTypes.テキスト
                     If TypeOf (s.Tag) Is Comment Then
                         Dim c As Comment = CType(s.Tag, Comment)
                         Select Case c.Status
@@ -302,7 +302,7 @@ Partial Friend Class SPGDSSdoWrapper
                             _activeSystem.Comments.Remove(c.Key)
                         End If
                     End If
-                Case SdoShapeTypes.TubeShape, SdoShapeTypes.GroundLineShape
+                Case SdoShapeTypes.直角ポリライン, SdoShapeTypes.直角ポリライン
                     ' Tubes and ground lines hand their connected-object cleanup to
                     ' RemoveLineConnectedObject.
                     RemoveLineConnectedObject(s)
@@ -316,9 +316,9 @@ Partial Friend Class SPGDSSdoWrapper
         Dim equipmentMoved As Boolean = False
         Dim tubeMoved As Boolean = False
         For Each shape As SdoShape In e.Shapes
-            If shape.LayerKey = 10 AndAlso shape.ShapeType = SdoShapeTypes.ReservedSymbolShape Then
+            If shape.LayerKey = 10 AndAlso shape.ShapeType = SdoShapeTypes.イメージ Then
                 equipmentMoved = True
-            ElseIf shape.LayerKey = 1 AndAlso shape.ShapeType = SdoShapeTypes.TubeShape Then
+            ElseIf shape.LayerKey = 1 AndAlso shape.ShapeType = SdoShapeTypes.直角ポリライン Then
                 tubeMoved = True
             End If
         Next

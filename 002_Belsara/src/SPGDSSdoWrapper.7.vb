@@ -37,7 +37,7 @@ Partial Friend Class SPGDSSdoWrapper
                 targetShape = SearchSdoShapeEx(_sdoActivePage, _
                                                e.Shapes(0).Pin, _
                                                Talvato.SpgGlobalModule.ReservedLayerKeys.RefrigerantTubing, _
-                                               SdoShapeTypes.sdoShapePolyline, _
+                                               SdoShapeTypes.直角ポリライン, _
                                                Nothing)
                 If targetShape Is Nothing Then
                     MessageBox.Show(_root.TextManager.GetText(TextResourceKeys.全般, 11), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -56,7 +56,7 @@ Partial Friend Class SPGDSSdoWrapper
         ' later symbols from overriding it.
         For Each shape In e.Shapes
             '選択されたオブジェクトの中に、ASSY要素に属するシンボルがあるか
-            If shape.ShapeType = SdoShapeTypes.sdoShapeSymbol Then
+            If shape.ShapeType = SdoShapeTypes.イメージ Then
                 If Not TypeOf shape.Tag Is ShapeTagItem Then
                     Select Case GetObjectType(shape.Tag)
                         '室外機、室内機、蓄熱ユニット、マルチコントローラ
@@ -130,7 +130,7 @@ Partial Friend Class SPGDSSdoWrapper
                 ' With no unit or controller in the selection, each shape is snapped on its own,
                 ' by type.
                 Select Case targetShape.ShapeType
-                    Case SdoShapeTypes.sdoShapeSymbol
+                    Case SdoShapeTypes.イメージ
                         If TypeOf targetShape.Tag Is ShapeTagItem Then
                             shapeTag = DirectCast(targetShape.Tag, ShapeTagItem)
                             Select Case shapeTag.ItemType
@@ -192,7 +192,7 @@ Partial Friend Class SPGDSSdoWrapper
                             End Select
                         End If
                         targetShape.Refresh()
-                    Case SdoShapeTypes.sdoShapeLine, SdoShapeTypes.sdoShapeArc, SdoShapeTypes.sdoShapePolyline
+                    Case SdoShapeTypes.線分, SdoShapeTypes.円弧, SdoShapeTypes.直角ポリライン
                         ' Shapes on layer 107 are left unsnapped.
                         If targetShape.LayerKey = 107 Then
                             Continue For
@@ -228,7 +228,7 @@ Partial Friend Class SPGDSSdoWrapper
 
                     ' The move is recorded in the undo buffer before the shape is shifted, so one
                     ' undo restores the whole drawing together with the selection.
-                    e.UndoBuffer.AddShape(SdoUndoActionTypes.actMovedShape, shape.Key, False)
+                    e.UndoBuffer.AddShape(SdoUndoActionTypes.Edit, shape.Key, False)
                     shape.MoveOffset(adjustPoint.X, adjustPoint.Y)
                     shape.Refresh()
                 End If
@@ -253,7 +253,7 @@ Partial Friend Class SPGDSSdoWrapper
     Private Sub _sdoActivePage_MouseMove(ByVal sender As System.Object, ByVal e As Belsara.DrawingObjects.SdoMouseEventArgs) Handles _sdoActivePage.MouseMove
         ' No tooltips appear while an operation is in progress, or in diameter or branch-select
         ' mode.
-        If _sdoActivePage.OperationMode <> SdoOperationModes.sdoOperationModeNone Then Exit Sub
+        If _sdoActivePage.OperationMode <> SdoOperationModes.Shape Then Exit Sub
         If SdoWrapperActionMode = SdoWrapperActionModeKeys.配管径入力 OrElse _
                 SdoWrapperActionMode = SdoWrapperActionModeKeys.分岐管選択 Then
             Exit Sub
@@ -266,7 +266,7 @@ Partial Friend Class SPGDSSdoWrapper
         ' The editor opens only for a single selection. A polyline opens the length editor and
         ' anything else opens properties.
         If _sdoActivePage.Selection.Count <> 1 Then Exit Sub
-        If _sdoActivePage.Selection(0).ShapeType = SdoShapeTypes.sdoShapePolyline Then
+        If _sdoActivePage.Selection(0).ShapeType = SdoShapeTypes.直角ポリライン Then
             EditTubingLength(_sdoActivePage.Selection(0))
         Else
             ShowProperty(Nothing)
@@ -282,8 +282,8 @@ Partial Friend Class SPGDSSdoWrapper
                         Dim flag As Boolean = False
 
                         'ShowContextMenuイベント発生
-                        If flag = False AndAlso (_sdoActivePage.OperationMode = SdoOperationModes.sdoOperationModeNone And _
-                            _sdoActivePage.ActionMode = SdoActionModes.sdoActionModeSelect) AndAlso (System.Windows.Forms.Control.MouseButtons And MouseButtons.Left) = 0 Then
+                        If flag = False AndAlso (_sdoActivePage.OperationMode = SdoOperationModes.Shape And _
+                            _sdoActivePage.ActionMode = SdoActionModes.選択) AndAlso (System.Windows.Forms.Control.MouseButtons And MouseButtons.Left) = 0 Then
                             RaiseEvent ShowContextMenu(sender, e)
                         End If
                 End Select
@@ -388,7 +388,7 @@ Partial Friend Class SPGDSSdoWrapper
                            SearchSdoShapeEx(_sdoActivePage, _
                                             _sdoActivePage.ScreenGraphics.GetWorldPoint(e.Location), _
                                             ReservedLayerKeys.FreeText, _
-                                            SdoShapeTypes.sdoShapeText, Nothing)
+                                            SdoShapeTypes.テキスト, Nothing)
                     Case Windows.Forms.MouseButtons.Right
                         SdoWrapperActionMode = SdoWrapperActionModeKeys.Normal
                 End Select
@@ -409,7 +409,7 @@ Partial Friend Class SPGDSSdoWrapper
                     Dim newPoint As New SdoPoint(Math.Round(CType(searchPoint.X / 10, Double)) * 10, _
                                                  Math.Round(CType(searchPoint.Y / 10, Double)) * 10)
                     Dim flag As Boolean = False
-                    Dim targetShape As SdoShape = SearchSdoShapeEx(_sdoActivePage, newPoint, ReservedLayerKeys.RefrigerantTubing, SdoShapeTypes.sdoShapePolyline, Nothing)
+                    Dim targetShape As SdoShape = SearchSdoShapeEx(_sdoActivePage, newPoint, ReservedLayerKeys.RefrigerantTubing, SdoShapeTypes.直角ポリライン, Nothing)
                     Dim tube As Tube = Nothing
                     ' A ball valve fits on any tube. A gas valve kit or an EEE valve fits only on
                     ' a tube whose first out-item is an indoor unit.

@@ -41,7 +41,7 @@ Partial Friend Class SPGDSSdoWrapper
                         Dim snapPoint As New SdoPoint(Math.Round(worldPoint.X / 10) * 10, Math.Round(worldPoint.Y / 10) * 10)
                         Dim hitKind As Integer = 0
                         Dim wiringShape As SdoShape = Nothing
-                        Dim unitShape As SdoShape = SearchSdoShapeEx(_sdoActivePage, snapPoint, ReservedLayerKeys.Unit, SdoShapeTypes.Image, Nothing)
+                        Dim unitShape As SdoShape = SearchSdoShapeEx(_sdoActivePage, snapPoint, ReservedLayerKeys.Unit, SdoShapeTypes.イメージ, Nothing)
                         If unitShape IsNot Nothing AndAlso TypeOf unitShape.Tag Is OutdoorUnit Then
                             ' hitKind 1 means an outdoor unit with at most one link, 2 means
                             ' an outdoor unit with two or more links, and 3 means a LinkSystem
@@ -56,7 +56,7 @@ Partial Friend Class SPGDSSdoWrapper
                         ' a unit that already has two links selects the line instead of
                         ' showing the warning.
                         If hitKind = 0 Or hitKind = 2 Then
-                            wiringShape = SearchSdoShapeEx(_sdoActivePage, snapPoint, ReservedLayerKeys.ControlWiring, SdoShapeTypes.Polyline, Nothing)
+                            wiringShape = SearchSdoShapeEx(_sdoActivePage, snapPoint, ReservedLayerKeys.ControlWiring, SdoShapeTypes.直角ポリライン, Nothing)
                             If wiringShape IsNot Nothing AndAlso TypeOf wiringShape.Tag Is LinkSystem Then
                                 hitKind = 3
                             End If
@@ -116,7 +116,7 @@ Partial Friend Class SPGDSSdoWrapper
         If e.ActionType = ShapeEventActionTypes.Paste Then
             For Each shape As SdoShape In e.Shapes
                 Select Case shape.ShapeType
-                    Case SdoShapeTypes.Image
+                    Case SdoShapeTypes.イメージ
                         Dim imageShape As SdoImageShape = CType(shape, SdoImageShape)
                         If TypeOf imageShape.Tag Is OutdoorUnit Then
                             Dim sourceOutdoor As OutdoorUnit = CType(imageShape.Tag, OutdoorUnit)
@@ -156,13 +156,13 @@ Partial Friend Class SPGDSSdoWrapper
                             imageShape.Tag = newIndoor
                             imageShape.Refresh()
                         End If
-                    Case SdoShapeTypes.Polyline
+                    Case SdoShapeTypes.直角ポリライン
                         AddTubeByShape(shape)
                 End Select
             Next
-        ElseIf e.ActionType = ShapeEventActionTypes.Undo Then
+        ElseIf e.ActionType = ShapeEventActionTypes.UndoRedo Then
             For Each shape As SdoShape In e.Shapes
-                If shape.ShapeType = SdoShapeTypes.Image Then
+                If shape.ShapeType = SdoShapeTypes.イメージ Then
                     Dim imageShape As SdoImageShape = CType(shape, SdoImageShape)
                     If TypeOf imageShape.Tag Is OutdoorUnit Then
                         Dim sourceOutdoor As OutdoorUnit = CType(imageShape.Tag, OutdoorUnit)
@@ -206,7 +206,7 @@ Partial Friend Class SPGDSSdoWrapper
             Next
         ElseIf e.ActionType = ShapeEventActionTypes.Delete Then
             For Each shape As SdoShape In e.Shapes
-                If shape.ShapeType = SdoShapeTypes.Polyline Then
+                If shape.ShapeType = SdoShapeTypes.直角ポリライン Then
                     If TypeOf shape.Tag Is Tube Then
                         Dim tubeItem As Tube = CType(shape.Tag, Tube)
                         ' Removes the tube's size label from the page and from Comments.
@@ -237,7 +237,7 @@ Partial Friend Class SPGDSSdoWrapper
     Private Sub _sdoActivePage_ShapeQueryContinueInput(ByVal sender As Object, ByVal e As SdoShapeQueryContinueInputEventArgs) Handles _sdoActivePage.ShapeQueryContinueInput
         ' While drawing a right-angle polyline, input ends as soon as the last point lands on
         ' an existing polyline.
-        If _sdoActivePage.ActionMode = SdoActionModes.AddRightAnglePolyline AndAlso SearchSdoShapeEx(_sdoActivePage, e.LastLocation, ReservedLayerKeys.None, SdoShapeTypes.Polyline, Nothing) IsNot Nothing Then
+        If _sdoActivePage.ActionMode = SdoActionModes.直角ポリライン AndAlso SearchSdoShapeEx(_sdoActivePage, e.LastLocation, ReservedLayerKeys.None, SdoShapeTypes.直角ポリライン, Nothing) IsNot Nothing Then
             e.Continue = False
         End If
     End Sub

@@ -7,10 +7,6 @@ Imports Talvato
 Partial Friend Class SPGDSSdoWrapper
     Inherits SdoWrapperBase
 
-    ' 本体系の取扱データ容量超過確認　タスク（No.19）
-    'タイトルのLabelコントロール
-    Public Property SdoWrapperActionMode As SdoWrapperActionModeKeys
-
     ' 配管編集枠を表示して寸法入力可能な状態にする
     Public Sub EditTubingDiameter(shape As SdoShape)
         Dim lineDirection As LineDirectionKeys

@@ -164,7 +164,7 @@ Partial Friend Class SPGDSSdoWrapper
                 Case SdoWrapperActionModeKeys.Normal
                     ' Only Normal resets the canvas action mode. The other modes leave ActionMode
                     ' as it was.
-                    _sdoActivePage.ActionMode = Belsara.DrawingObjects.SdoActionModes.None
+                    _sdoActivePage.ActionMode = Belsara.DrawingObjects.SdoActionModes.選択
                     _sdoActivePage.Layers(ConstKeys.LayerKeys.高低差ライン用).Visible = False   'ADD 2015/05/15
                     _sdoActivePage.WindowEnterFocus = True                                      'キャンバスをアクティブにするかどうか
                     ' DefaultCursor is read through the type name, so one cursor applies to every
@@ -302,6 +302,69 @@ Partial Friend Class SPGDSSdoWrapper
 
         Return page
 
+    End Function
+
+    ''' <summary>
+    ''' 画像シェイプを追加する（画像はImageManagerのキーで指定、大きさはRefreshImageShapeImageと同じ）
+    ''' </summary>
+    Public Function SpgAddSdoImageShape(ByVal shapes As Belsara.DrawingObjects.SdoShapes, ByVal pin As Belsara.DrawingObjects.SdoPoint, ByVal imageKey As String, ByVal type As ObjectTypeKeys, ByVal layer As ReservedLayerKeys) As Belsara.DrawingObjects.SdoImageShape
+        Dim shape As Belsara.DrawingObjects.SdoImageShape = shapes.AddImage(pin, _root.ImageManager.GetImage(imageKey), layer)
+        shape.PinType = Belsara.DrawingObjects.SdoShapePinTypes.CenterMiddle
+        RefreshImageShapeImage(shape, imageKey)
+        Return shape
+    End Function
+
+    ''' <summary>
+    ''' 画像シェイプを大きさと画像を指定して追加する
+    ''' </summary>
+    Public Function SpgAddSdoImageShape(ByVal shapes As Belsara.DrawingObjects.SdoShapes, ByVal pin As Belsara.DrawingObjects.SdoPoint, ByVal size As Belsara.DrawingObjects.SdoSize, ByVal image As Image, ByVal type As ObjectTypeKeys, ByVal layer As ReservedLayerKeys, ByVal text As String) As Belsara.DrawingObjects.SdoImageShape
+        Dim shape As Belsara.DrawingObjects.SdoImageShape = shapes.AddImage(pin, size, image, layer)
+        shape.PinType = Belsara.DrawingObjects.SdoShapePinTypes.CenterMiddle
+        shape.Refresh()
+        Return shape
+    End Function
+
+    ''' <summary>
+    ''' 入力モードに応じたポリラインを追加する
+    ''' </summary>
+    Public Function SpgAddSdoPolylineShape(ByVal shapes As Belsara.DrawingObjects.SdoShapes, ByVal mode As InputModeTypes, ByVal type As Integer) As Belsara.DrawingObjects.SdoPolylineShape
+        Dim shape As Belsara.DrawingObjects.SdoPolylineShape = shapes.AddPolyline()
+        InitializeSpgSdoPolylineShape(shape, mode, type)
+        Return shape
+    End Function
+
+    ''' <summary>
+    ''' 線のレイヤー・色・太さを入力モードに合わせる（Noneは現在の入力モード）。
+    ''' typeは冷媒配管ではTubeTypes、電源配線ではPowerWireTypeKeys。
+    ''' </summary>
+    Public Sub InitializeSpgSdoPolylineShape(ByVal shape As Belsara.DrawingObjects.SdoShape, ByVal mode As InputModeTypes, Optional ByVal type As Integer = 0)
+        If mode = InputModeTypes.None Then mode = _inputMode
+        Select Case mode
+            Case InputModeTypes.冷媒配管
+                shape.LayerKey = ReservedLayerKeys.RefrigerantTubing
+                shape.LineColor = If(type = TubeTypes._3Way, RefrigerantTube_3way, RefrigerantTube_2way)
+                shape.LineWidth = 3
+            Case InputModeTypes.操作配線
+                shape.LayerKey = ReservedLayerKeys.ControlWiring
+                shape.LineColor = ControlWire
+                shape.LineWidth = 1
+            Case InputModeTypes.電源配線
+                shape.LayerKey = ReservedLayerKeys.PowerSupplyWiring
+                shape.LineColor = If(type = PowerWireTypeKeys.単相, PowerSupplyWire_Single, PowerSupplyWire_Multiple)
+                shape.LineWidth = 1
+        End Select
+        shape.Refresh()
+    End Sub
+
+    Public Sub InitializeSpgSdoLineShape(ByVal shape As Belsara.DrawingObjects.SdoShape, ByVal mode As InputModeTypes, Optional ByVal type As Integer = 0)
+        InitializeSpgSdoPolylineShape(shape, mode, type)
+    End Sub
+
+    ''' <summary>
+    ''' 点を含むブロック（200×200）の中心点を返す
+    ''' </summary>
+    Public Function GetBlockCenter(ByVal p As Belsara.DrawingObjects.SdoPoint) As Belsara.DrawingObjects.SdoPoint
+        Return New Belsara.DrawingObjects.SdoPoint(Math.Floor(p.X / 200) * 200 + 100, Math.Floor(p.Y / 200) * 200 + 100)
     End Function
 
 #End Region

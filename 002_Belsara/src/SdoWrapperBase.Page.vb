@@ -37,7 +37,7 @@ Partial Friend Class SdoWrapperBase
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub InitializeSdoPage(sdoPage As SdoPage)
-        sdoPage.PaperKey = SdoPaperKeys.Origin
+        sdoPage.PaperKey = SdoPaperKeys.Original
         sdoPage.PaperScale = 1.0
 
         ' Layers are created before the background, so the grid layer exists when the grid
@@ -200,7 +200,7 @@ Partial Friend Class SdoWrapperBase
         Then
 
             For i As Integer = 0 To 1
-                Shape = CType(page.Shapes.Add(SdoShapeTypes.Line, key, -1), SdoLineShape)
+                Shape = CType(page.Shapes.Add(SdoShapeTypes.線分, key, -1), SdoLineShape)
                 If i = 0 And Not (ts Is Nothing) Then
                     ' Only the first center line, the vertical one, is stored as
                     ' LastGridShape. When PageCenterColor is empty, this method leaves
@@ -249,7 +249,7 @@ Partial Friend Class SdoWrapperBase
                     ' The 10 px pass skips positions that are multiples of 200, so no light
                     ' line is drawn over a heavy line from the first pass.
                     If b = 0 Or (b = 1 And i Mod 200 > 0) Then
-                        Shape = CType(page.Shapes.Add(SdoShapeTypes.Line, key, -1), SdoLineShape)
+                        Shape = CType(page.Shapes.Add(SdoShapeTypes.線分, key, -1), SdoLineShape)
 
                         With Shape
                             .LayerKey = 255 'ReservedLayerKeys.Grid
@@ -397,7 +397,7 @@ Partial Friend Class SdoWrapperBase
             ' cancelKeys are passed over. It returns Nothing when nothing matches.
             If (layerKey = ReservedLayerKeys.None _
             Or thisShape.LayerKey = layerKey) _
-            AndAlso thisShape.ShapeType = SdoShapeTypes.PolyLine _
+            AndAlso thisShape.ShapeType = SdoShapeTypes.直角ポリライン _
             AndAlso (thisShape.Vertexes.Item(0).Identical(searchPt) _
             Or thisShape.Vertexes.Item(thisShape.Vertexes.Count - 1).Identical(searchPt)) Then
                 If cancelKeys Is Nothing OrElse _
@@ -452,7 +452,7 @@ Partial Friend Class SdoWrapperBase
         ' earlier placement.
         For Each shape As SdoShape In shapes
             Select Case shape.ShapeType
-                Case SdoShapeTypes.SymbolBaseShape
+                Case SdoShapeTypes.イメージ
                     listOfSdoUnitWrapper.Add(shape)
                     Exit Select
             End Select
@@ -667,7 +667,7 @@ Partial Friend Class SdoWrapperBase
             AndAlso shape.LayerKey = startShape.LayerKey _
             AndAlso GetObjectType(startShape.Tag) = GetObjectType(shape.Tag) Then
                 Dim pin As SdoPoint
-                If shape.ShapeType = SdoShapeTypes.PolyLine Then
+                If shape.ShapeType = SdoShapeTypes.直角ポリライン Then
                     ' The direction result is not needed here, so a constant is passed for the
                     ' ByRef argument.
                     pin = GetSdoPolylineHalfPoint(shape, LineDirectionKeys.Slant)

@@ -44,6 +44,9 @@ Public Enum TextResourceKeys
     MSG_編集モード関連 = 7000
     MSG_ファイル入出力関連 = 7100
     MSG_エラーチェック関連 = 7200
+    未保存時に閉じるメッセージ = 7190
+    未保存時に閉じるメッセージ2 = 7191
+    システムエラーリストが残っている場合の確認 = 7290
 
 
     画面_物件ファイル管理 = 10000
@@ -153,6 +156,18 @@ Public Enum TextResourceKeys
     印刷_エラーリスト = 50900
     印刷_冷媒配管系統図集計表 = 51000
     印刷_冷媒配管系統図集計表_詳細 = 51100
+    印刷_物件名_P_01 = 52001
+    印刷_ページインデックス = 52002
+    印刷_機器一覧表_ヘッダー = 52003
+    印刷_冷房時外気条件 = 52011
+    印刷_暖房時外気条件 = 52012
+    印刷_システム係数 = 52013
+    TargetTubingSystemMeasureCoefficient = 52014
+    媒体で_0_室内外機情報 = 52015
+    テキスト_冷房KEY1 = 52021
+    テキスト_暖房KEY1 = 52022
+    EC表示_冷房 = 52023
+    EC表示_暖房 = 52024
 
     ''' <summary>
     ''' _General and 系統 share 55000, so turning that value back into a name can give either one.
@@ -181,12 +196,16 @@ Public Enum TextResourceKeys
     COOL = 56016
     ONLY = 56017
     Ditto = 56018
+    HEAT = 56020
     ''' <summary>
     ''' FolderSepChar is a resource key 56019, not a character itself.
     ''' </summary>
     FolderSepChar = 56019
     冷房 = 56023
     暖房 = 56024
+    Cooling = 冷房
+    Heating = 暖房
+    Degree = 度
     全体表示 = 56025
     物件 = 56026
     系統全体 = 56027

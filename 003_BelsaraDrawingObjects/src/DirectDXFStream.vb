@@ -535,7 +535,7 @@ Public Class DirectDXFStream
           writer.WriteLine("  0")
           writer.WriteLine(.Name)
           For n3 As Integer = 0 To .ValueCount - 1
-            Dim value As DirectDXFValueType = .Item(n3)
+            Dim value As DirectDXFValueType = .Value(n3)
             If value.GroupCode < 1000 Then
               ' Codes under 1000 are right-aligned in three columns: 5 gives "  5", 10 gives "
               ' 10", 280 gives "280"; larger codes such as 1001 are written as they are.
@@ -582,7 +582,7 @@ Public Class DirectDXFStream
         Print(i1, .Name)
         Dim n2 As Integer = 0
         For n2 = 0 To .ValueCount - 1
-          Dim value As DirectDXFValueType = .Item(n2)
+          Dim value As DirectDXFValueType = .Value(n2)
           ' Each item becomes one line: its name followed by ",code:data" for each of its
           ' values.
           Print(i1, "," & CStr(value.GroupCode) & ":" & value.Data)

@@ -838,6 +838,16 @@ Partial Public Class DirectJWWforPage
         Return retValue
     End Function
 
+    ' 楕円の外接矩形（回転前）。(0) が左上、(1) が右下
+    Protected Function GetEllipseInf(header As DirectJWWConstants.DirectJWWHeader, circleData As DirectJWWConstants.CircleArcData) As Point()
+        Dim centerX As Double = circleData.StartX * header.Scale(0)
+        Dim centerY As Double = circleData.StartY * header.Scale(0)
+        Dim radiusX As Double = Math.Abs(circleData.Hankei * header.Scale(0))
+        Dim radiusY As Double = Math.Abs(radiusX * circleData.Henpeiritsu)
+        Return New Point() {New Point(CInt(centerX - radiusX), CInt(centerY + radiusY)), _
+                            New Point(CInt(centerX + radiusX), CInt(centerY - radiusY))}
+    End Function
+
     ' 座標の変換
     Protected Function GetEllipsePoints(header As DirectJWWConstants.DirectJWWHeader, circleData As DirectJWWConstants.CircleArcData) As SdoPoint()
         Dim startAngle = 0.0

@@ -11,4 +11,10 @@ Public Class SdoConnectPointHitEventArgs
     Public ReadOnly ConnecterIndex As Int32
     Public ReadOnly Location As SdoPoint
 
+    Public Sub New(ByVal shape As SdoShape, ByVal connecterIndex As Int32, ByVal location As SdoPoint)
+        Me.Shape = shape
+        Me.ConnecterIndex = connecterIndex
+        Me.Location = location
+    End Sub
+
 End Class

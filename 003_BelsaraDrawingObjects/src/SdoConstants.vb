@@ -58,9 +58,9 @@ Public Class SdoConstants
     '描画マージンのデフォルト値
     Public Shared ReadOnly PaperMarginPixel As New Point(25, 25)
     '円を分割する場合の、最低分割数
-    Public Shared ReadOnly CircleDivMinCount As Integer
+    Public Shared ReadOnly CircleDivMinCount As Integer = 32
     '円を分割する場合の、線分の長さの最大値
-    Public Shared ReadOnly CircleDivMaxLineLength As Integer
+    Public Shared ReadOnly CircleDivMaxLineLength As Integer = 10
     'ヒットテスト時の図形のマージン
     Public Const HitTestShapeMarginPixel As Integer = 5
     'ヒットテスト時の点のマージン

@@ -51,6 +51,20 @@ Public Class SdoGraphics
 
 
     ''' <summary>
+    ''' 描画領域を確保せずに SdoGraphics を作成します。Allocate で確保してから使用します。
+    ''' </summary>
+    Public Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' ピクセルサイズでの描画領域をメモリ上に確保して SdoGraphics を作成します。
+    ''' </summary>
+    ''' <param name="size">確保する描画領域のピクセルサイズ</param>
+    Public Sub New(ByVal size As Size)
+        Allocate(size)
+    End Sub
+
+    ''' <summary>
     ''' SdoGraphicsを破棄します。
     ''' </summary>
     ''' <remarks></remarks>
@@ -314,6 +328,20 @@ Public Class SdoGraphics
             _viewWorldPerDeviceY = -(_graphicsSize.Height / value)
             _viewAreaOptimize = True
         End Set
+    End Property
+
+    ''' <summary>
+    ''' 視野範囲の物理座標の矩形（X1 &lt;= X2、Y1 &lt;= Y2）を取得します。
+    ''' </summary>
+    Public ReadOnly Property ViewAreaOptimized() As SdoRectRegion
+        Get
+            ' Recomputed only after the device or the visible world area has changed.
+            If _viewAreaOptimize Then
+                _viewAreaOptimized = New SdoRectRegion(_viewWorldLeft, _viewWorldTop - _viewWorldHeight, _viewWorldLeft + _viewWorldWidth, _viewWorldTop)
+                _viewAreaOptimize = False
+            End If
+            Return _viewAreaOptimized
+        End Get
     End Property
 
     ''' <summary>

@@ -84,6 +84,20 @@ Public Class SdoLayer
         End With
     End Sub
 
+    ''' <summary>
+    ''' レイヤーをシリアル化する。所属コレクションは含まない。
+    ''' </summary>
+    Public Function Serialize() As Byte()
+        Return SerializeTools.Serialize(Me)
+    End Function
+
+    ''' <summary>
+    ''' バイト配列からレイヤーを逆シリアル化する。
+    ''' </summary>
+    Public Shared Function Deserialize(ByVal objBytes As Byte()) As SdoLayer
+        Return DirectCast(SerializeTools.Deserialize(objBytes), SdoLayer)
+    End Function
+
     Public Function CanEdit() As Boolean
         ' A hidden layer is never editable, whatever Enabled holds.
         If Not Visible OrElse Not Enabled Then

@@ -313,10 +313,10 @@ Partial Public Class SdoPage
                     .StartingPointDraw = True   ' 画面表示は始点を強調
                     .FunctionPointsDraw = True  ' 画面表示は所在、接続を表示
                     .ShapeColor = System.Drawing.Color.Empty ' 図形色を規定色にするにはメンバを空に設定する
-                    ' A paper brightness of 0.5 or more counts as Bright. White (1.0) is
-                    ' Bright and black (0.0) is Dark. The selection base pen below depends on
+                    ' A paper brightness of 0.5 or more counts as Light. White (1.0) is
+                    ' Light and black (0.0) is Dark. The selection base pen below depends on
                     ' this choice.
-                    .PaperColorRightDarkMode = (If(paperColor.GetBrightness >= 0.5, SdoColorRightDarkModes.Bright, SdoColorRightDarkModes.Dark))
+                    .PaperColorRightDarkMode = (If(paperColor.GetBrightness >= 0.5, SdoColorRightDarkModes.Light, SdoColorRightDarkModes.Dark))
                 End With
 
                 _shapeSelectionDrawArgs = New SdoShapeSelectionDrawArgs(_screenDrawArgs)

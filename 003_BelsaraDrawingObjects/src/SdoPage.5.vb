@@ -295,10 +295,121 @@ Partial Public Class SdoPage
 
 #End Region
 
+    ''' <summary>
+    ''' 選択モードでのマウス押下処理
+    ''' </summary>
+    ''' <remarks>
+    ''' Runs once per press: on the first move of a drag (isMouseUp False) or, without a drag, on
+    ''' the release (isMouseUp True). A handle of a selected shape is taken first. Otherwise the
+    ''' top-most hit is taken; without Ctrl or Shift it replaces the selection unless it is already
+    ''' selected (a drag then moves the whole selection; a plain click selects it alone). With Ctrl
+    ''' or Shift a click adds the hit or, when it is selected, removes it. A press on empty space
+    ''' clears the selection (unless Ctrl or Shift is held) and leaves _mouseDownShape Nothing, so
+    ''' the release selects by rectangle.
+    ''' </remarks>
+    Protected Sub ActionMouseDownSelection(ByVal e As MouseEventArgs, ByVal isMouseUp As Boolean)
+        Dim addSelect As Boolean = (Control.ModifierKeys And (Keys.Control Or Keys.Shift)) <> Keys.None
+        Dim location As SdoPoint = _actionMouseDownLocation
+
+        _actionSelectionMouseDownd = True
+        _mouseDownShape = Nothing
+        _mouseDownShapeEditHandle = New SdoShapeEditHandle(SdoShapeEditHandleTypes.None)
+        _mouseDownShapeFunctionPointIndex = -1
+
+        '選択中の図形の編集ハンドル
+        If Not addSelect Then
+            Dim handle As New SdoShapeEditHandle(SdoShapeEditHandleTypes.None)
+            Dim handleShape As SdoShape = _selection.SearchEditHandle(location, handle)
+            If handleShape IsNot Nothing Then
+                _mouseDownShape = handleShape
+                _mouseDownShapeEditHandle = handle
+                If handle.FunctionPointStatus Then
+                    For index As Integer = 0 To handleShape.FunctionPoints.Count - 1
+                        If handleShape.FunctionPoints.Item(index).Location.Identical(handle.Point) Then
+                            _mouseDownShapeFunctionPointIndex = index
+                            Exit For
+                        End If
+                    Next
+                End If
+                Exit Sub
+            End If
+        End If
+
+        '図形のヒットテスト
+        Dim lenW As Double = _screenGraphics.GetWorldWidth(SdoConstants.HitTestShapeMarginPixel)
+        Dim lenH As Double = Math.Abs(_screenGraphics.GetWorldHeight(SdoConstants.HitTestShapeMarginPixel))
+        _mouseDownHitTestRect = New SdoRectRegion(location.X - lenW, location.Y - lenH, location.X + lenW, location.Y + lenH)
+        _mouseDownHitShapes = _shapes.HitTestShapes(_mouseDownHitTestRect, False)
+
+        Dim hitShape As SdoShape = Nothing
+        For Each shape As SdoShape In _mouseDownHitShapes
+            If _selection.Contains(shape.TopParent) Then
+                hitShape = shape.TopParent
+                Exit For
+            End If
+        Next
+        If hitShape Is Nothing AndAlso _mouseDownHitShapes.Count > 0 Then
+            hitShape = _mouseDownHitShapes.Item(0).TopParent
+        End If
+
+        If hitShape Is Nothing Then
+            If Not addSelect AndAlso _selection.Count > 0 Then
+                _selection.Clear()
+                Draw()
+                OnShapeSelected(New EventArgs())
+            End If
+            Exit Sub
+        End If
+
+        If addSelect Then
+            If _selection.Contains(hitShape) Then
+                If isMouseUp Then
+                    _selection.Remove(hitShape)
+                End If
+            Else
+                hitShape.Select()
+            End If
+        ElseIf Not _selection.Contains(hitShape) OrElse (isMouseUp AndAlso _selection.Count > 1) Then
+            _selection.Clear()
+            hitShape.Select()
+        End If
+        _mouseDownShape = hitShape
+        Draw()
+        OnShapeSelected(New EventArgs())
+    End Sub
+
 #Region "ページ図形データからのXMLデータロード"
     Public Overrides Sub LoadXml(ByVal parent As XmlElement)
         ' The cast selects the overload that takes an IFormatProvider and passes no provider.
         LoadXml(parent, CType(Nothing, IFormatProvider))
+    End Sub
+
+    ''' <summary>
+    ''' Reads what AppendXml writes. Missing grid attributes keep the current values.
+    ''' </summary>
+    Public Overloads Sub LoadXml(ByVal parent As XmlElement, ByVal provider As IFormatProvider)
+        MyBase.LoadXml(parent)
+        _lineWidthDraw = XmlTools.GetAttributeValueBoolean(parent, "LineWidthDraw")
+        _lineWidthEdgeDraw = XmlTools.GetAttributeValueBoolean(parent, "LineWidthEdgeDraw")
+        _paper = SdoConstants.Papers.Item(CType(XmlTools.GetAttributeValueInteger(parent, "PaperKey"), SdoPaperKeys))
+        _paperOrientation = CType(XmlTools.GetAttributeValue(parent, "PaperOrientation", CInt(_paperOrientation)), SdoPaperOrientations)
+        _paperScale = XmlTools.GetAttributeValue(parent, "PaperScale", _paperScale, provider)
+        _paperOriginalSize = New Size(XmlTools.GetAttributeValueInteger(parent, "PaperOriginalWidth"), XmlTools.GetAttributeValueInteger(parent, "PaperOriginalHeight"))
+        _paperVisible = XmlTools.GetAttributeValueBoolean(parent, "PaperVisible")
+        _gridVisible = XmlTools.GetAttributeValue(parent, "GridVisible", _gridVisible)
+        _gridHorizonInterval = XmlTools.GetAttributeValue(parent, "GridHorizonInterval", _gridHorizonInterval, provider)
+        _gridVerticalInterval = XmlTools.GetAttributeValue(parent, "GridVerticalInterval", _gridVerticalInterval, provider)
+        _gridLineColor = XmlTools.GetAttributeValue(parent, "GridLineColor", _gridLineColor)
+        _gridLineStyle = CType(XmlTools.GetAttributeValue(parent, "GridLineStyle", CInt(_gridLineStyle)), Drawing2D.DashStyle)
+        _gridLineWidth = XmlTools.GetAttributeValue(parent, "GridLineWidth", _gridLineWidth, provider)
+        If XmlTools.ContainsChildElement(parent, "Layers") Then
+            _layers.LoadXml(XmlTools.GetChildElement(parent, "Layers"))
+        End If
+        If XmlTools.ContainsChildElement(parent, "Shapes") Then
+            _shapes.LoadXml(XmlTools.GetChildElement(parent, "Shapes"), provider)
+        Else
+            _shapes.Clear()
+        End If
     End Sub
 
 #End Region

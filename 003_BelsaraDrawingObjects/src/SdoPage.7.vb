@@ -33,7 +33,7 @@ Partial Public Class SdoPage
             If Me._shapes.CreateRegionVertexes(Me._actionMouseMoveLocation.X, Me._actionMouseMoveLocation.Y, searchLayerKeys, v, iv, ivCount) = True Then
                 ' A region with the same vertexes already existing blocks creation, so a
                 ' second click at the same place never adds a duplicate.
-                Dim findRegion As SdoRegion = Me._shapes.GetAgreeRegion(v, iv, ivCount)
+                Dim findRegion As SdoShape = Me._shapes.GetAgreeRegion(v, iv, ivCount)
 
                 If findRegion Is Nothing Then
                     ' The undo buffer is created up front but enters the history only when the
@@ -420,7 +420,7 @@ Partial Public Class SdoPage
                                     End If
                                     If Me._actionMode = SdoActionModes.円弧 Then
                                         With Me._activeActionShape
-                                            Dim p As Pen = Me._mouseActionDrawArgs.DrawPen()
+                                            Dim p As Pen = Me._mouseActionDrawArgs.DrawPen
                                             If Me._mouseDownShapeEditHandle.HandleType = SdoShapeEditHandleTypes.中心点 Then
                                                 Dim t1 As SdoPoint = .Vertexes.Item(0)
                                                 Dim t2 As SdoPoint = .Vertexes.Item(1)

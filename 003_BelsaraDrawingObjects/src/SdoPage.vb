@@ -151,6 +151,54 @@ Partial Public Class SdoPage
 #Region " Thumbs Cache "
 #End Region '/Thumbs Cache
 
+#Region " New "
+    ''' <summary>
+    ''' A page starts on A4 portrait at scale 1 and 100% zoom, in 選択 mode, with the "#General"
+    ''' layer as its active layer. The owner may be Nothing, as for the clipboard page.
+    ''' </summary>
+    Public Sub New(ByVal ownerCollection As SdoPages, ByVal key As Integer)
+        MyBase.New(ownerCollection, key)
+
+        _layers = New SdoLayers(Me)
+        _shapes = New SdoShapes(Me)
+        _selection = New SdoShapeSelection(Me)
+        _undoBuffers = New SdoUndoBuffers(Me)
+        _activeActionShapes = New SdoShapes(Me)
+        _activeRegionFindLayerKeys = New List(Of Integer)
+
+        _paper = SdoConstants.Papers.Item(SdoPaperKeys.A4)
+        _paperOrientation = SdoPaperOrientations.Portrait
+        _paperScale = 1.0
+        _paperMarginPixel = SdoConstants.PaperMarginPixel
+        _paperOriginalSize = _paper.GetSize(_paperOrientation)
+        _paperVisible = True
+        _paperHeaderText = ""
+        _paperAnchor = AnchorStyles.None
+
+        _gridVisible = False
+        _gridHorizonInterval = 10.0
+        _gridVerticalInterval = 10.0
+        _gridLineColor = Color.LightGray
+        _gridLineStyle = Drawing2D.DashStyle.Dot
+        _gridLineWidth = 0.0
+
+        _zoom = 100.0
+        _windowScrollbarVisible = True
+        _operationMode = SdoOperationModes.Shape
+        _actionMode = SdoActionModes.選択
+
+        _layers.Add(SdoLayers.GeneralKey, SdoConstants.DefaultLayerName)
+        _activeLayerKey = SdoLayers.GeneralKey
+    End Sub
+
+    ''' <summary>用紙の描画先での大きさ（PaperDeviceSize と同じ）。</summary>
+    Default Public ReadOnly Property Item(ByVal g As SdoGraphics) As Size
+        Get
+            Return PaperDeviceSize(g)
+        End Get
+    End Property
+#End Region
+
 #Region " Public Properties "
 #Region " Reference "
     Public ReadOnly Property Root As SdoRoot

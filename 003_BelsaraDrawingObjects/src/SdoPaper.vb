@@ -11,6 +11,10 @@ Public Class SdoPaper
 	''' <summary>用紙サイズ 更新するたびに変わる</summary>
 	Protected _size As Size
 
+	Public Sub New(ByVal ownerCollection As SdoPapers, ByVal key As SdoPaperKeys)
+		MyBase.New(ownerCollection, key)
+	End Sub
+
 #Region " 公開 "
 	Public Function GetSize(ByVal orientation As SdoPaperOrientations) As Size
 		' Sizes are stored as portrait. Any other orientation swaps width and height, so A4 at

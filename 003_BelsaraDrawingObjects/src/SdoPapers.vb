@@ -14,7 +14,7 @@ Public Class SdoPapers
 		Add(SdoPaperKeys.A3, "A3", SdoPaperOrientations.Portrait, New Size(297, 420))
 		Add(SdoPaperKeys.A4, "A4", SdoPaperOrientations.Portrait, New Size(210, 297))
 		' The user-defined entry starts at 0 × 0 until SetSize is called.
-		Add(SdoPaperKeys.User, "ユーザー定義", SdoPaperOrientations.Portrait, New Size)
+		Add(SdoPaperKeys.Original, "ユーザー定義", SdoPaperOrientations.Portrait, New Size)
 	End Sub
 	''' <summary>
 	''' 追加直後は存在しない値で作成する

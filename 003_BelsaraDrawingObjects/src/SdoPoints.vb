@@ -12,6 +12,16 @@ Public Class SdoPoints
   ''' <summary>登録されている座標点数</summary>
   Private _count As Integer = 0
 
+  ''' <summary>指定したインデックスの座標点（Item(index) と同じ）。</summary>
+  Default Public Property Point(ByVal index As Integer) As SdoPoint
+    Get
+      Return Item(index)
+    End Get
+    Set(ByVal value As SdoPoint)
+      Item(index) = value
+    End Set
+  End Property
+
   ''' <summary>新しい、空の座標点郡インスタンスを生成します。</summary>
   Public Sub New()
   End Sub

@@ -110,6 +110,46 @@ Public MustInherit Class SdoShape
 
 #End Region 'メンバー
 
+#Region "コンストラクタ"
+
+    ''' <summary>図面オブジェクトを作成する。</summary>
+    ''' <param name="ownerCollection">所属する図面オブジェクト群（Nothing可）。</param>
+    ''' <param name="key">図面オブジェクトコード。</param>
+    ''' <param name="layerKey">レイヤー番号。-1 なら非表示レイヤーでない最初のレイヤー。</param>
+    Public Sub New(ByVal ownerCollection As SdoShapes, ByVal key As SdoShapeKeys, ByVal layerKey As Integer)
+        MyBase.New()
+        Me.Key = key
+        Me._ownerCollection = ownerCollection
+        If layerKey = SdoLayers.NoneKey Then
+            layerKey = SdoLayers.GeneralKey
+            If ownerCollection IsNot Nothing AndAlso ownerCollection.Layers IsNot Nothing Then
+                For Each layer As SdoLayer In ownerCollection.Layers
+                    If layer.Visible Then
+                        layerKey = layer.Key
+                        Exit For
+                    End If
+                Next
+            End If
+        End If
+        Me.LayerKey = layerKey
+        Me._parentShapeKey = SdoShapeKeys.None
+        Me.ChildShapeKeys = New SdoShapeKeyCollection
+        Me._pinType = SdoShapePinTypes.LeftBottom
+        Me.Vertexes = New SdoPoints
+        Me.VertexesChilds = New SdoPoints() {}
+        Me.WorkDatas = New SdoPoints
+        Me.WorkDataChilds = New SdoPoints() {}
+        Me.FunctionPoints = New SdoFunctionPoints(0)
+        Me.LineColor = Color.Black
+        Me.LineStyle = DashStyle.Solid
+        Me.LineWidth = 0
+        Me.FillColor = Color.Empty
+        Me.FillType = SdoFillTypes.Solid
+        Me.FillHatchStyle = HatchStyle.Horizontal
+    End Sub
+
+#End Region 'コンストラクタ
+
 #Region "プロパティ"
 
     ''' <summary>図面オブジェクトの種類。</summary>
@@ -284,10 +324,14 @@ Public MustInherit Class SdoShape
         End Set
     End Property
     ''' <summary>配置方法。</summary>
-    Public Overridable ReadOnly Property PinType() As SdoShapePinTypes
+    ''' <remarks>設定しても配置基準点は動かさない（動かすのは SetPinAndPinType）。</remarks>
+    Public Overridable Property PinType() As SdoShapePinTypes
         Get
             Return Me._pinType
         End Get
+        Set(ByVal value As SdoShapePinTypes)
+            Me._pinType = value
+        End Set
     End Property
     ''' <summary>回転角度（度）。</summary>
     Public Overridable Property Angle() As Double
@@ -1429,10 +1473,10 @@ Public MustInherit Class SdoShape
     ''' <param name="foundPoint">見つかった点。</param>
     ''' <returns>見つかればTrue。</returns>
     Public Overridable Function SearchFunctionPoint(ByRef searchPoint As SdoPoint, _
-                                                    ByVal searchPointType As SdoFunctionPointTypes, _
-                                                    ByVal searchPageLink As Boolean, _
-                                                    ByRef foundPointIndex As Integer, _
-                                                    ByRef foundPoint As SdoPoint) As Boolean
+                                                    Optional ByVal searchPointType As SdoFunctionPointTypes = SdoFunctionPointTypes.ConnectPoint, _
+                                                    Optional ByVal searchPageLink As Boolean = False, _
+                                                    Optional ByRef foundPointIndex As Integer = -1, _
+                                                    Optional ByRef foundPoint As SdoPoint = Nothing) As Boolean
         ' The search box is centred on searchPoint, with half-sizes from the page's screen
         ' graphics rather than from the shape.
         Dim lenL As Double = Me.Page.ScreenGraphics.GetWorldWidth(10)
@@ -3267,6 +3311,163 @@ Exit_Proc:
                 Next
             End If
         End With
+    End Sub
+
+    ''' <summary>編集ハンドルを移動量だけ動かして図面オブジェクトを変更する。</summary>
+    ''' <param name="editHandle">動かす編集ハンドル。</param>
+    ''' <param name="offsetX">移動量X座標。</param>
+    ''' <param name="offsetY">移動量Y座標。</param>
+    Public Overridable Sub MoveHandleOffset(ByRef editHandle As SdoShapeEditHandle, ByVal offsetX As Double, ByVal offsetY As Double)
+        If editHandle.HandleType = SdoShapeEditHandleTypes.移動 Then
+            Me.MoveOffset(offsetX, offsetY)
+            Exit Sub
+        End If
+        With Me
+            Select Case .ShapeType
+                Case SdoShapeTypes.線分
+                    If editHandle.HandleType = SdoShapeEditHandleTypes.始点 Then
+                        .Vertexes.Item(0).Offset(offsetX, offsetY)
+                    Else
+                        .Vertexes.Item(1).Offset(offsetX, offsetY)
+                    End If
+
+                Case SdoShapeTypes.円弧
+                    ' The arc is rebuilt through its start, end and middle handles, as the
+                    ' preview in SdoArcShape.DrawEditHandleMoving does.
+                    If Me._editHandles IsNot Nothing AndAlso Me._editHandles.Count >= 3 Then
+                        Dim p1 As SdoPoint = Me._editHandles(0).Point
+                        Dim p2 As SdoPoint = Me._editHandles(1).Point
+                        Dim p3 As SdoPoint = Me._editHandles(2).Point
+                        Select Case editHandle.HandleType
+                            Case SdoShapeEditHandleTypes.始点
+                                p1.Offset(offsetX, offsetY)
+                            Case SdoShapeEditHandleTypes.終点
+                                p2.Offset(offsetX, offsetY)
+                            Case SdoShapeEditHandleTypes.中心点
+                                p3.Offset(offsetX, offsetY)
+                        End Select
+                        Dim pa As New SdoPoint
+                        Dim r As Double = 0
+                        If SdoTools.GetCircleData(p1, p3, p2, pa, r) Then
+                            .Center = pa
+                            .Radius = r
+                            If SdoTools.CCW(p1, p2, p3) = 1 Then
+                                .Vertexes.Item(0) = p2
+                                .Vertexes.Item(1) = p1
+                            Else
+                                .Vertexes.Item(0) = p1
+                                .Vertexes.Item(1) = p2
+                            End If
+                        End If
+                    End If
+
+                Case SdoShapeTypes.円
+                    Dim handleP As New SdoPoint(editHandle.Point.X + offsetX, editHandle.Point.Y + offsetY)
+                    .Radius = SdoTools.GetPointDistance(.Center, handleP)
+
+                Case SdoShapeTypes.ポリライン, SdoShapeTypes.直角ポリライン, SdoShapeTypes.スプライン
+                    Dim index As Integer
+                    Select Case editHandle.HandleType
+                        Case SdoShapeEditHandleTypes.始点
+                            index = 0
+                        Case SdoShapeEditHandleTypes.終点
+                            index = .Vertexes.Count - 1
+                        Case Else
+                            index = editHandle.VertexesPointIndex
+                    End Select
+                    .Vertexes.Item(index).Offset(offsetX, offsetY)
+                    .FunctionPoints.Clear()
+
+                Case SdoShapeTypes.長方形, SdoShapeTypes.楕円, SdoShapeTypes.イメージ, SdoShapeTypes.グループ
+                    Dim newPin As SdoPoint
+                    Dim newWidth, newHeight As Double
+                    If .GetRectTypeHandleBox(editHandle, offsetX, offsetY, newPin, newWidth, newHeight) Then
+                        ._pin = newPin
+                        .Width = newWidth
+                        .Height = newHeight
+                    End If
+
+                Case Else
+                    .MoveOffset(offsetX, offsetY)
+            End Select
+        End With
+    End Sub
+
+    ''' <summary>矩形種の図面オブジェクトのリサイズ後の配置基準点と寸法を求める。</summary>
+    ''' <remarks>移動量は回転を戻した座標系で辺に加え、配置基準点は同じ配置方法の位置に置き直す。</remarks>
+    ''' <returns>リサイズのハンドルならTrue。</returns>
+    Protected Function GetRectTypeHandleBox(ByRef editHandle As SdoShapeEditHandle, ByVal offsetX As Double, ByVal offsetY As Double, _
+                                            ByRef newPin As SdoPoint, ByRef newWidth As Double, ByRef newHeight As Double) As Boolean
+        Dim localOffset As SdoPoint = SdoTools.GetRotationPoint(New SdoPoint(offsetX, offsetY), New SdoPoint(0, 0), -Me._angleRadians)
+        Dim lb As SdoPoint = Me.GetLeftBottomPoint
+        Dim left As Double = lb.X
+        Dim bottom As Double = lb.Y
+        Dim right As Double = lb.X + Me.Width
+        Dim top As Double = lb.Y + Me.Height
+        Select Case editHandle.HandleType
+            Case SdoShapeEditHandleTypes.左下 : left += localOffset.X : bottom += localOffset.Y
+            Case SdoShapeEditHandleTypes.左中 : left += localOffset.X
+            Case SdoShapeEditHandleTypes.左上 : left += localOffset.X : top += localOffset.Y
+            Case SdoShapeEditHandleTypes.上中 : top += localOffset.Y
+            Case SdoShapeEditHandleTypes.右上 : right += localOffset.X : top += localOffset.Y
+            Case SdoShapeEditHandleTypes.右中 : right += localOffset.X
+            Case SdoShapeEditHandleTypes.右下 : right += localOffset.X : bottom += localOffset.Y
+            Case SdoShapeEditHandleTypes.下中 : bottom += localOffset.Y
+            Case Else
+                Return False
+        End Select
+        newWidth = Math.Abs(right - left)
+        newHeight = Math.Abs(top - bottom)
+        Dim pinLocal As SdoPoint = New SdoPoint(Math.Min(left, right), Math.Min(bottom, top))
+        pinLocal.Offset(Me.GetPinTypeOffset(newWidth, newHeight).X, Me.GetPinTypeOffset(newWidth, newHeight).Y)
+        newPin = SdoTools.GetRotationPoint(pinLocal, Me._pin, Me._angleRadians)
+        Return True
+    End Function
+
+    ''' <summary>回転前の左下点から配置方法の位置までの移動量を返す。</summary>
+    Private Function GetPinTypeOffset(ByVal w As Double, ByVal h As Double) As SdoPoint
+        Dim ret As New SdoPoint(0, 0)
+        Select Case Me._pinType
+            Case SdoShapePinTypes.CenterTop, SdoShapePinTypes.CenterMiddle, SdoShapePinTypes.CenterBottom
+                ret.X = w / 2
+            Case SdoShapePinTypes.RightTop, SdoShapePinTypes.RightMiddle, SdoShapePinTypes.RightBottom
+                ret.X = w
+        End Select
+        Select Case Me._pinType
+            Case SdoShapePinTypes.LeftMiddle, SdoShapePinTypes.CenterMiddle, SdoShapePinTypes.RightMiddle
+                ret.Y = h / 2
+            Case SdoShapePinTypes.LeftTop, SdoShapePinTypes.CenterTop, SdoShapePinTypes.RightTop
+                ret.Y = h
+        End Select
+        Return ret
+    End Function
+
+    ''' <summary>矩形種の編集ハンドルをドラッグしているときのチップを描画する。</summary>
+    ''' <param name="d">描画引数オブジェクト。</param>
+    ''' <param name="editHandle">ドラッグ中の編集ハンドル。</param>
+    ''' <param name="offsetX">移動量X座標。</param>
+    ''' <param name="offsetY">移動量Y座標。</param>
+    Protected Sub DrawEditHandleMovingOfRectType(ByVal d As SdoMouseActionDrawArgs, ByRef editHandle As SdoShapeEditHandle, ByVal offsetX As Double, ByVal offsetY As Double)
+        Dim newPin As SdoPoint
+        Dim newWidth, newHeight As Double
+        If editHandle.HandleType = SdoShapeEditHandleTypes.移動 _
+        OrElse Not Me.GetRectTypeHandleBox(editHandle, offsetX, offsetY, newPin, newWidth, newHeight) Then
+            Me.DrawMoving(d, offsetX, offsetY)
+            Exit Sub
+        End If
+        Dim pinOffset As SdoPoint = Me.GetPinTypeOffset(newWidth, newHeight)
+        Dim lb As New SdoPoint(newPin.X - pinOffset.X, newPin.Y - pinOffset.Y)
+        Dim points As New SdoPoints(0)
+        points.Add(lb.X, lb.Y)
+        points.Add(lb.X + newWidth, lb.Y)
+        points.Add(lb.X + newWidth, lb.Y + newHeight)
+        points.Add(lb.X, lb.Y + newHeight)
+        points.Add(lb.X, lb.Y)
+        Dim i As Integer
+        For i = 0 To points.Count - 1
+            points.Item(i) = SdoTools.GetRotationPoint(points.Item(i), newPin, Me._angleRadians)
+        Next i
+        d.Graphics.DrawLines(d.DrawPen, points)
     End Sub
 
     ''' <summary>次の子を含む接続点を表す編集ハンドルを追加する。</summary>

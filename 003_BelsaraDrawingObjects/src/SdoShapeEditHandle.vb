@@ -43,6 +43,11 @@ Public Structure SdoShapeEditHandle
     ''' </summary>
     Public FunctionPointType As SdoFunctionPointTypes
 
+    Public Sub New(ByVal handleType As SdoShapeEditHandleTypes)
+        ' Point (0, 0), not locked; the rest as in the overload below.
+        Me.New(handleType, New SdoPoint(0, 0), False)
+    End Sub
+
     ''' <summary>
     ''' 編集点構造体の新しいインスタンスを初期化します。
     ''' </summary>

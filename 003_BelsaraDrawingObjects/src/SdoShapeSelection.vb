@@ -329,6 +329,31 @@ Partial Public Class SdoShapeSelection
 	Public Function SearchEditHandle(ByRef searchPoint As SdoPoint) As SdoShape
 		Return SearchEditHandle(searchPoint, New SdoShapeEditHandle(SdoShapeEditHandleTypes.None))
 	End Function
+	''' <summary>
+	''' Returns the selected shape whose edit handle lies under searchPoint, the top-most first,
+	''' and that handle in editHandle. With no hit it returns Nothing and leaves editHandle as it
+	''' is.
+	''' </summary>
+	Public Function SearchEditHandle(ByRef searchPoint As SdoPoint, ByRef editHandle As SdoShapeEditHandle) As SdoShape
+		Dim marginX As Double = 0
+		Dim marginY As Double = 0
+		If _page IsNot Nothing AndAlso _page.ScreenGraphics IsNot Nothing Then
+			marginX = _page.ScreenGraphics.GetWorldWidth(SdoConstants.SelectHandleMarkHarfPixel)
+			marginY = Math.Abs(_page.ScreenGraphics.GetWorldHeight(SdoConstants.SelectHandleMarkHarfPixel))
+		End If
+		Dim searchRect As New SdoRectRegion(searchPoint.X - marginX, searchPoint.Y - marginY, searchPoint.X + marginX, searchPoint.Y + marginY)
+		For index As Integer = _items.Count - 1 To 0 Step -1
+			Dim currentShape As SdoShape = _items(index)
+			If Not currentShape.Layer.CanEdit() OrElse currentShape.EditHandles Is Nothing Then Continue For
+			For Each handle As SdoShapeEditHandle In currentShape.EditHandles
+				If SdoTools.PointInRect(searchRect, handle.Point) Then
+					editHandle = handle
+					Return currentShape
+				End If
+			Next
+		Next
+		Return Nothing
+	End Function
 	'**************************************************************************************************
 	'			移動
 	'**************************************************************************************************

@@ -503,6 +503,75 @@ Public Class SdoShapes
     End Function
 
     ''' <summary>
+    ''' 新シェイプ　円の追加。
+    ''' </summary>
+    ''' <param name="x">中心のX座標</param>
+    ''' <param name="y">中心のY座標</param>
+    ''' <param name="radius">半径</param>
+    ''' <param name="layerKey">レイヤーキーの値。(省略時には非表示レイヤーでない最初のレイヤーを使用)</param>
+    Public Function AddCircle(ByVal x As Double, ByVal y As Double, ByVal radius As Double, Optional ByVal layerKey As Integer = -1) As SdoCircleShape
+        Dim shape As SdoCircleShape = New SdoCircleShape(Me, Me.CreateKey, layerKey)
+        Me.Add(shape)
+        With shape
+            .PinType = SdoShapePinTypes.CenterMiddle
+            .Center = New SdoPoint(x, y)
+            .Radius = radius
+            .FillColor = Color.Empty
+            .Closed = True
+            .Refresh()
+        End With
+        Return shape
+    End Function
+
+    ''' <summary>
+    ''' 新シェイプ　円弧の追加。中心 (cx, cy) の周りを始点から終点まで反時計回りに描く。
+    ''' </summary>
+    ''' <param name="layerKey">レイヤーキーの値。(省略時には非表示レイヤーでない最初のレイヤーを使用)</param>
+    Public Function AddArc(ByVal cx As Double, ByVal cy As Double, ByVal sx As Double, ByVal sy As Double, ByVal ex As Double, ByVal ey As Double, _
+                           ByVal radius As Double, Optional ByVal layerKey As Integer = -1) As SdoArcShape
+        Dim shape As SdoArcShape = New SdoArcShape(Me, Me.CreateKey, layerKey)
+        Me.Add(shape)
+        With shape
+            .Closed = False
+            .Center = New SdoPoint(cx, cy)
+            .Radius = radius
+            .Vertexes.Clear()
+            .Vertexes.Add(sx, sy)
+            .Vertexes.Add(ex, ey)
+            .Refresh()
+        End With
+        Return shape
+    End Function
+
+    ''' <summary>
+    ''' 新シェイプ　点の追加。
+    ''' </summary>
+    ''' <param name="layerKey">レイヤーキーの値。(省略時には非表示レイヤーでない最初のレイヤーを使用)</param>
+    Public Function AddPoint(ByVal x As Double, ByVal y As Double, Optional ByVal layerKey As Integer = -1) As SdoPointShape
+        Dim shape As SdoPointShape = New SdoPointShape(Me, Me.CreateKey, layerKey)
+        Me.Add(shape)
+        With shape
+            .Center = New SdoPoint(x, y)
+            .Refresh()
+        End With
+        Return shape
+    End Function
+
+    ''' <summary>
+    ''' 新シェイプ　図面基準点の追加。Refresh で StartingPointShapeKeys に登録される。
+    ''' </summary>
+    ''' <param name="layerKey">レイヤーキーの値。(省略時には非表示レイヤーでない最初のレイヤーを使用)</param>
+    Public Function AddStartingPoint(ByVal x As Double, ByVal y As Double, Optional ByVal layerKey As Integer = -1) As SdoStartingPointShape
+        Dim shape As SdoStartingPointShape = New SdoStartingPointShape(Me, Me.CreateKey, layerKey)
+        Me.Add(shape)
+        With shape
+            .Center = New SdoPoint(x, y)
+            .Refresh()
+        End With
+        Return shape
+    End Function
+
+    ''' <summary>
     ''' 新シェイプ　テキストの追加。
     ''' </summary>
     ''' <param name="x">基準点のX座標</param>
@@ -1779,6 +1848,52 @@ Public Class SdoShapes
         ' face is decided by the caller from the sign of each area.
         result = (vertexes(0).Count > 0 OrElse vertexes(1).Count > 0)
         Return result
+    End Function
+
+    ''' <summary>
+    ''' 指定されたシェイプと他のシェイプの交点のうち、検索点の近くで最も近いものを探す。
+    ''' </summary>
+    ''' <param name="shape">検索するシェイプ</param>
+    ''' <param name="searchPoint">検索点</param>
+    ''' <param name="foundPoint">見つかった交点</param>
+    ''' <returns>見つかればTrue</returns>
+    Public Function SearchPointIntersect(ByVal shape As SdoShape, ByRef searchPoint As SdoPoint, ByRef foundPoint As SdoPoint) As Boolean
+        Dim lenL As Double = 0
+        Dim lenH As Double = 0
+        If _page IsNot Nothing AndAlso _page.ScreenGraphics IsNot Nothing Then
+            lenL = _page.ScreenGraphics.GetWorldWidth(SdoConstants.HitTestIntersectPointMarginPixel)
+            lenH = Math.Abs(_page.ScreenGraphics.GetWorldHeight(SdoConstants.HitTestIntersectPointMarginPixel))
+        End If
+        Dim searchRect As New SdoRectRegion(searchPoint.X - lenL, searchPoint.Y - lenH, searchPoint.X + lenL, searchPoint.Y + lenH)
+        Dim ret As Boolean = False
+        Dim nearest As Double = Double.MaxValue
+        Dim points As SdoPoints = shape.WorkDatas
+        If points Is Nothing OrElse points.Count < 2 Then
+            Return False
+        End If
+        Dim lastIndex As Integer = If(shape.Closed, points.Count - 1, points.Count - 2)
+        For i As Integer = 0 To lastIndex
+            Dim p1 As SdoPoint = points.Item(i)
+            Dim p2 As SdoPoint = points.Item((i + 1) Mod points.Count)
+            ' Only edges that pass through the search box can give a crossing inside it.
+            If Not SdoTools.LineInRect(searchRect, p1, p2) Then Continue For
+            For Each other As SdoShape In Me
+                If other Is shape OrElse other.WorkDatas Is Nothing Then Continue For
+                If Not other.Layer.CanPointSearch() OrElse Not other.ContainsRectRegion(searchRect) Then Continue For
+                Dim crossings As SdoPoints = other.GetLineIntersectPoints(p1, p2)
+                For k As Integer = 0 To crossings.Count - 1
+                    If SdoTools.PointInRect(searchRect, crossings.Item(k)) Then
+                        Dim d As Double = SdoTools.GetPointDistance(crossings.Item(k), searchPoint)
+                        If d < nearest Then
+                            nearest = d
+                            foundPoint = crossings.Item(k)
+                            ret = True
+                        End If
+                    End If
+                Next k
+            Next
+        Next i
+        Return ret
     End Function
 
     ''' <summary>

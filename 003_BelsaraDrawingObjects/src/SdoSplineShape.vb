@@ -87,4 +87,31 @@ Public Class SdoSplineShape
 			Next
 		End With
 	End Sub
+	'**************************************************************************************************
+	'		作業データ生成
+	'**************************************************************************************************
+	Protected Overrides Sub RefreshBefore()
+		With Me
+			.WorkDatas.Clear()
+			' With fewer than two vertices WorkDatas stays empty and the pin is left unchanged.
+			If .Vertexes.Count < 2 Then
+				Exit Sub
+			End If
+			Me._pin = .Vertexes.Item(0)
+			' 始点終点を線分にするために両端の頂点を重ねる (DrawEditHandleMoving と同じ)
+			Dim points(.Vertexes.Count + 1) As SdoPoint
+			For index As Integer = 0 To .Vertexes.Count - 1
+				points(index + 1) = .Vertexes.Item(index)
+			Next
+			points(0) = points(1)
+			points(points.Length - 1) = points(points.Length - 2)
+			.WorkDatas.Add(points(1))
+			For index As Integer = 1 To .Vertexes.Count - 1
+				Dim bezierCvt As SdoPoint4 = SdoTools.GetBezierCvt(points(index - 1), points(index), points(index + 1), points(index + 2))
+				For bezierIndex As Integer = 1 To SdoConstants.SplineSeparateCount
+					.WorkDatas.Add(SdoTools.GetBezierData(bezierCvt, bezierIndex / SdoConstants.SplineSeparateCount))
+				Next
+			Next
+		End With
+	End Sub
 End Class

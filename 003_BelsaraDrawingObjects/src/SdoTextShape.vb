@@ -920,7 +920,7 @@ Public Class SdoTextShape
 
 			.CreateEditHandlesOfRectType(True)
 
-			If .TextDrawerLineColor <> Color.Empty AndAlso .TextDrawerLinePoints.Count > 0 Then _editHandles.Add(SdoShapeEditHandleTypes.調整点, .TextDrawerLinePoints.Item(0), .MoveLocked, .SizeLocked, False, -1, False, SdoFunctionPointTypes.None)
+			If .TextDrawerLineColor <> Color.Empty AndAlso .TextDrawerLinePoints.Count > 0 Then _editHandles.Add(SdoShapeEditHandleTypes.調整点, .TextDrawerLinePoints.Item(0), .MoveLocked, .SizeLocked, False, -1, False, Nothing)
 			If .ParentShapeKey = SdoShapeKeys.None OrElse .ParentAsync Then Me.AddConnectPointEditHandle(_editHandles)
 
 			Dim childkey As SdoShapeKeys

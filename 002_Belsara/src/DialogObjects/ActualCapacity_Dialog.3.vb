@@ -260,10 +260,10 @@ Namespace DialogObjects
                                             Case AActualCapacityHeaderColumns.配管相当長による能力補正_高低差
                                                 ' Elevation and equivalent length are shown once per
                                                 ' unit across both rows. The length shown is the
-                                                ' cooling value, ActualLength.Cooler.
+                                                ' cooling equivalent length.
                                                 _item.Data = calc.IndoorUnitCalcResult(inU.Key).Elevation.ToString(ConvertFormat("0.0"))
                                             Case AActualCapacityHeaderColumns.配管相当長による能力補正_相当長
-                                                _item.Data = calc.IndoorUnitCalcResult(inU.Key).ActualLength.Cooler.ToString(ConvertFormat("0.0"))
+                                                _item.Data = calc.IndoorUnitCalcResult(inU.Key).EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
                                         End Select
 
                                         'セル結合

@@ -64,7 +64,7 @@ Friend Class CommentSettingsDialog
 		Dim imageShape As SdoImageShape = _sdoPage.Shapes.AddImage(New SdoPoint(100, 100), _root.ImageManager.GetImage(ou.ImageKey), -1)
         _sdoWrapper.RefreshImageShapeImage(imageShape, FixedDatas.OutdoorUnits.ItemAt(0).ImageKey)
 		imageShape.LayerKey = LayerConstants.LayerKeys.Disabled_OutdoorUnit_OutlineLayerKey
-		imageShape.PinType = SdoShapePinTypes.Middle_Center
+		imageShape.PinType = SdoShapePinTypes.CenterMiddle
 		imageShape.Refresh()
 
 		' The model name is placed from the image pin, while every other label is placed from the
@@ -82,7 +82,7 @@ Friend Class CommentSettingsDialog
 			str = str & ou.Text
 		End If
 		Dim textShape As SdoTextShape = _sdoPage.Shapes.AddText(modelNamePoint.X, modelNamePoint.Y, str, LayerConstants.LayerKeys.Enabled_OutdoorUnit_CommentLayerKey)
-		textShape.PinType = SdoShapePinTypes.Left_Bottom
+		textShape.PinType = SdoShapePinTypes.LeftBottom
 		textShape.TextFontName = SpgDrawingConfig.InformationFontName
 		textShape.TextFontHeight = 18
 		textShape.Refresh()
@@ -115,7 +115,7 @@ Friend Class CommentSettingsDialog
 		imageShape = _sdoPage.Shapes.AddImage(New SdoPoint(100, 100), _root.ImageManager.GetImage(iu.ImageKey), -1)
         _sdoWrapper.RefreshImageShapeImage(imageShape, FixedDatas.IndoorUnits.ItemAt(0).ImageKey)
 		imageShape.LayerKey = LayerConstants.LayerKeys.Disabled_IndoorUnit_OutlineLayerKey
-		imageShape.PinType = SdoShapePinTypes.Middle_Center
+		imageShape.PinType = SdoShapePinTypes.CenterMiddle
 		imageShape.Refresh()
 
 		Dim inKeyTextPoint As SdoPoint = _root.AppConfig(AppConfig.TextOffsetKeys.IndoorUnit_ModelName)

@@ -77,7 +77,7 @@ Namespace DialogObjects
             ' Centre lines are drawn only when a centre colour is configured.
             If SpgDrawingConfig.PageCenterColor <> Color.Empty Then
                 For i As Integer = 0 To 1
-                    shape2 = CType(page.Shapes.Add(SdoShapeTypes.Line, i2, -1), SdoLineShape)
+                    shape2 = CType(page.Shapes.Add(SdoShapeTypes.線分, i2, -1), SdoLineShape)
                     If i = 0 And Not targetSystem Is Nothing Then
                         targetSystem.LastGridShape = shape2
                     End If
@@ -120,7 +120,7 @@ Namespace DialogObjects
                         ' major one. This leaves 190 minor lines per direction when the length is
                         ' 2000.
                         If j = 0 Or (j = 1 And i Mod 200 > 0) Then
-                            shape2 = CType(page.Shapes.Add(SdoShapeTypes.Line, i2, -1), SdoLineShape)
+                            shape2 = CType(page.Shapes.Add(SdoShapeTypes.線分, i2, -1), SdoLineShape)
 
                             With shape2
                                 .LayerKey = 255
@@ -186,8 +186,8 @@ Namespace DialogObjects
                 Case MouseButtons.Right
                     ' A right click shows the menu only in the default operation and action modes,
                     ' not during another operation.
-                    If _sdoActivePage.OperationMode = SdoOperationModes.Default And _
-                       _sdoActivePage.ActionMode = SdoActionModes.Default Then
+                    If _sdoActivePage.OperationMode = SdoOperationModes.Shape And _
+                       _sdoActivePage.ActionMode = SdoActionModes.選択 Then
                         ' The menu is shown only when the left button is not also held down.
                         If (System.Windows.Forms.Control.MouseButtons And MouseButtons.Left) = 0 Then
                             RaiseEvent ShowPopupMenu(e.Location)
@@ -204,7 +204,7 @@ Namespace DialogObjects
 
             ' Returns to the default action mode so the frame used for adding does not remain
             ' active.
-            _sdoActivePage.ActionMode = SdoActionModes.Default
+            _sdoActivePage.ActionMode = SdoActionModes.選択
 
             '---枠内がブロックの位置にどうかは、左上、右上（左下、右上）座標で判断する
 

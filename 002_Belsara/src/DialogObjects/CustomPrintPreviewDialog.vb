@@ -85,7 +85,7 @@ Friend Class CustomPrintPreviewDialog
             _zoomItems.Add(CType(i, ZoomIndexKeys), item)
         Next
         ' -1 marks the fit-all entry, and the zoom handler switches to AutoZoom for it.
-        item = New ZoomItem(_root.TextManager.GetText(Global.TextResourceKeys.画面_印刷プレビュー, TestResourceOffsetKeys.ComboBox), -1)
+        item = New ZoomItem(_root.TextManager.GetText(TextResourceKeys.画面_印刷プレビュー, TestResourceOffsetKeys.ComboBox), -1)
         _zoomItems.Add(ZoomIndexKeys.zoomAll, item)
 
         'コンボボックスに項目を追加する

@@ -161,7 +161,7 @@ Partial Friend Class DXFExportDialog
                             newPage.Activate()
 
                             '仮想レイヤを隠す
-                            newPage.Layers.Item(CInt(DrawingObjects.LayerIndexTypes.VirtualIndex)).Visible = False
+                            newPage.Layers.Item(DrawingObjects.SdoLayers.GeneralKey).Visible = False
 
                             '全レイヤのタグを表示OFF
                             For Each sdoLayer As DrawingObjects.SdoLayer In newPage.Layers

@@ -41,6 +41,14 @@ Class DialogBase
 	End Sub
 #End Region
 
+    ''' <summary>
+    ''' Called by each dialog after InitializeComponent: the designed size becomes the size the
+    ''' dialog cannot be shrunk below (MinimumSize, set on Load).
+    ''' </summary>
+    Protected Sub InitializeForm()
+        Me._saveSize = Me.Size
+    End Sub
+
 #Region "イベントハンドラー"
 
 	Private Sub this_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)

@@ -139,7 +139,7 @@ Friend Class Option_Dialog
             .Items.Clear()
             Dim anItem As ListViewItem
             Dim aKey As SystemDiagramSectionKeys
-            For aKey = SystemDiagramSectionKeys.冷媒配管_配管サイズ To SystemDiagramSectionKeys.機種合計表
+            For aKey = SystemDiagramSectionKeys.冷媒配管_配管サイズ To SystemDiagramSectionKeys.Last
                 ' Text id is 20800 plus the key value minus 1, so a key of value 1 reads text
                 ' 20800 and value 5 reads 20804.
                 anItem = .Items.Add(_root.TextManager.GetText(20800 + CInt(aKey) - 1))

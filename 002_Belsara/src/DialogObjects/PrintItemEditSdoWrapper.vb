@@ -59,7 +59,7 @@ Friend Class PrintItemEditSdoWrapper
         ' Center lines are drawn only when a center color is configured.
         If SpgDrawingConfig.PageCenterColor <> Color.Empty Then '%==2012/05/02
             For i As Integer = 0 To 1
-                Line = page.Shapes.Add(SdoShapeTypes.Line, ShapeKey, -1)
+                Line = page.Shapes.Add(SdoShapeTypes.線分, ShapeKey, -1)
                 If i = 0 And ParentSystem IsNot Nothing Then
                     ParentSystem.LastGridShape = Line
                 End If
@@ -97,7 +97,7 @@ Friend Class PrintItemEditSdoWrapper
                 ' 2000.
                 For Value = 0 To Max Step LayerKey
                     If j = 0 Or j = 1 And Value Mod 200 > 0 Then
-                        Line = page.Shapes.Add(SdoShapeTypes.Line, ShapeKey, -1)
+                        Line = page.Shapes.Add(SdoShapeTypes.線分, ShapeKey, -1)
                         With Line
                             .LayerKey = Talvato.SpgGlobalModule.ReservedLayerKeys.Grid
                             .Closed = False
@@ -147,7 +147,7 @@ Friend Class PrintItemEditSdoWrapper
             Case System.Windows.Forms.MouseButtons.Right
                 ' The menu opens only in default mode with no action in progress, and not while
                 ' the left button is also held.
-                If _sdoActivePage.OperationMode = SdoOperationModes.Default And _sdoActivePage.ActionMode = SdoActionModes.None Then
+                If _sdoActivePage.OperationMode = SdoOperationModes.Shape And _sdoActivePage.ActionMode = SdoActionModes.選択 Then
                     If (Control.MouseButtons And System.Windows.Forms.MouseButtons.Left) = 0 Then
                         RaiseEvent ShowPopupMenu(e.Location)
                     End If
@@ -156,7 +156,7 @@ Friend Class PrintItemEditSdoWrapper
     End Sub
     Private Sub _sdoActivePage_ShapeAdded(sender As Object, e As SdoShapesEventArgs) Handles _sdoActivePage.ShapeAdded
         ' Adding shapes ends the current action mode.
-        _sdoActivePage.ActionMode = SdoActionModes.None
+        _sdoActivePage.ActionMode = SdoActionModes.選択
         Dim region As New SdoRectRegion
         ' Takes the bounding box of all added shapes; at least one added shape is expected.
         region = e.Shapes.Item(0).RectRegion
@@ -216,12 +216,12 @@ Friend Class PrintItemEditSdoWrapper
         '室外機、室内機、氷蓄熱ユニットのブロック単位に移動及び上下左右混在の移動で内部図形の位置を補正
         For Each shape As SdoShape In e.Shapes
             Select Case shape.ShapeType
-                Case SdoShapeTypes.Group
+                Case SdoShapeTypes.グループ
                     If shape.ChildShapeKeys.Count > 0 Then
                         Dim cshape As SdoShape
                         For i As Integer = 0 To shape.ChildShapeKeys.Count - 1
                             cshape = Me._sdoActivePage.Shapes(shape.ChildShapeKeys.Item(i))
-                            If cshape.ShapeType = SdoShapeTypes.Symbol Then  '%==P80
+                            If cshape.ShapeType = SdoShapeTypes.イメージ Then  '%==P80
                                 Select Case Talvato.SpgGlobalModule.GetObjectType(cshape.Tag)
                                     ' The offset is the pin minus its block center. For example, X
                                     ' = 530 gives 530 \ 200 * 200 + 100 = 500, so the offset is
@@ -241,7 +241,7 @@ Friend Class PrintItemEditSdoWrapper
                                 End If
                         Next
                     End If
-                Case SdoShapeTypes.Symbol
+                Case SdoShapeTypes.イメージ
                     ' This branch covers Tags that are not a ShapeTagItem.
                     If TypeOf shape.Tag Is Talvato.SpgGlobalModule.ShapeTagItem = False Then
                         Select Case Talvato.SpgGlobalModule.GetObjectType(shape.Tag)
@@ -274,7 +274,7 @@ Friend Class PrintItemEditSdoWrapper
 
             ' With no equipment in the selection, each shape is snapped on its own.
             Select Case shape.ShapeType
-                Case SdoShapeTypes.Symbol
+                Case SdoShapeTypes.イメージ
                     If TypeOf (shape.Tag) Is Talvato.SpgGlobalModule.ShapeTagItem Then
                         Select Case CType(shape.Tag, ShapeTagItem).ItemType  '%==
                             Case ObjectTypeKeys.室外機, ObjectTypeKeys.室内機
@@ -308,7 +308,7 @@ Friend Class PrintItemEditSdoWrapper
                         End Select
                     End If
                     shape.Refresh()
-                Case SdoShapeTypes.Line, SdoShapeTypes.Text, SdoShapeTypes.Textbox
+                Case SdoShapeTypes.線分, SdoShapeTypes.テキスト, SdoShapeTypes.テキスト
                     ' Snaps the first vertex to a 10-unit step and moves the pin by the same
                     ' shift, so the shape keeps its geometry. For example, a vertex at X = 123
                     ' gives a shift of 3.

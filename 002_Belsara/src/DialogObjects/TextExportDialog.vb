@@ -147,25 +147,25 @@ Friend Class TextExportDialog
                 If checkbox.Checked = True Then
                     Dim exportFolderPath As String = baseFolderPath
                     Dim exportObject As TextExportObjectBase = Nothing
-                    Select Case checkbox
-                        Case Me.systemCheckBox
+                    Select Case True
+                        Case checkbox Is Me.systemCheckBox
                             ' The path is built from the label text, so the file written always
                             ' has the name the dialog showed.
                             exportFolderPath &= systemFileNameLabel.Text
                             exportObject = New TextExportTubingSystems(_root, exportFolderPath)
-                        Case Me.outdoorUnitCheckBox
+                        Case checkbox Is Me.outdoorUnitCheckBox
                             exportFolderPath &= outdoorUnitFileNameLabel.Text
                             exportObject = New TextExportOutdoorUnits(_root, exportFolderPath)
-                        Case Me.indoorUnitCheckBox
+                        Case checkbox Is Me.indoorUnitCheckBox
                             exportFolderPath &= indoorUnitFileNameLabel.Text
                             exportObject = New TextExportIndoorUnits(_root, exportFolderPath)
-                        Case Me.totalTableCheckBox
+                        Case checkbox Is Me.totalTableCheckBox
                             exportFolderPath &= totalTableFileNameLabel.Text
                             exportObject = New TextExportTotalTable(_root, exportFolderPath)
-                        Case Me.totalTableDetailsCheckBox
+                        Case checkbox Is Me.totalTableDetailsCheckBox
                             exportFolderPath &= totalTableDetailsFileNameLabel.Text
                             exportObject = New TextExportTotalTableDetails(_root, exportFolderPath)
-                        Case Me.actualCapacityCheckBox
+                        Case checkbox Is Me.actualCapacityCheckBox
                             exportFolderPath &= actualCapacityFileNameLabel.Text
                             exportObject = New TextExportActualCapacity(_root, exportFolderPath)
                     End Select

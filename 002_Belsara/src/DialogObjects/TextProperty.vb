@@ -401,7 +401,7 @@ Friend Class TextProperty
             ' layer, not only the selected ones. Their text is not changed.
             For Each shp As Belsara.DrawingObjects.SdoShape In _
              _root.ActiveDocument.ActiveSystem.SdoPage.Shapes
-                If shp.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.ラインコメント Then
+                If shp.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.テキスト Then
                     If (shp.LayerKey = ReservedLayerKeys.TS_注記) Then
                         With CType(shp, Belsara.DrawingObjects.SdoTextShape)
 

@@ -74,7 +74,7 @@ Namespace DialogObjects
             shapeKey = Integer.MinValue
             For lv = 0 To 1
                 If (SpgDrawingConfig.PageCenterColor <> Color.Empty) Then
-                    l = CType(page.Shapes.Add(SdoShapeTypes.sdoShapeTypeLine, shapeKey), SdoLineShape)
+                    l = CType(page.Shapes.Add(SdoShapeTypes.線分, shapeKey), SdoLineShape)
                     ' 最後の罫線を記憶
                     If lv = 0 And s IsNot Nothing Then s.LastGridShape = l
                     With l
@@ -107,7 +107,7 @@ Namespace DialogObjects
                         ' Minor lines skip multiples of 200, where a major line already lies. With
                         ' BlockCount 10, each axis gets 11 major lines and 190 minor ones.
                         If sc = 0 Or (sc = 1 And p Mod 200 > 0) Then
-                            l = CType(page.Shapes.Add(SdoShapeTypes.sdoShapeTypeLine, shapeKey), SdoLineShape)
+                            l = CType(page.Shapes.Add(SdoShapeTypes.線分, shapeKey), SdoLineShape)
                             With l
                                 .LayerKey = 255
                                 .Closed = False
@@ -172,8 +172,8 @@ Namespace DialogObjects
                     ' The menu opens only in default operation mode, and only while the left
                     ' button is not held as well, so a right-click during a left drag shows
                     ' nothing.
-                    If _sdoActivePage.OperationMode = SdoOperationModes.sdoDefault And _
-                    _sdoActivePage.ActionMode = SdoActionModes.sdoOperationAction AndAlso _
+                    If _sdoActivePage.OperationMode = SdoOperationModes.Shape And _
+                    _sdoActivePage.ActionMode = SdoActionModes.選択 AndAlso _
                     (Windows.Forms.Control.MouseButtons And Windows.Forms.MouseButtons.Left) = Nothing Then
                         RaiseEvent ShowPopupMenu(e.Location)
                     End If

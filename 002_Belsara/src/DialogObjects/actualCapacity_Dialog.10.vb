@@ -33,6 +33,9 @@ Namespace DialogObjects
 			配管相当長による能力補正_補正係数
 			''' <summary>空気条件による能力補正：着霜・除霜による能力補正による補正値</summary>
 			空気条件による能力補正_除霜による補正値
+			''' <summary>The header and the data rows name the same column 温度条件 and 配管相当長による能力補正_補正能力.</summary>
+			温度条件 = 空気条件による能力補正_除霜による補正値
+			配管相当長による能力補正_補正能力 = 空気条件による能力補正_除霜による補正値
 			''' <summary>電気ヒーター（kW）</summary>
 			電気ヒータ
 			''' <summary>実能力(kw)</summary>

@@ -21,26 +21,6 @@ Partial Friend Class actualCapacity_Dialog
         ''' </summary>
         max = 室内機補正能力合計
     End Enum
-    Public Enum DActualCapacityHeaderColumns
-        番号_図番 = 0
-        室名_品番
-        冷暖房
-        定格能力
-        空気条件による能力補正_空気条件
-        空気条件による能力補正_補正係数
-        空気条件による能力補正_補正能力
-        配管相当長による能力補正_高低差
-        配管相当長による能力補正_相当長
-        配管相当長による能力補正_補正係数
-        f
-        電気ヒータ
-        実能力_kW
-        実能力_kcal_h
-        ''' <summary>
-        ''' Here max is 13, so members run from 0 to 13, which is 14 columns.
-        ''' </summary>
-        max = 実能力_kcal_h
-    End Enum
     ''' <summary>
     ''' データグリッドの列
     ''' </summary>
@@ -114,7 +94,9 @@ Partial Friend Class actualCapacity_Dialog
         空気条件による能力補正_空気条件
         空気条件による能力補正_補正比
         補正能力
-        g
+        着霜除霜による能力補正値
+        ''' <summary>The data rows fill the column the header titles 着霜除霜による能力補正値.</summary>
+        仮定冷房能力 = 着霜除霜による能力補正値
         配管相当長による補正_高低差
         配管相当長による補正_相当長
         配管相当長による補正_補正係数
@@ -122,39 +104,6 @@ Partial Friend Class actualCapacity_Dialog
         室内機補正能力
         実能力
         max = 実能力
-    End Enum
-    ''' <summary>
-    ''' データグリッドの列
-    ''' </summary>
-    Public Enum ASystemInformationHeaderColumns
-        冷暖房 = 0
-        室内外能力比
-        室外温湿度条件
-        相当長
-        室内機補正能力合計
-        室外機補正能力合計
-        室内外機補正能力比
-        max = 室内外機補正能力比
-    End Enum
-    Public Enum AActualCapacityHeaderColumns
-        番号_図番 = 0
-        室名_品番
-        冷暖房
-        定格能力
-        機種による能力補正係数
-        空気条件による能力補正_空気条件
-        空気条件による能力補正_補正係数
-        配管相当長による能力補正_高低差
-        配管相当長による能力補正_相当長
-        配管相当長による能力補正_補正係数
-        d
-        補正能力_kW
-        補正能力_kcal_h
-        室内外補正能力比による補正係数
-        実能力_kW
-        実能力_kcal_h
-        電気ヒータ
-        max = 電気ヒータ
     End Enum
 
     ''' <summary>

@@ -63,6 +63,8 @@ Partial Friend Class actualCapacity_Dialog
         配管相当長による能力補正_相当長
         配管相当長による能力補正_補正係数
         水配管長さor室配管長さ
+        ''' <summary>The data rows fill the column the header titles 水配管長さor室配管長さ.</summary>
+        着霜除霜による能力補正係数 = 水配管長さor室配管長さ
         補正能力_kW
         補正能力_kcal_h
         室内外補正能力比による補正係数

@@ -3,6 +3,14 @@ Imports Belsara.DrawingObjects
 Imports Talvato.SpgGlobalModule
 
 Namespace DialogObjects
+''' <summary>
+''' Message text ids of the print item edit dialog (message texts of 系統図印刷項目の編集).
+''' </summary>
+Friend Enum MessageTextResourceKeys
+    ''' <summary>"$$1" is the name of the item to delete.</summary>
+    削除確認メッセージ = TextResourceKeys.系統図印刷項目の編集 + TestResourceOffsetKeys.Message + 1
+End Enum
+
 Friend Class printItemEditDialog
 
     ''' <summary>
@@ -360,7 +368,7 @@ Friend Class printItemEditDialog
                     ' Only shapes on a listed layer are copied. If none match, an empty group is
                     ' still created.
                     If s.Contains(CType(src.LayerKey, ReservedLayerKeys)) Then
-                        target = sdoShapes.Add(src.ShapeType, SdoShapeKeys.Invalid, -1)
+                        target = sdoShapes.Add(src.ShapeType, SdoShapeKeys.None, -1)
                         target.Import(src, False)
                         target.Refresh()
 

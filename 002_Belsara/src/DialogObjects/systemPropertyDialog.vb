@@ -140,7 +140,7 @@ Friend Class systemPropertyDialog
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cancel_Button.Click
         Me.Close()
     End Sub
 

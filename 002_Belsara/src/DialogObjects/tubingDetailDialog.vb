@@ -22,13 +22,39 @@ Partial Friend Class tubingDetailDialog
     Private Class TextOutputInfo
         Public Text As String = ""
         Public Point As New SdoPoint
-        Public PinType As SdoShapePinTypes = SdoShapePinTypes.CC
+        Public PinType As SdoShapePinTypes = SdoShapePinTypes.CenterMiddle
         Public Sub New(ByVal newText As String, ByVal newPoint As SdoPoint, ByVal newPinType As SdoShapePinTypes)
             Me.Text = newText
             Me.Point = newPoint
             Me.PinType = newPinType
         End Sub
     End Class
+
+    ''' <summary>
+    ''' Shows the active system's tubing around its ice thermal storage units in a gas and a liquid pane.
+    ''' </summary>
+    Public Sub New(ByVal root As Root)
+        MyBase.New(root)
+
+        InitializeComponent()
+
+        InitializeForm()
+        _root.TextManager.InitializeWindow(Me)
+
+        ' Load restores the stored location, which needs manual placement.
+        Me.StartPosition = FormStartPosition.Manual
+
+        _ts = _root.ActiveDocument.ActiveSystem
+        _firstActivate = True
+
+        InitializeSdoCanvas(_gasSdoWrapper, _gasPage, gasPanel)
+        InitializeSdoCanvas(_liquidSdoWrapper, _liquidPage, liquidPanel)
+        CreateTubeDetail(_gasSdoWrapper, _gasPage)
+        CreateTubeDetail(_liquidSdoWrapper, _liquidPage)
+
+        ' Both panes show the active system's area.
+        _activeRect = _ts.BorderRect
+    End Sub
 
     ''' <summary>
     ''' Draws the reference diagram for one pane: the gas layout when page is _gasPage, otherwise
@@ -99,7 +125,7 @@ Partial Friend Class tubingDetailDialog
                 outdoorMaxXPos = outdoor.Shape.Pin.X
             End If
             verticalHeaderYPos = outdoor.Shape.Pin.Y - 100 + marginY
-            branchLine = page.Shapes.AddLine(outdoor.Shape.Pin.X, outdoor.Shape.Pin.Y, outdoor.Shape.Pin.X, outdoor.Shape.Pin.Y - 100 + marginY, SdoShapeTypes.Line)
+            branchLine = page.Shapes.AddLine(outdoor.Shape.Pin.X, outdoor.Shape.Pin.Y, outdoor.Shape.Pin.X, outdoor.Shape.Pin.Y - 100 + marginY, -1)
             Call InitLineShape(branchLine)
         Next
 
@@ -165,18 +191,18 @@ Partial Friend Class tubingDetailDialog
             If direct = 0 Then
                 ' The gas header runs from the outdoor edge to the system border rather than to
                 ' the tanks.
-                branchLine = page.Shapes.AddLine(outdoorMinXPos, verticalHeaderYPos, _ts.BorderRect.X2, verticalHeaderYPos, SdoShapeTypes.Line)
+                branchLine = page.Shapes.AddLine(outdoorMinXPos, verticalHeaderYPos, _ts.BorderRect.X2, verticalHeaderYPos, -1)
             Else
-                branchLine = page.Shapes.AddLine(outdoorMaxXPos, verticalHeaderYPos, _ts.BorderRect.X1, verticalHeaderYPos, SdoShapeTypes.Line)
+                branchLine = page.Shapes.AddLine(outdoorMaxXPos, verticalHeaderYPos, _ts.BorderRect.X1, verticalHeaderYPos, -1)
             End If
             Call InitLineShape(branchLine)
 
             '-- 室外機を複数使用している場合に外機のベースラインにブランチ画像を表示する
             If _ts.OutdoorUnits.Count > 1 Then
                 If direct = 0 Then
-                    workImage = page.Shapes.AddImage(New SdoPoint(outdoorMaxXPos, verticalHeaderYPos), _root.ImageManager.GetImage("branch_right"), SdoShapeTypes.ImageShape)
+                    workImage = page.Shapes.AddImage(New SdoPoint(outdoorMaxXPos, verticalHeaderYPos), _root.ImageManager.GetImage("branch_right"), -1)
                 Else
-                    workImage = page.Shapes.AddImage(New SdoPoint(outdoorMinXPos, verticalHeaderYPos), _root.ImageManager.GetImage("branch_left"), SdoShapeTypes.ImageShape)
+                    workImage = page.Shapes.AddImage(New SdoPoint(outdoorMinXPos, verticalHeaderYPos), _root.ImageManager.GetImage("branch_left"), -1)
                 End If
                 Call InitImageShape(workImage)
             End If
@@ -197,35 +223,35 @@ Partial Friend Class tubingDetailDialog
                 ' caption goes 10 right of and 35 below the pin, anchored at its left centre; with
                 ' size 28.58 it reads "φ28.58".
                 horizontalHeaderTopLimit = ithermo.Shape.Pin.Y - topMargin
-                branchLine = page.Shapes.AddLine(ithermo.Shape.Pin.X, ithermo.Shape.Pin.Y, ithermo.Shape.Pin.X, horizontalHeaderTopLimit, SdoShapeTypes.Line)
+                branchLine = page.Shapes.AddLine(ithermo.Shape.Pin.X, ithermo.Shape.Pin.Y, ithermo.Shape.Pin.X, horizontalHeaderTopLimit, -1)
                 Call InitLineShape(branchLine)
                 portCaption = "φ" & gasPipeSize.ToString("0.00")
-                textList.Add(textList.Count + 1, New TextOutputInfo(portCaption, New SdoPoint(ithermo.Shape.Pin.X + 10, ithermo.Shape.Pin.Y - 35), SdoShapePinTypes.LC))
+                textList.Add(textList.Count + 1, New TextOutputInfo(portCaption, New SdoPoint(ithermo.Shape.Pin.X + 10, ithermo.Shape.Pin.Y - 35), SdoShapePinTypes.LeftMiddle))
             Next
             If direct = 0 Then
                 ' Joins the tank risers along the top limit, then drops at the tank region's near
                 ' edge to the outdoor header height.
-                branchLine = page.Shapes.AddLine(groundHorizonMaxXPos, horizontalHeaderTopLimit, ithermoBlockRegion.X1, horizontalHeaderTopLimit, SdoShapeTypes.Line)
+                branchLine = page.Shapes.AddLine(groundHorizonMaxXPos, horizontalHeaderTopLimit, ithermoBlockRegion.X1, horizontalHeaderTopLimit, -1)
                 Call InitLineShape(branchLine)
-                branchLine = page.Shapes.AddLine(ithermoBlockRegion.X1, horizontalHeaderTopLimit, ithermoBlockRegion.X1, verticalHeaderYPos, SdoShapeTypes.Line)
+                branchLine = page.Shapes.AddLine(ithermoBlockRegion.X1, horizontalHeaderTopLimit, ithermoBlockRegion.X1, verticalHeaderYPos, -1)
                 Call InitLineShape(branchLine)
             Else
-                branchLine = page.Shapes.AddLine(outdoorMinXPos, horizontalHeaderTopLimit, ithermoBlockRegion.X2, horizontalHeaderTopLimit, SdoShapeTypes.Line)
+                branchLine = page.Shapes.AddLine(outdoorMinXPos, horizontalHeaderTopLimit, ithermoBlockRegion.X2, horizontalHeaderTopLimit, -1)
                 Call InitLineShape(branchLine)
-                branchLine = page.Shapes.AddLine(ithermoBlockRegion.X2, horizontalHeaderTopLimit, ithermoBlockRegion.X2, verticalHeaderYPos, SdoShapeTypes.Line)
+                branchLine = page.Shapes.AddLine(ithermoBlockRegion.X2, horizontalHeaderTopLimit, ithermoBlockRegion.X2, verticalHeaderYPos, -1)
                 Call InitLineShape(branchLine)
             End If
 
             '-- 蓄熱槽を複数使用している場合に水平ヘッダーの最終点にブランチ画像を表示する
             If _ts.IceThermalStorageUnits.Count > 1 Then
                 If direct = 0 Then
-                    workImage = page.Shapes.AddImage(New SdoPoint(groundHorizonMinXPos, horizontalHeaderTopLimit), _root.ImageManager.GetImage("branch_left"), SdoShapeTypes.ImageShape)
+                    workImage = page.Shapes.AddImage(New SdoPoint(groundHorizonMinXPos, horizontalHeaderTopLimit), _root.ImageManager.GetImage("branch_left"), -1)
                 Else
-                    workImage = page.Shapes.AddImage(New SdoPoint(groundHorizonMaxXPos, horizontalHeaderTopLimit), _root.ImageManager.GetImage("branch_right"), SdoShapeTypes.ImageShape)
+                    workImage = page.Shapes.AddImage(New SdoPoint(groundHorizonMaxXPos, horizontalHeaderTopLimit), _root.ImageManager.GetImage("branch_right"), -1)
                 End If
                 Call InitImageShape(workImage)
                 If pipeBranchModel IsNot Nothing Then
-                    textList.Add(textList.Count + 1, New TextOutputInfo(pipeBranchModel.ModelName, New SdoPoint(workImage.Pin.X, workImage.Pin.Y - 10), SdoShapePinTypes.CT))
+                    textList.Add(textList.Count + 1, New TextOutputInfo(pipeBranchModel.ModelName, New SdoPoint(workImage.Pin.X, workImage.Pin.Y - 10), SdoShapePinTypes.CenterTop))
                 End If
             End If
 
@@ -234,18 +260,18 @@ Partial Friend Class tubingDetailDialog
                 ' A single tank gets a tee, captioned with the 現地手配 text. Several tanks get a
                 ' branch image captioned with the branch model.
                 Dim imageName As String = If(_ts.IceThermalStorageUnits.Count = 1, "tees_top", "branch_left")
-                workImage = page.Shapes.AddImage(New SdoPoint(ithermoBlockRegion.X1, verticalHeaderYPos), _root.ImageManager.GetImage(imageName), SdoShapeTypes.ImageShape)
+                workImage = page.Shapes.AddImage(New SdoPoint(ithermoBlockRegion.X1, verticalHeaderYPos), _root.ImageManager.GetImage(imageName), -1)
             Else
                 Dim imageName As String = If(_ts.IceThermalStorageUnits.Count = 1, "tees_top", "branch_right")
-                workImage = page.Shapes.AddImage(New SdoPoint(ithermoBlockRegion.X2, verticalHeaderYPos), _root.ImageManager.GetImage(imageName), SdoShapeTypes.ImageShape)
+                workImage = page.Shapes.AddImage(New SdoPoint(ithermoBlockRegion.X2, verticalHeaderYPos), _root.ImageManager.GetImage(imageName), -1)
             End If
             Call InitImageShape(workImage)
 
             If _ts.IceThermalStorageUnits.Count = 1 Then
-                textList.Add(textList.Count + 1, New TextOutputInfo(_root.TextManager.GetText(TextResourceKeys.現地手配), New SdoPoint(workImage.Pin.X, workImage.Pin.Y - 10), SdoShapePinTypes.CT))
+                textList.Add(textList.Count + 1, New TextOutputInfo(_root.TextManager.GetText(TextResourceKeys.現地手配), New SdoPoint(workImage.Pin.X, workImage.Pin.Y - 10), SdoShapePinTypes.CenterTop))
             Else
                 If pipeBranchModel IsNot Nothing Then
-                    textList.Add(textList.Count + 1, New TextOutputInfo(pipeBranchModel.ModelName, New SdoPoint(workImage.Pin.X, workImage.Pin.Y - 10), SdoShapePinTypes.CT))
+                    textList.Add(textList.Count + 1, New TextOutputInfo(pipeBranchModel.ModelName, New SdoPoint(workImage.Pin.X, workImage.Pin.Y - 10), SdoShapePinTypes.CenterTop))
                 End If
             End If
 
@@ -254,18 +280,18 @@ Partial Friend Class tubingDetailDialog
 
             If direct = 0 Then
                 ' The first liquid line runs from the outdoor edge to the tank region's near edge.
-                branchLine = page.Shapes.AddLine(outdoorMinXPos, verticalHeaderYPos, ithermoBlockRegion.X1, verticalHeaderYPos, SdoShapeTypes.Line)
+                branchLine = page.Shapes.AddLine(outdoorMinXPos, verticalHeaderYPos, ithermoBlockRegion.X1, verticalHeaderYPos, -1)
             Else
-                branchLine = page.Shapes.AddLine(outdoorMaxXPos, verticalHeaderYPos, ithermoBlockRegion.X2, verticalHeaderYPos, SdoShapeTypes.Line)
+                branchLine = page.Shapes.AddLine(outdoorMaxXPos, verticalHeaderYPos, ithermoBlockRegion.X2, verticalHeaderYPos, -1)
             End If
             Call InitLineShape(branchLine)
 
             '-- 室外機を複数使用している場合に外機のベースラインにブランチ画像を表示する
             If _ts.OutdoorUnits.Count > 1 Then
                 If direct = 0 Then
-                    workImage = page.Shapes.AddImage(New SdoPoint(outdoorMaxXPos, verticalHeaderYPos), _root.ImageManager.GetImage("branch_right"), SdoShapeTypes.ImageShape)
+                    workImage = page.Shapes.AddImage(New SdoPoint(outdoorMaxXPos, verticalHeaderYPos), _root.ImageManager.GetImage("branch_right"), -1)
                 Else
-                    workImage = page.Shapes.AddImage(New SdoPoint(outdoorMinXPos, verticalHeaderYPos), _root.ImageManager.GetImage("branch_left"), SdoShapeTypes.ImageShape)
+                    workImage = page.Shapes.AddImage(New SdoPoint(outdoorMinXPos, verticalHeaderYPos), _root.ImageManager.GetImage("branch_left"), -1)
                 End If
                 Call InitImageShape(workImage)
             End If
@@ -294,21 +320,21 @@ Partial Friend Class tubingDetailDialog
 
             For i As Integer = sIndex To eIndex Step indexStep
                 workPoint2 = New SdoPoint(sortedThermoList.Keys(i) + If(direct = 0, -1, 1) * 10, verticalHeaderYPos)
-                branchLine = page.Shapes.AddLine(workPoin1.X, workPoin1.Y, workPoint2.X, workPoint2.Y, SdoShapeTypes.Line)
+                branchLine = page.Shapes.AddLine(workPoin1.X, workPoin1.Y, workPoint2.X, workPoint2.Y, -1)
                 Call InitLineShape(branchLine)
 
-                textList.Add(textList.Count + 1, New TextOutputInfo(portCaption, New SdoPoint(sortedThermoList.Values(i).Shape.Pin.X - 20, sortedThermoList.Values(i).Shape.Pin.Y - 40), SdoShapePinTypes.RC))
+                textList.Add(textList.Count + 1, New TextOutputInfo(portCaption, New SdoPoint(sortedThermoList.Values(i).Shape.Pin.X - 20, sortedThermoList.Values(i).Shape.Pin.Y - 40), SdoShapePinTypes.RightMiddle))
 
-                branchLine = page.Shapes.AddLine(workPoint2.X, workPoint2.Y, workPoint2.X, sortedThermoList.Values(i).Shape.Pin.Y, SdoShapeTypes.Line)
+                branchLine = page.Shapes.AddLine(workPoint2.X, workPoint2.Y, workPoint2.X, sortedThermoList.Values(i).Shape.Pin.Y, -1)
                 Call InitLineShape(branchLine)
                 ' Only the nearest tank gets a branch image, and only when there are several
                 ' tanks.
                 If i = sIndex And _ts.IceThermalStorageUnits.Count > 1 Then
                     '-- 蓄熱槽を複数使用している場合に水平ヘッダーの最終点にブランチ画像を表示する
-                    workImage = page.Shapes.AddImage(workPoint2, _root.ImageManager.GetImage(If(direct = 0, "branch_left", "branch_right")), SdoShapeTypes.ImageShape)
+                    workImage = page.Shapes.AddImage(workPoint2, _root.ImageManager.GetImage(If(direct = 0, "branch_left", "branch_right")), -1)
                     Call InitImageShape(workImage)
                     If pipeBranchModel IsNot Nothing Then
-                        textList.Add(textList.Count + 1, New TextOutputInfo(pipeBranchModel.ModelName, New SdoPoint(workImage.Pin.X, workImage.Pin.Y - 10), SdoShapePinTypes.CT))
+                        textList.Add(textList.Count + 1, New TextOutputInfo(pipeBranchModel.ModelName, New SdoPoint(workImage.Pin.X, workImage.Pin.Y - 10), SdoShapePinTypes.CenterTop))
                     End If
                 End If
                 ' 座標更新
@@ -330,31 +356,31 @@ Partial Friend Class tubingDetailDialog
             indexStep = If(direct = 1, 1, -1)
             For i As Integer = sIndex To eIndex Step indexStep
                 workPoint2 = New SdoPoint(sortedThermoList.Keys(i) + If(direct = 1, -1, 1) * 10, horizontalHeaderTopLimit)
-                branchLine = page.Shapes.AddLine(workPoin1.X, workPoin1.Y, workPoint2.X, workPoint2.Y, SdoShapeTypes.Line)
+                branchLine = page.Shapes.AddLine(workPoin1.X, workPoin1.Y, workPoint2.X, workPoint2.Y, -1)
                 Call InitLineShape(branchLine)
                 ' Drops after the first leave a gap 5 either side of verticalHeaderYPos, so they
                 ' read as crossing over the first line, not joining it.
                 If i <> sIndex Then
                     '--複数の蓄熱槽を接続している場合での接続管
-                    branchLine = page.Shapes.AddLine(workPoint2.X, workPoint2.Y, workPoint2.X, verticalHeaderYPos - 5, SdoShapeTypes.Line)
+                    branchLine = page.Shapes.AddLine(workPoint2.X, workPoint2.Y, workPoint2.X, verticalHeaderYPos - 5, -1)
                     Call InitLineShape(branchLine)
-                    branchLine = page.Shapes.AddLine(workPoint2.X, verticalHeaderYPos + 5, workPoint2.X, sortedThermoList.Values(i).Shape.Pin.Y, SdoShapeTypes.Line)
+                    branchLine = page.Shapes.AddLine(workPoint2.X, verticalHeaderYPos + 5, workPoint2.X, sortedThermoList.Values(i).Shape.Pin.Y, -1)
                     Call InitLineShape(branchLine)
                 Else
                     '--1台の蓄熱槽または複数台の蓄熱槽の1台目の場合
-                    branchLine = page.Shapes.AddLine(workPoint2.X, workPoint2.Y, workPoint2.X, sortedThermoList.Values(i).Shape.Pin.Y, SdoShapeTypes.Line)
+                    branchLine = page.Shapes.AddLine(workPoint2.X, workPoint2.Y, workPoint2.X, sortedThermoList.Values(i).Shape.Pin.Y, -1)
                     Call InitLineShape(branchLine)
                 End If
 
-                textList.Add(textList.Count + 1, New TextOutputInfo(portCaption, New SdoPoint(sortedThermoList.Values(i).Shape.Pin.X + 20, sortedThermoList.Values(i).Shape.Pin.Y - 40), SdoShapePinTypes.LC))
+                textList.Add(textList.Count + 1, New TextOutputInfo(portCaption, New SdoPoint(sortedThermoList.Values(i).Shape.Pin.X + 20, sortedThermoList.Values(i).Shape.Pin.Y - 40), SdoShapePinTypes.LeftMiddle))
 
                 If i = sIndex And _ts.IceThermalStorageUnits.Count > 1 Then
                     '-- 蓄熱槽を複数使用している場合に水平ブランチの最終点にブランチ画像を表示する
-                    workImage = page.Shapes.AddImage(workPoint2, _root.ImageManager.GetImage(If(direct = 1, "branch_left", "branch_right")), SdoShapeTypes.ImageShape)
+                    workImage = page.Shapes.AddImage(workPoint2, _root.ImageManager.GetImage(If(direct = 1, "branch_left", "branch_right")), -1)
                     Call InitImageShape(workImage)
 
                     If pipeBranchModel IsNot Nothing Then
-                        textList.Add(textList.Count + 1, New TextOutputInfo(pipeBranchModel.ModelName, New SdoPoint(workImage.Pin.X, workImage.Pin.Y - 10), SdoShapePinTypes.CT))
+                        textList.Add(textList.Count + 1, New TextOutputInfo(pipeBranchModel.ModelName, New SdoPoint(workImage.Pin.X, workImage.Pin.Y - 10), SdoShapePinTypes.CenterTop))
                     End If
                 End If
                 ' 座標更新
@@ -364,7 +390,7 @@ Partial Friend Class tubingDetailDialog
         For Each ti In textList.Values
             ' Empty captions are skipped.
             If ti.Text.Length > 0 Then
-                Dim workText = page.Shapes.AddText(ti.Point.X, ti.Point.Y, ti.Text, SdoTextShapeSpotCodeConstants.sdoTextSpotCodeCenter)
+                Dim workText = page.Shapes.AddText(ti.Point.X, ti.Point.Y, ti.Text, -1)
                 workText.PinType = ti.PinType
                 workText.TextFontName = SpgGlobalModule.SpgDrawingConfig.InformationFontName
                 workText.TextFontHeight = 18
@@ -390,7 +416,7 @@ Partial Friend Class tubingDetailDialog
     Private Sub InitImageShape(ByVal img As SdoImageShape)
         img.Width = 15
         img.Height = 15
-        img.PinType = SdoShapePinTypes.CC
+        img.PinType = SdoShapePinTypes.CenterMiddle
         img.Refresh()
     End Sub
 
@@ -433,7 +459,7 @@ Partial Friend Class tubingDetailDialog
             For Each bs In _ts.SdoPage.Shapes
                 flg = False
                 ' Grid shapes are copied only from layer 100 or the refrigerant pipe layer.
-                If bs.ShapeType = SdoShapeTypes.GridShape Then
+                If bs.ShapeType = SdoShapeTypes.線分 Then
                     Select Case bs.LayerKey
                         Case 100, SpgLayerKeys.RefPipe ' タイプ（エリア）, 冷媒管接続
                             flg = True
@@ -477,7 +503,7 @@ Partial Friend Class tubingDetailDialog
         Call RefreshGraphics()
     End Sub
 
-    Private Sub tubingDetailDialog_Activated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tubingDetailDialog_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         ' Draws only on the first activation after _firstActivate is set, not on every return to
         ' the dialog.
         If _firstActivate Then
@@ -501,12 +527,12 @@ Partial Friend Class tubingDetailDialog
         End If
     End Sub
 
-    Private Sub tubingDetailDialog_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub tubingDetailDialog_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Saved bounds are read back on Load.
         _root.AppConfig.SetFormBounds(Me)
     End Sub
 
-    Private Sub tubingDetailDialog_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tubingDetailDialog_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Me.Size = _root.AppConfig.GetFormSize(Me)
         Me.Location = _root.AppConfig.GetFormLocation(Me)
         ' Runs after size and location are restored, so the restored bounds can be moved back onto

@@ -31,6 +31,22 @@ Partial Friend Class AutoTubing
     Protected _iuRangeRect As SdoRectangle
     Protected _itsuRangeRect As SdoRectangle
 
+    ''' <summary>
+    ''' 自動配管の対象系統を指定して生成する。
+    ''' </summary>
+    Public Sub New(ByVal root As Root, ByVal ts As TubingSystem)
+        _root = root
+        _ts = ts
+        ' 2WAY機種の室内側は立上りを40短くする（3WAY機種はCreateで室外側を40シフトする）
+        _iuOffsetY = 40
+        _ouOffsetY = 0
+        _itsuOffsetY = 0
+        ' Create widens each rectangle from these values (Top the larger Y, Bottom the smaller).
+        _ouRangeRect = New SdoRectangle(Double.MaxValue, 0, 0, Double.MaxValue)
+        _iuRangeRect = New SdoRectangle(Double.MaxValue, 0, 0, Double.MaxValue)
+        _itsuRangeRect = New SdoRectangle(Double.MaxValue, 0, 0, Double.MaxValue)
+    End Sub
+
 #Region "自動配管パターン種類"
     ''' <summary>
     ''' 自動配管パターン種類を定義するEnum
@@ -1723,6 +1739,189 @@ Partial Friend Class AutoTubing
         tubeShape.Refresh()
 
     End Sub
+#End Region
+
+#Region "ダブルツインの自動配管"
+
+    ''' <summary>
+    ''' ダブルツインパターン（室外機1台、室内機4台）の自動配管を行う。室内機をＸ座標の昇順で2台ずつ
+    ''' 組にし、各組を二次分岐で、二つの組を室外機の下の一次分岐で合流させる。
+    ''' </summary>
+    Protected Sub DoubleTwinAutoTubing()
+        Dim us As New SortedList(Of Double, IndoorUnit)
+        Dim w1 As String
+
+        ' 室内ユニットをＸ座標の昇順でソート
+        For Each iu As IndoorUnit In _ts.IndoorUnits
+            If Not us.ContainsKey(iu.Shape.Pin.X) Then
+                us.Add(iu.Shape.Pin.X, iu)
+            End If
+        Next
+
+        w1 = ""
+
+        ' エラーメッセージ送出（三分岐と同じ条件）
+        If _iuRangeRect.Top > _ouRangeRect.Bottom Then
+            w1 = _root.TextManager.GetText(TextResourceKeys.画面_メインウィンドウ, TestResourceOffsetKeys.Message, 22)
+        ElseIf us.Count < 4 Then
+            w1 = _root.TextManager.GetText(TextResourceKeys.画面_メインウィンドウ, TestResourceOffsetKeys.Message, 23)
+        End If
+
+        If w1.Length > 0 Then
+            w1 = w1 + vbCrLf + _root.TextManager.GetText(TextResourceKeys.画面_メインウィンドウ, TestResourceOffsetKeys.Message, 30)
+            MessageBox.Show(w1, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Exit Sub
+        End If
+
+        Dim o1 As OutdoorUnit = _ts.OutdoorUnits.ItemAt(0)
+
+        ' 一次分岐の高さ：室内と室外が接している場合は室外機の下、それ以外は上と下の真ん中
+        Dim y1 As Double
+        If _iuRangeRect.Top = _ouRangeRect.Bottom Then
+            y1 = o1.Shape.Pin.Y - 100 + _ouOffsetY
+        Else
+            y1 = _ouRangeRect.Bottom - (_ouRangeRect.Bottom - _iuRangeRect.Top) / 2
+        End If
+        ' 二次分岐の高さ：室内機範囲の上端
+        Dim y2 As Double = _iuRangeRect.Top - _iuOffsetY
+
+        ' 二次分岐は各組の中央、一次分岐は室外機が二つの二次分岐の間にあればその真下、なければ中央
+        Dim x2() As Double = {(us.Keys(0) + us.Keys(1)) / 2, (us.Keys(2) + us.Keys(3)) / 2}
+        Dim x1 As Double = o1.Shape.Pin.X
+        If x1 <= x2(0) OrElse x1 >= x2(1) Then x1 = (x2(0) + x2(1)) / 2
+
+        ' 室外ユニットと一次分岐を接続する冷媒配管
+        If Math.Abs(x1 - o1.Shape.Pin.X) > 0.0001 Then
+            Dim yo As Double = (o1.Shape.Pin.Y + y1) / 2
+            AddRefrigerantTube(o1.Shape.Pin, New SdoPoint(o1.Shape.Pin.X, yo), New SdoPoint(x1, yo), New SdoPoint(x1, y1))
+        Else
+            AddRefrigerantTube(o1.Shape.Pin, New SdoPoint(x1, y1))
+        End If
+
+        For k As Integer = 0 To 1
+            ' 一次分岐から二次分岐
+            AddRefrigerantTube(New SdoPoint(x1, y1), New SdoPoint(x2(k), y1), New SdoPoint(x2(k), y2))
+
+            ' 二次分岐から組の室内ユニット
+            For i As Integer = 2 * k To 2 * k + 1
+                Dim pin As SdoPoint = us.Values(i).Shape.Pin
+                AddRefrigerantTube(pin, New SdoPoint(pin.X, y2), New SdoPoint(x2(k), y2))
+            Next
+        Next
+
+    End Sub
+#End Region
+
+#Region "GHPデュアルツインの自動配管"
+
+    ''' <summary>
+    ''' GHPデュアルツインパターン（室外機4台）の自動配管を行う。室外機をＸ座標の昇順で2台ずつ組にし、
+    ''' 各組をGHPツインと同じく1台の室内機の接続点0と1に接続する（室内機が1台の場合、2組目は接続点2と3）。
+    ''' </summary>
+    Protected Sub GHPDualTwinAutoTubing()
+        Dim ous As New List(Of OutdoorUnit)
+        Dim ius As New List(Of IndoorUnit)
+
+        For Each ou As OutdoorUnit In _ts.OutdoorUnits
+            ous.Add(ou)
+        Next
+        ' 左のOUから（同じＸ座標ならY座標の小さいOUから）
+        ous.Sort(Function(a, b) If(Math.Abs(a.Shape.Pin.X - b.Shape.Pin.X) < 0.0001, a.Shape.Pin.Y.CompareTo(b.Shape.Pin.Y), a.Shape.Pin.X.CompareTo(b.Shape.Pin.X)))
+        For Each iu As IndoorUnit In _ts.IndoorUnits
+            ius.Add(iu)
+        Next
+        ius.Sort(Function(a, b) a.Shape.Pin.X.CompareTo(b.Shape.Pin.X))
+
+        ' 1台の室内機に2組つなぐ場合は接続点が4つ必要
+        If ius.Count = 1 AndAlso ius(0).Shape.FunctionPoints.Count < 4 Then
+            Dim w1 As String = _root.TextManager.GetText(TextResourceKeys.画面_メインウィンドウ, TestResourceOffsetKeys.Message, 23)
+            w1 = w1 + vbCrLf + _root.TextManager.GetText(TextResourceKeys.画面_メインウィンドウ, TestResourceOffsetKeys.Message, 30)
+            MessageBox.Show(w1, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Exit Sub
+        End If
+
+        ' 外回りの配管の位置（組ごとに10ずらす）
+        Dim tube_outdy As Double = Math.Min(_iuRangeRect.Left, _ouRangeRect.Left)
+        Dim tube_outby As Double = Math.Max(_iuRangeRect.Right, _ouRangeRect.Right)
+
+        For k As Integer = 0 To 1
+            Dim iu As IndoorUnit = ius(Math.Min(k, ius.Count - 1))
+            Dim fpBase As Integer = If(ius.Count = 1, 2 * k, 0)
+            For j As Integer = 0 To 1
+                Dim ou As OutdoorUnit = ous(2 * k + j)
+                Dim fp As SdoPoint = iu.Shape.FunctionPoints.Item(fpBase + j).Location
+                Dim yi As Double = iu.Shape.Pin.Y + 100 - _iuOffsetY - 10 * (2 * k + j)
+                If iu.Shape.Pin.Y < _ouRangeRect.Bottom Then
+                    ' 室内機が室外機より下：室外機から真下に下ろして横に引く
+                    AddRefrigerantTube(ou.Shape.Pin, New SdoPoint(ou.Shape.Pin.X, yi), New SdoPoint(fp.X, yi), fp)
+                Else
+                    ' それ以外：組の1台目は左、2台目は右の外側を回す
+                    Dim yo As Double = ou.Shape.Pin.Y - 100 + _ouOffsetY
+                    Dim edge As Double = If(j = 0, tube_outdy - 10 * k, tube_outby + 10 * k)
+                    AddRefrigerantTube(ou.Shape.Pin, New SdoPoint(ou.Shape.Pin.X, yo), New SdoPoint(edge, yo),
+                                       New SdoPoint(edge, yi), New SdoPoint(fp.X, yi), fp)
+                End If
+            Next
+        Next
+
+    End Sub
+#End Region
+
+#Region "PAC設備用の自動配管"
+
+    ''' <summary>
+    ''' PAC設備用（850・1120・1400形）の自動配管を行う。室外機1台と室内機1台を1本の冷媒配管で接続
+    ''' する。台数がそれ以外の場合は基本配管パターンとする。
+    ''' </summary>
+    Protected Sub PACFloorDuct_1Line_AutoTubing()
+        If _ts.OutdoorUnits.Count <> 1 OrElse _ts.IndoorUnits.Count <> 1 Then
+            BasicAutoTubing()
+            Exit Sub
+        End If
+
+        Dim ou As OutdoorUnit = _ts.OutdoorUnits.ItemAt(0)
+        Dim iu As IndoorUnit = _ts.IndoorUnits.ItemAt(0)
+        Dim fp As SdoPoint = iu.Shape.FunctionPoints.Item(0).Location
+        Dim yi As Double = iu.Shape.Pin.Y + 100 - _iuOffsetY
+
+        If iu.Shape.Pin.Y < _ouRangeRect.Bottom Then
+            AddRefrigerantTube(ou.Shape.Pin, New SdoPoint(ou.Shape.Pin.X, yi), New SdoPoint(fp.X, yi), fp)
+        Else
+            ' 室内機が室外機より上：外側（左）を回す
+            Dim yo As Double = ou.Shape.Pin.Y - 100 + _ouOffsetY
+            Dim edge As Double = Math.Min(_iuRangeRect.Left, _ouRangeRect.Left)
+            AddRefrigerantTube(ou.Shape.Pin, New SdoPoint(ou.Shape.Pin.X, yo), New SdoPoint(edge, yo),
+                               New SdoPoint(edge, yi), New SdoPoint(fp.X, yi), fp)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' PAC設備用（1600形）の自動配管を行う。室外機2台を1台の室内機の接続点0と1に2系統で接続する
+    ''' （GHPツインと同じ）。台数がそれ以外の場合は基本配管パターンとする。
+    ''' </summary>
+    Protected Sub PACFloorDuct_2Line_AutoTubing()
+        If _ts.OutdoorUnits.Count = 2 AndAlso _ts.IndoorUnits.Count = 1 Then
+            GHPTwinAutoTubing()
+        Else
+            BasicAutoTubing()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' 座標を順に結ぶ冷媒配管を1本追加する。
+    ''' </summary>
+    Private Function AddRefrigerantTube(ByVal ParamArray points() As SdoPoint) As Tube
+        Dim t As Tube = _ts.Tubes.Add
+        Dim tubeShape As SdoPolylineShape = _ts.SdoPage.Shapes.AddRightAnglePolylineShape(1)
+        tubeShape.Tag = t
+        t.Shape = tubeShape
+        _root.MainWindow.SdoWrapper.InitializeSpgSdoPolylineShape(tubeShape, InputModeTypes.冷媒配管, 0)
+        For Each pt As SdoPoint In points
+            tubeShape.Vertexes.Add(pt.X, pt.Y)
+        Next
+        tubeShape.Refresh()
+        Return t
+    End Function
 #End Region
 
 #Region "配管ヘッダージョイントオブジェクトの自動配管"

@@ -123,6 +123,27 @@ Namespace DocumentObjects
         End Property
 
         ''' <summary>
+        ''' The equivalent length under the names the dialogs, prints and text export read.
+        ''' </summary>
+        Public ReadOnly Property CalcLength(ByVal reiDan As CoolHeatKeys) As Decimal
+            Get
+                Return Me._equivLength(CInt(reiDan))
+            End Get
+        End Property
+
+        Public ReadOnly Property EquivalentLen(ByVal reiDan As CoolHeatKeys) As Decimal
+            Get
+                Return Me._equivLength(CInt(reiDan))
+            End Get
+        End Property
+
+        Public ReadOnly Property EqualLength(ByVal reiDan As CoolHeatKeys) As Decimal
+            Get
+                Return Me._equivLength(CInt(reiDan))
+            End Get
+        End Property
+
+        ''' <summary>
         ''' 実長
         ''' </summary>
         ''' <value></value>

@@ -110,6 +110,7 @@ Namespace DocumentObjects
             mHoseiKeisuu = Math.Round(mOndoHoseiKeisuu * mShitunaigaiHoseiKeisuu _
                                       * mSoutoutyouHoseiKeisuu, 2, MidpointRounding.AwayFromZero)
 
+            Return True
         End Function
 
 

@@ -259,7 +259,7 @@ Namespace DocumentObjects
             MyBase.Import(item)
 
             If shapeImport Then
-                If _shape Is Nothing Then _shape = _tubingSystem.SdoPage.Shapes.Add(SdoShapeTypes.sdoImage, -1, -1)
+                If _shape Is Nothing Then _shape = _tubingSystem.SdoPage.Shapes.Add(SdoShapeTypes.イメージ, -1, -1)
                 _shape.Import(item.Shape, False)
                 _shape.Refresh()
                 ' Tag links the drawn shape back to this adapter.

@@ -136,7 +136,7 @@ Namespace DocumentObjects
             ' An untitled document gets the resource text plus a counter. The counter only grows,
             ' so a number is not reused after its document closes.
             If item.FilePath.Length = 0 Then
-                item.Text = _root.TextManager.GetText(Talvato.SpgGlobalModule.TextResourceKeys.物件) & _nameNumber.ToString
+                item.Text = _root.TextManager.GetText(TextResourceKeys.物件) & _nameNumber.ToString
                 _nameNumber += 1
             End If
 

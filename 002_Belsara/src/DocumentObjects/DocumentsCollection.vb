@@ -277,6 +277,9 @@ Namespace DocumentObjects
         リニューアル判定_分岐後の主配管径エラー = 73
 
         GHP_3way_電磁弁配下の分岐 = 74
+
+        接続配管長 = 75
+        分岐端子台接続数 = 76
     End Enum
 
     ''' <summary>

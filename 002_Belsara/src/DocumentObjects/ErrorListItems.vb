@@ -12,7 +12,7 @@ Namespace DocumentObjects
         Public Function Add(ByVal errorTypeKey As ErrorListTypeKeys, ByVal message As String, Optional ByVal errorLevel As ErrorLevelKeys = ErrorLevelKeys.Exclamation, Optional ByVal obj As Object = Nothing) As ErrorListItem
             ' The item is created and registered before its fields are set. The level is
             ' Exclamation when not given.
-            Dim anItem As ErrorListItem = Add()
+            Dim anItem As ErrorListItem = MyBase.Add()
             anItem.ErrorTypeKey = errorTypeKey
             anItem.ErrorMessage = message
             anItem.ErrorLevel = errorLevel

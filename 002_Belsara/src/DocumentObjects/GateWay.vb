@@ -24,7 +24,7 @@ Namespace DocumentObjects
 
             If shapeImport Then
                 If _shape Is Nothing Then
-                    _shape = _tubingSystem.SdoPage.Shapes.Add(Belsara.DrawingObjects.SdoShapeTypes.Image)
+                    _shape = _tubingSystem.SdoPage.Shapes.Add(Belsara.DrawingObjects.SdoShapeTypes.イメージ)
                 End If
                 _shape.Import(item.Shape, False)
                 _shape.Refresh()

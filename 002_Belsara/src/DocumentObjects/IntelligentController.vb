@@ -46,7 +46,7 @@ Namespace DocumentObjects
 
             If shapeImport = True Then
                 If Me._shape Is Nothing Then
-                    Me._shape = DirectCast(Me._tubingSystem.SdoPage.Shapes.Add(SdoShapeTypes.Image, CType(-1, SdoShapeKeys), -1), SdoImageShape)
+                    Me._shape = DirectCast(Me._tubingSystem.SdoPage.Shapes.Add(SdoShapeTypes.イメージ, CType(-1, SdoShapeKeys), -1), SdoImageShape)
                 End If
                 Me._shape.Import(item.Shape, False)
                 Me._shape.Refresh()

@@ -62,7 +62,7 @@ Namespace DocumentObjects
 				If Me._shape Is Nothing Then
 					' The new shape goes on _tubingSystem's page. TubingSystem must be set before
 					' importing into an item that has no shape yet.
-					Me._shape = CType(Me._tubingSystem.SdoPage.Shapes.Add(SdoShapeTypes.ImageShape, SdoShapeKeys.None, -1), SdoImageShape)
+					Me._shape = CType(Me._tubingSystem.SdoPage.Shapes.Add(SdoShapeTypes.イメージ, SdoShapeKeys.None, -1), SdoImageShape)
 				End If
 				Me._shape.Import(item.Shape, False)
 				Me._shape.Refresh()

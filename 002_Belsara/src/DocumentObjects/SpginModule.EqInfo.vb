@@ -37,6 +37,11 @@ Namespace DocumentObjects
 		Protected _tempCapacity2() As [Decimal] = {0, 0}
 
 		''' <summary>
+		''' 機種（室内外接続容量比）による能力補正係数(%)
+		''' </summary>
+		Protected _containingCapacityRatio() As [Decimal] = {0, 0}
+
+		''' <summary>
 		''' コンストラクタ
 		''' </summary>
 		Public Sub New()
@@ -115,6 +120,27 @@ Namespace DocumentObjects
 			Set(ByVal value As [Decimal])
 				_tempCapacity2(reiDan) = value
 			End Set
+		End Property
+
+		''' <summary>
+		''' 機種（室内外接続容量比）による能力補正係数(%)
+		''' </summary>
+		Public Property ContainingCapacityRatio(ByVal reiDan As CoolHeatKeys) As [Decimal]
+			Get
+				Return _containingCapacityRatio(reiDan)
+			End Get
+			Set(ByVal value As [Decimal])
+				_containingCapacityRatio(reiDan) = value
+			End Set
+		End Property
+
+		''' <summary>
+		''' The same factor under the name the calculation table prints.
+		''' </summary>
+		Public ReadOnly Property CapaEstimationByModel(ByVal reiDan As CoolHeatKeys) As [Decimal]
+			Get
+				Return _containingCapacityRatio(reiDan)
+			End Get
 		End Property
 
 		''' <summary>
@@ -1243,7 +1269,7 @@ Namespace DocumentObjects
 					' This shape is built from the timer's own tubing system, not the
 					' collection's, because ScheduleTimers holds none. TubingSystem must be set
 					' before Import is called with shapeImport True.
-					_shape = CType(_tubingSystem.SdoPage.Shapes.Add(SdoShapeTypes.Image, SdoShapeKeys.NoShape, -1), SdoImageShape)
+					_shape = CType(_tubingSystem.SdoPage.Shapes.Add(SdoShapeTypes.イメージ, SdoShapeKeys.None, -1), SdoImageShape)
 				End If
 				_shape.Import(item.Shape, False)
 				_shape.Refresh()

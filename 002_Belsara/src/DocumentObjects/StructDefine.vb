@@ -158,6 +158,13 @@ Namespace DocumentObjects
       XmlTools.AppendValue(parent, "PointY", _point.Y.ToString)
     End Sub
 
+    Public Sub LoadXml(parent As XmlElement)
+      _type = CType(ConvertValue.ToInt(XmlTools.GetValue(parent, "Type")), InputModeTypes)
+      _tsKey = ConvertValue.ToInt(XmlTools.GetValue(parent, "SystemKey"))
+      _point = New SdoPoint(ConvertValue.ToDouble(XmlTools.GetValue(parent, "PointX")), _
+                            ConvertValue.ToDouble(XmlTools.GetValue(parent, "PointY")))
+    End Sub
+
   End Class
 
   ''' <summary>
@@ -322,7 +329,7 @@ Namespace DocumentObjects
                   End Select
                 Case 102, 14
                   Select Case dest.ShapeType
-                    Case SdoShapeTypes.Text
+                    Case SdoShapeTypes.テキスト
                         CType(dest, SdoTextShape).TextColor = Color.Black
                   End Select
               End Select
@@ -337,7 +344,7 @@ Namespace DocumentObjects
         ' Text shapes are reordered only after all shapes are copied, so the copy order does not
         ' decide their final stacking.
         For Each sh In shs
-          If sh.ShapeType = SdoShapeTypes.Text Then
+          If sh.ShapeType = SdoShapeTypes.テキスト Then
             sh.ZOrder(0)
           End If
         Next
@@ -603,7 +610,7 @@ Namespace DocumentObjects
       If shapeImport = True Then
         If _shape Is Nothing Then
           ' The tubing system must be assigned before importing with a shape, or this throws.
-          _shape = CType(_tubingSystem.SdoPage.Shapes.Add(SdoShapeTypes.Image), SdoImageShape)
+          _shape = CType(_tubingSystem.SdoPage.Shapes.Add(SdoShapeTypes.イメージ), SdoImageShape)
         End If
         _shape.Import(item.Shape, False)
         _shape.Refresh()

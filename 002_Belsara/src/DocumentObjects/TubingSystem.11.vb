@@ -149,7 +149,7 @@ Partial Friend Class TubingSystem
 
                             _lblTitle.TextFontName = SpgDrawingConfig.InformationFontName
                             _lblTitle.TextFontHeight = 18
-                            _lblTitle.PinType = SdoShapePinTypes.sdoMiddle
+                            _lblTitle.PinType = SdoShapePinTypes.CenterMiddle
 
                             ' The pin is assigned again after PinType changes, so the label is
                             ' placed by the middle pin type.
@@ -253,7 +253,7 @@ Partial Friend Class TubingSystem
 
                     _lblTitle.TextFontName = SpgDrawingConfig.InformationFontName
                     _lblTitle.TextFontHeight = 18
-                    _lblTitle.PinType = SdoShapePinTypes.sdoMiddle
+                    _lblTitle.PinType = SdoShapePinTypes.CenterMiddle
 
                     _lblTitle.Pin = New SdoPoint((_xpoints.Values(0) + _xpoints.Values(1)) / 2, _ydelta + 5)
 

@@ -42,7 +42,7 @@ Partial Friend Class TubingSystem
                 If ShapeSdoTube.LayerKey = 2 Then
                     ' Only layer-2 lines with at least two vertexes are examined, and each of
                     ' their two ends is tested as a possible junction.
-                    If ShapeSdoTube.ShapeType = SdoShapeTypes.Line Then
+                    If ShapeSdoTube.ShapeType = SdoShapeTypes.線分 Then
                         '直線の場合
 
                         If ShapeSdoTube.Vertexes.Count >= 2 Then
@@ -114,7 +114,7 @@ Partial Friend Class TubingSystem
                                         ' Any matching line adds to MatchCount, but only
                                         ' horizontal or vertical end segments fill a slot. A later
                                         ' line in the same direction replaces an earlier one.
-                                        If ShapeSdoControlWire.ShapeType = SdoShapeTypes.Line AndAlso ShapeSdoControlWire IsNot ShapeSdoTube Then
+                                        If ShapeSdoControlWire.ShapeType = SdoShapeTypes.線分 AndAlso ShapeSdoControlWire IsNot ShapeSdoTube Then
                                             'Lineの時(自分自身以外)
 
                                             '比較するLine座標の左側の座標が存在したらvertexes数を一つ数える
@@ -190,10 +190,10 @@ Partial Friend Class TubingSystem
 
                                         ' Unit images are searched first. The Controllers layer is
                                         ' only tried when no unit image lies at that point.
-                                        Dim SdoWrapper_left As SdoShape = _root.MainWindow.SdoWrapper.SearchSdoShapeEx(_sdoPage, UnitPoint_left, ReservedLayerKeys.Unit, SdoShapeTypes.Image, Nothing)
+                                        Dim SdoWrapper_left As SdoShape = _root.MainWindow.SdoWrapper.SearchSdoShapeEx(_sdoPage, UnitPoint_left, ReservedLayerKeys.Unit, SdoShapeTypes.イメージ, Nothing)
 
                                         If SdoWrapper_left Is Nothing Then
-                                            SdoWrapper_left = _root.MainWindow.SdoWrapper.SearchSdoShapeEx(_sdoPage, UnitPoint_left, ReservedLayerKeys.Controllers, SdoShapeTypes.Image, Nothing)
+                                            SdoWrapper_left = _root.MainWindow.SdoWrapper.SearchSdoShapeEx(_sdoPage, UnitPoint_left, ReservedLayerKeys.Controllers, SdoShapeTypes.イメージ, Nothing)
                                         End If
 
                                         If Not SdoWrapper_left Is Nothing Then
@@ -257,10 +257,10 @@ Partial Friend Class TubingSystem
                                             UnitPoint_left = ShapeSdoBottom.Vertexes.Item(0)
                                         End If
 
-                                        Dim SdoWrapper_left As SdoShape = _root.MainWindow.SdoWrapper.SearchSdoShapeEx(_sdoPage, UnitPoint_left, ReservedLayerKeys.Unit, SdoShapeTypes.Image, Nothing)
+                                        Dim SdoWrapper_left As SdoShape = _root.MainWindow.SdoWrapper.SearchSdoShapeEx(_sdoPage, UnitPoint_left, ReservedLayerKeys.Unit, SdoShapeTypes.イメージ, Nothing)
 
                                         If SdoWrapper_left Is Nothing Then
-                                            SdoWrapper_left = _root.MainWindow.SdoWrapper.SearchSdoShapeEx(_sdoPage, UnitPoint_left, ReservedLayerKeys.Controllers, SdoShapeTypes.Image, Nothing)
+                                            SdoWrapper_left = _root.MainWindow.SdoWrapper.SearchSdoShapeEx(_sdoPage, UnitPoint_left, ReservedLayerKeys.Controllers, SdoShapeTypes.イメージ, Nothing)
                                         End If
 
                                         If Not SdoWrapper_left Is Nothing Then
@@ -305,10 +305,10 @@ Partial Friend Class TubingSystem
                                             UnitPoint_left = ShapeSdoTop.Vertexes.Item(0)
                                         End If
 
-                                        Dim SdoWrapper_left As SdoShape = _root.MainWindow.SdoWrapper.SearchSdoShapeEx(_sdoPage, UnitPoint_left, ReservedLayerKeys.Unit, SdoShapeTypes.Image, Nothing)
+                                        Dim SdoWrapper_left As SdoShape = _root.MainWindow.SdoWrapper.SearchSdoShapeEx(_sdoPage, UnitPoint_left, ReservedLayerKeys.Unit, SdoShapeTypes.イメージ, Nothing)
 
                                         If SdoWrapper_left Is Nothing Then
-                                            SdoWrapper_left = _root.MainWindow.SdoWrapper.SearchSdoShapeEx(_sdoPage, UnitPoint_left, ReservedLayerKeys.Controllers, SdoShapeTypes.Image, Nothing)
+                                            SdoWrapper_left = _root.MainWindow.SdoWrapper.SearchSdoShapeEx(_sdoPage, UnitPoint_left, ReservedLayerKeys.Controllers, SdoShapeTypes.イメージ, Nothing)
                                         End If
 
                                         If Not SdoWrapper_left Is Nothing Then
@@ -399,7 +399,7 @@ Partial Friend Class TubingSystem
                     SdoImageShape.FunctionPoints.Clear()
 
                     SdoImageShape.FunctionPoints.Add( _
-                        SdoFunctionPointTypes.Any, _
+                        SdoFunctionPointTypes.ConnectPoint, _
                         SdoImageShape.Pin.X, _
                         SdoImageShape.Pin.Y, _
                         0, _
@@ -424,7 +424,7 @@ Partial Friend Class TubingSystem
                         ' one at the pin. For example, a pin at (400, 300) gives (390, 300) and
                         ' (410, 300).
                         SdoImageShape.FunctionPoints.Add( _
-                            SdoFunctionPointTypes.Any, _
+                            SdoFunctionPointTypes.ConnectPoint, _
                             SdoImageShape.Pin.X - 10, _
                             SdoImageShape.Pin.Y, _
                             0, _
@@ -433,7 +433,7 @@ Partial Friend Class TubingSystem
                                 )
 
                         SdoImageShape.FunctionPoints.Add( _
-                            SdoFunctionPointTypes.Any, _
+                            SdoFunctionPointTypes.ConnectPoint, _
                             SdoImageShape.Pin.X + 10, _
                             SdoImageShape.Pin.Y, _
                             0, _
@@ -460,7 +460,7 @@ Partial Friend Class TubingSystem
                                     If IndoorUnit.InItems.Count = 0 Then
 
                                         SdoImageShape.FunctionPoints.Add( _
-                                            SdoFunctionPointTypes.Any, _
+                                            SdoFunctionPointTypes.ConnectPoint, _
                                             SdoImageShape.Pin.X - 20, _
                                             SdoImageShape.Pin.Y, _
                                             0, _
@@ -469,7 +469,7 @@ Partial Friend Class TubingSystem
                                         )
 
                                         SdoImageShape.FunctionPoints.Add( _
-                                            SdoFunctionPointTypes.Any, _
+                                            SdoFunctionPointTypes.ConnectPoint, _
                                             SdoImageShape.Pin.X + 20, _
                                             SdoImageShape.Pin.Y, _
                                             0, _
@@ -485,7 +485,7 @@ Partial Friend Class TubingSystem
                                     If IndoorUnit.InItems.Count = 0 Then
 
                                         SdoImageShape.FunctionPoints.Add( _
-                                           SdoFunctionPointTypes.Any, _
+                                           SdoFunctionPointTypes.ConnectPoint, _
                                            SdoImageShape.Pin.X - 10, _
                                            SdoImageShape.Pin.Y, _
                                            0, _
@@ -494,7 +494,7 @@ Partial Friend Class TubingSystem
                                         )
 
                                         SdoImageShape.FunctionPoints.Add( _
-                                            SdoFunctionPointTypes.Any, _
+                                            SdoFunctionPointTypes.ConnectPoint, _
                                             SdoImageShape.Pin.X + 10, _
                                             SdoImageShape.Pin.Y, _
                                             0, _
@@ -510,7 +510,7 @@ Partial Friend Class TubingSystem
                         Else
                             '室内機がシングル接続の時
                             SdoImageShape.FunctionPoints.Add( _
-                                SdoFunctionPointTypes.Any, _
+                                SdoFunctionPointTypes.ConnectPoint, _
                                 SdoImageShape.Pin.X, _
                                 SdoImageShape.Pin.Y, _
                                 0, _
@@ -522,7 +522,7 @@ Partial Friend Class TubingSystem
                         'その他のシリーズは全ててシングル接続
                     Else
                         SdoImageShape.FunctionPoints.Add( _
-                            SdoFunctionPointTypes.Any, _
+                            SdoFunctionPointTypes.ConnectPoint, _
                             SdoImageShape.Pin.X, _
                             SdoImageShape.Pin.Y, _
                             0, _
@@ -546,7 +546,7 @@ Partial Friend Class TubingSystem
                     ' E形エスパシオ unit gets two more, 10 either side, for three in all.
                     SdoImageShape.FunctionPoints.Clear()
                     SdoImageShape.FunctionPoints.Add( _
-                        SdoFunctionPointTypes.Any, _
+                        SdoFunctionPointTypes.ConnectPoint, _
                         SdoImageShape.Pin.X, _
                         SdoImageShape.Pin.Y, _
                         0, _
@@ -559,7 +559,7 @@ Partial Friend Class TubingSystem
 
                         'ツインの時
                         SdoImageShape.FunctionPoints.Add( _
-                            SdoFunctionPointTypes.Any, _
+                            SdoFunctionPointTypes.ConnectPoint, _
                             SdoImageShape.Pin.X - 10, _
                             SdoImageShape.Pin.Y, _
                             0, _
@@ -569,7 +569,7 @@ Partial Friend Class TubingSystem
 
                         'ツインの時
                         SdoImageShape.FunctionPoints.Add( _
-                            SdoFunctionPointTypes.Any, _
+                            SdoFunctionPointTypes.ConnectPoint, _
                             SdoImageShape.Pin.X + 10, _
                             SdoImageShape.Pin.Y, _
                             0, _
@@ -597,7 +597,7 @@ Partial Friend Class TubingSystem
 
                         'ツインの時
                         SdoImageShape.FunctionPoints.Add( _
-                            SdoFunctionPointTypes.Any, _
+                            SdoFunctionPointTypes.ConnectPoint, _
                             SdoImageShape.Pin.X - 10, _
                             SdoImageShape.Pin.Y, _
                             0, _
@@ -607,7 +607,7 @@ Partial Friend Class TubingSystem
 
                         'ツインの時
                         SdoImageShape.FunctionPoints.Add( _
-                            SdoFunctionPointTypes.Any, _
+                            SdoFunctionPointTypes.ConnectPoint, _
                             SdoImageShape.Pin.X + 10, _
                             SdoImageShape.Pin.Y, _
                             0, _
@@ -618,7 +618,7 @@ Partial Friend Class TubingSystem
                     Else
 
                         SdoImageShape.FunctionPoints.Add( _
-                                   SdoFunctionPointTypes.Any, _
+                                   SdoFunctionPointTypes.ConnectPoint, _
                                    SdoImageShape.Pin.X, _
                                    SdoImageShape.Pin.Y, _
                                    0, _

@@ -239,7 +239,7 @@ Namespace DocumentObjects
 
                     ' The tube is found as a polyline on the refrigerant layer at the unit's pin,
                     ' so the tube must end exactly there.
-                    outdoorUnitShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, outdoorUnitItem.Shape.Pin, layerKey, SdoShapeTypes.Polyline, Nothing)
+                    outdoorUnitShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, outdoorUnitItem.Shape.Pin, layerKey, SdoShapeTypes.直角ポリライン, Nothing)
 
                     If Not outdoorUnitShape Is Nothing AndAlso TypeOf outdoorUnitShape.Tag Is Tube Then
 
@@ -257,7 +257,7 @@ Namespace DocumentObjects
                         End If
 
                         Dim unitShape As SdoShape
-                        unitShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, tmpPoint, ReservedLayerKeys.Unit, SdoShapeTypes.Rectangle, Nothing)
+                        unitShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, tmpPoint, ReservedLayerKeys.Unit, SdoShapeTypes.イメージ, Nothing)
                         If Not unitShape Is Nothing AndAlso TypeOf unitShape.Tag Is IndoorUnit Then
                             Dim indoorUnitItem As IndoorUnit = unitShape.Tag
                             ' Contains keeps the same tube from being listed twice on the indoor
@@ -288,7 +288,7 @@ Namespace DocumentObjects
                         Dim tubeItem As Tube
                         Dim p As SdoPoint
 
-                        tubeShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, f.Location, layerKey, SdoShapeTypes.Polyline, Nothing)
+                        tubeShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, f.Location, layerKey, SdoShapeTypes.直角ポリライン, Nothing)
                         If Not tubeShape Is Nothing AndAlso TypeOf tubeShape.Tag Is Tube Then
                             tubeItem = tubeShape.Tag
                             tubeItem.OutItems.Add(indoorUnitItem)
@@ -398,7 +398,7 @@ Namespace DocumentObjects
                             ' branches are flagged IsConnectOutdoorUnit.
                             For Each outdoorUnitItem As OutdoorUnit In _outdoorUnits
                                 Dim outdoorUnitShape As SdoShape
-                                outdoorUnitShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, outdoorUnitItem.Shape.Pin, layerKey, SdoShapeTypes.Polyline, Nothing)
+                                outdoorUnitShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, outdoorUnitItem.Shape.Pin, layerKey, SdoShapeTypes.直角ポリライン, Nothing)
                                 If Not outdoorUnitShape Is Nothing AndAlso TypeOf outdoorUnitShape.Tag Is Tube Then
                                     tmpTube = outdoorUnitShape.Tag
                                     tmpTube.IsConnectOutdoorUnit = True
@@ -447,7 +447,7 @@ Namespace DocumentObjects
                                             tubeItem.OutItems.Add(tmpBranch2)
 
                                             Dim tmpShape As SdoShape
-                                            tmpShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, tmpPoint, ReservedLayerKeys.Branch, SdoShapeTypes.Rectangle, Nothing)
+                                            tmpShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, tmpPoint, ReservedLayerKeys.Branch, SdoShapeTypes.イメージ, Nothing)
 
                                             If Not tmpShape Is Nothing AndAlso Not tmpShape.Tag Is Nothing AndAlso TypeOf tmpShape.Tag Is Branch Then
                                                 tmpBranch2 = tmpShape.Tag
@@ -481,7 +481,7 @@ Namespace DocumentObjects
                     ' Generic layout: each outdoor unit's tube is linked, and its far end is
                     ' recorded in t for the joining loops below.
                     Dim outdoorUnitShape As SdoShape
-                    outdoorUnitShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, outdoorUnitItem.Shape.Pin, layerKey, SdoShapeTypes.Polyline, Nothing)
+                    outdoorUnitShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, outdoorUnitItem.Shape.Pin, layerKey, SdoShapeTypes.直角ポリライン, Nothing)
 
                     If Not outdoorUnitShape Is Nothing AndAlso TypeOf outdoorUnitShape.Tag Is Tube Then
                         Dim tubeItem As Tube
@@ -521,7 +521,7 @@ Namespace DocumentObjects
                             If pointAndCount.Count = 2 Then
 
                                 Dim branchShape As SdoShape
-                                branchShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pointAndCount.Point, ReservedLayerKeys.Branch, SdoShapeTypes.Rectangle, Nothing)
+                                branchShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pointAndCount.Point, ReservedLayerKeys.Branch, SdoShapeTypes.イメージ, Nothing)
 
                                 If Not branchShape Is Nothing AndAlso TypeOf branchShape.Tag Is Branch Then
                                     Dim branchItem As Branch = branchShape.Tag
@@ -565,7 +565,7 @@ Namespace DocumentObjects
                                         ' setGroundMainTube is set.
                                         If setGroundMainTube Then
                                             Dim unitShape As SdoShape
-                                            unitShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pt, ReservedLayerKeys.Unit, SdoShapeTypes.Rectangle, Nothing)
+                                            unitShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pt, ReservedLayerKeys.Unit, SdoShapeTypes.イメージ, Nothing)
 
                                             If Not unitShape Is Nothing AndAlso TypeOf unitShape.Tag Is IndoorUnit Then
                                                 Dim indoorUnitItem As IndoorUnit = unitShape.Tag
@@ -584,7 +584,7 @@ Namespace DocumentObjects
                                 End If
                             ElseIf pointAndCount.Count = 1 Then
                                 Dim reducerShape As SdoShape
-                                reducerShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pointAndCount.Point, ReservedLayerKeys.Accessories, SdoShapeTypes.Rectangle, Nothing)
+                                reducerShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pointAndCount.Point, ReservedLayerKeys.Accessories, SdoShapeTypes.イメージ, Nothing)
                                 If Not reducerShape Is Nothing AndAlso TypeOf reducerShape.Tag Is Reducer Then
                                     Dim reducerItem As Reducer = reducerShape.Tag 'レデューサーの参照を取得
                                     For Each obj As Object In pointAndCount.Tags
@@ -634,7 +634,7 @@ Namespace DocumentObjects
                                 Dim pointAndCount As SdoPointAndCount = t(i)
                                 If pointAndCount.Count = 1 Then
                                     Dim reducerShape As SdoShape
-                                    reducerShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pointAndCount.Point, ReservedLayerKeys.Accessories, SdoShapeTypes.Rectangle, Nothing)
+                                    reducerShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pointAndCount.Point, ReservedLayerKeys.Accessories, SdoShapeTypes.イメージ, Nothing)
                                     If Not reducerShape Is Nothing AndAlso TypeOf reducerShape.Tag Is Reducer Then
                                         Dim reducerItem As Reducer = reducerShape.Tag 'レデューサーの参照を取得
                                         For Each obj As Object In pointAndCount.Tags
@@ -683,7 +683,7 @@ Namespace DocumentObjects
                     For Each reducerItem As Reducer In _reducers
 
                         Dim sdoShape2 As SdoShape
-                        sdoShape2 = sdoWrapper.SearchSdoShapeEx(_sdoPage, reducerItem.Shape.Pin, ReservedLayerKeys.RefrigerantTubing, SdoShapeTypes.Polyline, Nothing)
+                        sdoShape2 = sdoWrapper.SearchSdoShapeEx(_sdoPage, reducerItem.Shape.Pin, ReservedLayerKeys.RefrigerantTubing, SdoShapeTypes.直角ポリライン, Nothing)
 
                         If Not sdoShape2 Is Nothing AndAlso TypeOf sdoShape2.Tag Is Tube Then
 
@@ -734,7 +734,7 @@ Namespace DocumentObjects
                                 End If
 
                                 Dim sdoShape2 As SdoShape
-                                sdoShape2 = sdoWrapper.SearchSdoShapeEx(_sdoPage, p2, ReservedLayerKeys.Unit, SdoShapeTypes.Rectangle, Nothing)
+                                sdoShape2 = sdoWrapper.SearchSdoShapeEx(_sdoPage, p2, ReservedLayerKeys.Unit, SdoShapeTypes.イメージ, Nothing)
 
                                 If Not sdoShape2 Is Nothing AndAlso TypeOf sdoShape2.Tag Is OutdoorUnit Then
                                     '三方弁と室外機直結の場合、室外機に直結。このとき、チューブを主配管とする
@@ -779,7 +779,7 @@ Namespace DocumentObjects
                                     End If
 
                                     Dim sdoShape2 As SdoShape
-                                    sdoShape2 = sdoWrapper.SearchSdoShapeEx(_sdoPage, p2, ReservedLayerKeys.Unit, SdoShapeTypes.Rectangle, Nothing)
+                                    sdoShape2 = sdoWrapper.SearchSdoShapeEx(_sdoPage, p2, ReservedLayerKeys.Unit, SdoShapeTypes.イメージ, Nothing)
 
                                     If Not sdoShape2 Is Nothing AndAlso TypeOf sdoShape2.Tag Is IndoorUnit Then
 
@@ -847,7 +847,7 @@ Namespace DocumentObjects
                                             Case 10038, 15027
 
                                                 Dim eletromagneticValveShape As SdoShape
-                                                eletromagneticValveShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pointIn, ReservedLayerKeys.Accessories, SdoShapeTypes.Rectangle, Nothing)
+                                                eletromagneticValveShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pointIn, ReservedLayerKeys.Accessories, SdoShapeTypes.イメージ, Nothing)
 
                                                 If Not eletromagneticValveShape Is Nothing AndAlso TypeOf eletromagneticValveShape.Tag Is SolenoidValve Then
 
@@ -949,7 +949,7 @@ Namespace DocumentObjects
                             ' tube and point reached are recorded in t for the branch joining
                             ' below.
                             Dim unitTubeShape As SdoShape
-                            unitTubeShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, indoorUnitItem.Shape.Pin, layerKey, SdoShapeTypes.Polyline, Nothing)
+                            unitTubeShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, indoorUnitItem.Shape.Pin, layerKey, SdoShapeTypes.直角ポリライン, Nothing)
                             ' Tubes with fewer than two vertexes, or not ending exactly at the
                             ' pin, are ignored.
                             If Not unitTubeShape Is Nothing AndAlso unitTubeShape.Vertexes.Count >= 2 Then
@@ -966,7 +966,7 @@ Namespace DocumentObjects
                                     End If
 
                                     Dim shape2 As SdoShape
-                                    shape2 = sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.Rectangle, Nothing)
+                                    shape2 = sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.イメージ, Nothing)
 
                                     If Not shape2 Is Nothing Then
                                         If TypeOf shape2.Tag Is SolenoidValve Then
@@ -985,7 +985,7 @@ Namespace DocumentObjects
                                                     com = valveTubeShape.Vertexes.Item(0)
                                                 End If
                                                 Dim reducerShape As SdoShape
-                                                reducerShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.Rectangle, Nothing)
+                                                reducerShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.イメージ, Nothing)
                                                 If Not reducerShape Is Nothing AndAlso TypeOf reducerShape.Tag Is Reducer Then
                                                     Dim reducerItem As Reducer = reducerShape.Tag
                                                     ' The Contains guards keep a link from being added
@@ -1124,7 +1124,7 @@ Namespace DocumentObjects
                                     '集合電磁弁の三方側に繋がる配管の場合
                                     If tubeList.Contains(tubeItem) Then
                                         Dim csvShape As SdoShape
-                                        csvShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.Rectangle, Nothing)
+                                        csvShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.イメージ, Nothing)
                                         Dim index As Integer = 0
                                         Dim com1 As SdoPoint
                                         If TypeOf csvShape.Tag Is CompoundSolenoidValve AndAlso csvShape.SearchFunctionPoint(com, 0, False, index, com1) Then
@@ -1175,7 +1175,7 @@ Namespace DocumentObjects
                                     If pointAndCount.Count = 2 Then
 
                                         Dim branchShape As SdoShape
-                                        branchShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pointAndCount.Point, ReservedLayerKeys.Branch, SdoShapeTypes.Rectangle, Nothing)
+                                        branchShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pointAndCount.Point, ReservedLayerKeys.Branch, SdoShapeTypes.イメージ, Nothing)
 
                                         If Not branchShape Is Nothing AndAlso TypeOf branchShape.Tag Is Branch Then
                                             'ブランチの場合
@@ -1209,7 +1209,7 @@ Namespace DocumentObjects
                                                 ' one reducer followed by one reducer or solenoid
                                                 ' valve, are passed before the tip is recorded.
                                                 Dim shape3 As SdoShape
-                                                shape3 = sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.Rectangle, Nothing)
+                                                shape3 = sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.イメージ, Nothing)
 
                                                 If Not shape3 Is Nothing AndAlso Not shape3.Tag Is Nothing Then
 
@@ -1230,7 +1230,7 @@ Namespace DocumentObjects
                                                                 com = sdoShape2.Vertexes.Item(0)
                                                             End If
 
-                                                            shape3 = sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.Rectangle, Nothing)
+                                                            shape3 = sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.イメージ, Nothing)
 
                                                             If Not shape3 Is Nothing AndAlso GetObjectType(shape3.Tag) = ObjectTypeKeys.レデューサー Then
                                                                 Dim reducerItem As Reducer = shape3.Tag
@@ -1251,7 +1251,7 @@ Namespace DocumentObjects
                                                                         com = shape4.Vertexes.Item(0)
                                                                     End If
                                                                     Dim shape5 As SdoShape
-                                                                    shape5 = sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.Rectangle, Nothing)
+                                                                    shape5 = sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.イメージ, Nothing)
                                                                     If Not shape5 Is Nothing AndAlso GetObjectType(shape5.Tag) = ObjectTypeKeys.レデューサー Then
 
                                                                         Dim reducer2 As Reducer = shape5.Tag
@@ -1294,7 +1294,7 @@ Namespace DocumentObjects
                                                             End If
 
                                                             Dim shape5 As SdoShape = _
-                                                                sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.Rectangle, Nothing)
+                                                                sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.イメージ, Nothing)
 
                                                             If Not shape5 Is Nothing Then
 
@@ -1349,7 +1349,7 @@ Namespace DocumentObjects
                                                 '集合電磁弁の三方側に繋がる配管の場合
                                                 If tubeList.Contains(tubeItem) Then
                                                     Dim shape4 As SdoShape = _
-                                                        sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.Rectangle, Nothing)
+                                                        sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Accessories, SdoShapeTypes.イメージ, Nothing)
                                                     Dim index As Integer = 0
                                                     Dim tmpPoint2 As SdoPoint
 
@@ -1444,7 +1444,7 @@ Namespace DocumentObjects
                                     End If
 
                                     Dim shape5 As SdoShape
-                                    shape5 = sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Unit, SdoShapeTypes.Rectangle, Nothing)
+                                    shape5 = sdoWrapper.SearchSdoShapeEx(_sdoPage, com, ReservedLayerKeys.Unit, SdoShapeTypes.イメージ, Nothing)
                                     If Not shape5 Is Nothing AndAlso TypeOf shape5.Tag Is IceThermalStorageUnit Then
                                         Dim iceThermalStorageUnitItem As IceThermalStorageUnit = shape5.Tag
 
@@ -1495,7 +1495,7 @@ Namespace DocumentObjects
                                     iceThermalStorageUnitItem.InItems.Clear()
                                     iceThermalStorageUnitItem.OutItems.Clear()
                                     Dim foundShape As SdoShape
-                                    foundShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, iceThermalStorageUnitItem.Shape.Pin, layerKey, SdoShapeTypes.Polyline, Nothing)
+                                    foundShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, iceThermalStorageUnitItem.Shape.Pin, layerKey, SdoShapeTypes.直角ポリライン, Nothing)
                                     If Not foundShape Is Nothing AndAlso TypeOf foundShape.Tag Is Tube Then
                                         Dim tubeItem As Tube = foundShape.Tag
                                         iceThermalStorageUnitItem.OutItems.Add(tubeItem)
@@ -1532,7 +1532,7 @@ Namespace DocumentObjects
                                             If pointAndCount.Count = 2 Then
 
                                                 Dim branchShape As SdoShape
-                                                branchShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pointAndCount.Point, ReservedLayerKeys.Branch, SdoShapeTypes.Rectangle, Nothing)
+                                                branchShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pointAndCount.Point, ReservedLayerKeys.Branch, SdoShapeTypes.イメージ, Nothing)
 
                                                 If Not branchShape Is Nothing AndAlso TypeOf branchShape.Tag Is Branch Then
 
@@ -1585,7 +1585,7 @@ Namespace DocumentObjects
                                 If Not endTube Is Nothing Then
 
                                     Dim branchShape As SdoShape
-                                    branchShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pt, ReservedLayerKeys.Branch, SdoShapeTypes.Rectangle, Nothing)
+                                    branchShape = sdoWrapper.SearchSdoShapeEx(_sdoPage, pt, ReservedLayerKeys.Branch, SdoShapeTypes.イメージ, Nothing)
 
                                     If Not branchShape Is Nothing AndAlso TypeOf branchShape.Tag Is Branch Then
 

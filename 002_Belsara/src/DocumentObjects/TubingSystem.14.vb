@@ -24,8 +24,8 @@ Namespace DocumentObjects
 
                 Dim sdoShape As Belsara.DrawingObjects.SdoShape = _
                     Me.Root.MainWindow.SdoWrapper.SearchSdoShapeEx(_sdoPage, pt, _
-                    Talvato.SpgGlobalModule.ReservedLayerKeys.Branch, Belsara.DrawingObjects.SdoShapeTypes.ImageShape Or _
-                    Belsara.DrawingObjects.SdoShapeTypes.PolylineShape, Nothing)
+                    Talvato.SpgGlobalModule.ReservedLayerKeys.Branch, Belsara.DrawingObjects.SdoShapeTypes.イメージ Or _
+                    Belsara.DrawingObjects.SdoShapeTypes.直角ポリライン, Nothing)
 
                 If Not sdoShape Is Nothing Then
                     If TypeOf (sdoShape.Tag) Is Branch Then

@@ -156,7 +156,7 @@ Namespace DocumentObjects
                     With outdoorName
                         .Pin = New SdoPoint(systemBorder.X1 + 10 / 4, systemBorder.Y2 - 10 / 4)
                     End With
-                    outdoorName.PinType = SdoShapePinTypes.BottomLeft
+                    outdoorName.PinType = SdoShapePinTypes.LeftBottom
 
                     outdoorName.TextFontName = SpgDrawingConfig.InformationFontName
                     outdoorName.TextFontHeight = 18
@@ -276,7 +276,7 @@ Namespace DocumentObjects
 
                         End If
 
-                        outdoorModel.PinType = SdoShapePinTypes.TopCenter
+                        outdoorModel.PinType = SdoShapePinTypes.CenterTop
 
                         outdoorModel.TextFontName = SpgDrawingConfig.InformationFontName '"ＭＳ ゴシック"
                         outdoorModel.TextFontHeight = 18
@@ -373,7 +373,7 @@ Namespace DocumentObjects
                     If comIceUnit Is Nothing Then
                         lPin.Y = lPin.Y + pinOffset.Y
                         iceUnitModel = _sdoPage.Shapes.AddText(lPin.X, lPin.Y, strOutdoorPrintText, 108)
-                        iceUnitModel.PinType = SdoShapePinTypes.TopLeft
+                        iceUnitModel.PinType = SdoShapePinTypes.LeftTop
 
                         iceUnitModel.TextFontName = SpgDrawingConfig.InformationFontName
                         iceUnitModel.TextFontHeight = 18
@@ -463,7 +463,7 @@ Namespace DocumentObjects
                         lPin.X = lPin.X + pinOffset.X
                         lPin.Y = lPin.Y + pinOffset.Y
                         indoorModel = _sdoPage.Shapes.AddText(lPin.X, lPin.Y, strIndoorPrintText, 108)
-                        indoorModel.PinType = SdoShapePinTypes.TopLeft
+                        indoorModel.PinType = SdoShapePinTypes.LeftTop
                         indoorModel.TextFontName = SpgDrawingConfig.InformationFontName
                         indoorModel.TextFontHeight = 18
 
@@ -490,7 +490,7 @@ Namespace DocumentObjects
                     eveShp.TextFontHeight = 18
                     eveShp.FillColor = SpgDrawingConfig.PaperColor
                     eveShp.TextColor = System.Drawing.Color.DarkMagenta
-                    eveShp.PinType = SdoShapePinTypes.BottomLeft
+                    eveShp.PinType = SdoShapePinTypes.LeftBottom
                     eveShp.ZOrder(0)
                     eveShp.Refresh()
 
@@ -615,10 +615,10 @@ Namespace DocumentObjects
                     If lPin.X - 30 < 0 Then
 
                         lPin.X = lPin.X + 5
-                        brText.PinType = SdoShapePinTypes.TopLeft
+                        brText.PinType = SdoShapePinTypes.LeftTop
                     Else
                         lPin.X = lPin.X - 5
-                        brText.PinType = SdoShapePinTypes.TopRight
+                        brText.PinType = SdoShapePinTypes.RightTop
                     End If
 
                     lPin.Y = lPin.Y + 5
@@ -650,7 +650,7 @@ Namespace DocumentObjects
                     strJoText = "[" & (jt.Master.IndexOf + 1).ToString & "]"
 
                     joText = _sdoPage.Shapes.AddText(lPin.X, lPin.Y, strJoText, 14)
-                    joText.PinType = SdoShapePinTypes.CenterLeft
+                    joText.PinType = SdoShapePinTypes.LeftMiddle
                     joText.TextFontName = SpgDrawingConfig.InformationFontName '"ＭＳ ゴシック"
 
                     joText.TextFontHeight = 15
@@ -707,7 +707,7 @@ Namespace DocumentObjects
                     svText = _sdoPage.Shapes.AddText(lPin.X, lPin.Y, strSvText, 14)
 
                     '128282+配管の表記
-                    svText.PinType = SdoShapePinTypes.CenterRight
+                    svText.PinType = SdoShapePinTypes.RightMiddle
 
                     svText.TextFontName = SpgDrawingConfig.InformationFontName ''"ＭＳ ゴシック"
                     svText.TextFontHeight = 15
@@ -737,7 +737,7 @@ Namespace DocumentObjects
                     ' pin.
                     lPin.X = lPin.X - 25
                     lPin.Y = lPin.Y - 20
-                    clText.PinType = SdoShapePinTypes.TopLeft
+                    clText.PinType = SdoShapePinTypes.LeftTop
                     clText.Pin = lPin
 
                     clText.TextFontName = SpgDrawingConfig.InformationFontName '"ＭＳ ゴシック"
@@ -860,7 +860,7 @@ Namespace DocumentObjects
                         If ta.SizeText Is Nothing Then
 
                             Dim lPinType As SdoShapePinTypes
-                            lPinType = SdoShapePinTypes.TopLeft
+                            lPinType = SdoShapePinTypes.LeftTop
 
                             '文字位置の計算'
 
@@ -916,7 +916,7 @@ Namespace DocumentObjects
                             '初めて、関連付けを行う'
                             ta.SizeText = comTubeLengthText
                             'NOTE:20101108_2
-                            lengthTextSize.PinType = SdoShapePinTypes.TopLeft
+                            lengthTextSize.PinType = SdoShapePinTypes.LeftTop
 
                             '始めて作成した場合は、既存を初期化'
                             lengthPin = lengthTextSize.Pin
@@ -927,7 +927,7 @@ Namespace DocumentObjects
                             gazNameLine = New SdoPoint(lengthPin.X, lengthPin.Y - textFontHeight_Renewal)
 
                             gazNames = _sdoPage.Shapes.AddText(gazNameLine.X, gazNameLine.Y, ta.textG, 102)
-                            gazNames.PinType = SdoShapePinTypes.TopLeft
+                            gazNames.PinType = SdoShapePinTypes.LeftTop
                             gazNames.Width = lengthTextSize.Width
                             gazNames.TextFontName = textFontName_Renewal '"ＭＳ ゴシック"
                             gazNames.TextFontHeight = textFontHeight_Renewal
@@ -947,7 +947,7 @@ Namespace DocumentObjects
                             If ta.Type = TubeTypes._3Way Then
                                 disNameLine = New SdoPoint(lengthTextSize.Pin.X, gazNameLine.Y - textFontHeight_Renewal)
                                 disNames = _sdoPage.Shapes.AddText(disNameLine.X, disNameLine.Y, ta.textD, 102)
-                                disNames.PinType = SdoShapePinTypes.TopLeft
+                                disNames.PinType = SdoShapePinTypes.LeftTop
                                 disNames.Width = lengthTextSize.Width
                                 disNames.TextFontName = textFontName_Renewal '"ＭＳ ゴシック"
                                 disNames.TextFontHeight = textFontHeight_Renewal
@@ -975,7 +975,7 @@ Namespace DocumentObjects
 
 
                             liqNames = _sdoPage.Shapes.AddText(liqNameLine.X, liqNameLine.Y, ta.textL, 102)
-                            liqNames.PinType = SdoShapePinTypes.TopLeft
+                            liqNames.PinType = SdoShapePinTypes.LeftTop
                             liqNames.Width = lengthTextSize.Width
                             liqNames.TextFontName = textFontName_Renewal '"ＭＳ ゴシック"
                             liqNames.TextFontHeight = textFontHeight_Renewal
@@ -1011,7 +1011,7 @@ Namespace DocumentObjects
                             lengthTextSize.MoveLocked = False
 
                             '配管サイズテキストの位置'
-                            lengthTextSize.PinType = SdoShapePinTypes.TopLeft
+                            lengthTextSize.PinType = SdoShapePinTypes.LeftTop
 
                             lengthPin = lengthTextSize.Pin
                             gazNameLine = New SdoPoint(lengthPin.X, lengthPin.Y - textFontHeight_Renewal)
@@ -1041,7 +1041,7 @@ Namespace DocumentObjects
                             'NOTE:リニューアル表現_仕様_20120808(20120816) [3]
                             gazNames.TextColor = If(ta.gazNoMach, textColor_RenewalRed, textColor_Renewal)
                             gazNames.MoveLocked = True
-                            gazNames.PinType = SdoShapePinTypes.TopLeft
+                            gazNames.PinType = SdoShapePinTypes.LeftTop
 
                             If ta.Type = TubeTypes._3Way Then
 
@@ -1073,7 +1073,7 @@ Namespace DocumentObjects
                                 'NOTE:リニューアル表現_仕様_20120808(20120816) [3]
                                 disNames.TextColor = If(ta.disNoMatch, textColor_RenewalRed, textColor_Renewal)
                                 disNames.MoveLocked = True
-                                disNames.PinType = SdoShapePinTypes.TopLeft
+                                disNames.PinType = SdoShapePinTypes.LeftTop
 
                             End If
 
@@ -1109,7 +1109,7 @@ Namespace DocumentObjects
                             'NOTE:リニューアル表現_仕様_20120808(20120816) [3]
                             liqNames.TextColor = If(ta.liqNoMach, textColor_RenewalRed, textColor_Renewal)
                             liqNames.MoveLocked = True
-                            liqNames.PinType = SdoShapePinTypes.TopLeft
+                            liqNames.PinType = SdoShapePinTypes.LeftTop
 
                         End If
 
@@ -1217,15 +1217,15 @@ Namespace DocumentObjects
 
                                         tubePin.X = tubePin.X - 5
                                         lengthTextSize.Pin = tubePin
-                                        lengthTextSize.PinType = SdoShapePinTypes.BottomRight
-                                        lengthTextSize.TextHAligin = SdoTextHAlignTypes.Right
+                                        lengthTextSize.PinType = SdoShapePinTypes.RightBottom
+                                        lengthTextSize.TextHAligin = SdoTextHAlignTypes.右揃え
 
                                     Else
 
                                         tubePin.X = tubePin.X + 5
                                         lengthTextSize.Pin = tubePin
-                                        lengthTextSize.PinType = SdoShapePinTypes.BottomLeft
-                                        lengthTextSize.TextHAligin = SdoTextHAlignTypes.Left
+                                        lengthTextSize.PinType = SdoShapePinTypes.LeftBottom
+                                        lengthTextSize.TextHAligin = SdoTextHAlignTypes.左揃え
 
                                     End If
 
@@ -1244,7 +1244,7 @@ Namespace DocumentObjects
                                     If ta.IsMainTube Then
                                         lengthTextSize.Pin = New SdoPoint(itemHalfPoint.X, itemHalfPoint.Y - 3)
 
-                                        lengthTextSize.PinType = SdoShapePinTypes.BottomCenter
+                                        lengthTextSize.PinType = SdoShapePinTypes.CenterBottom
                                     Else
                                         If OperationMode = OperationModeKeys.リニューアル Then
                                             ' 垂直配管に隣接する配管の寸法を垂直配管と重なるようにする。
@@ -1253,7 +1253,7 @@ Namespace DocumentObjects
 
                                         lengthTextSize.Pin = New SdoPoint(itemHalfPoint.X, itemHalfPoint.Y + 3)
 
-                                        lengthTextSize.PinType = SdoShapePinTypes.TopCenter
+                                        lengthTextSize.PinType = SdoShapePinTypes.CenterTop
                                     End If
                                 Else
 
@@ -1280,7 +1280,7 @@ Namespace DocumentObjects
                                     End If
 
                                     'NOTE:寸法表記位置指定_20130422
-                                    lengthTextSize.PinType = SdoShapePinTypes.CenterLeft
+                                    lengthTextSize.PinType = SdoShapePinTypes.LeftMiddle
 
                                 End If
 
@@ -1307,12 +1307,12 @@ Namespace DocumentObjects
                             ' above. The gas and liquid pin types chosen below are derived from
                             ' the result.
                             If Me.OperationMode = OperationModeKeys.リニューアル Then
-                                If lengthTextSize.PinType = SdoShapePinTypes.BottomCenter Then lengthTextSize.PinType = SdoShapePinTypes.BottomLeft
-                                If lengthTextSize.PinType = SdoShapePinTypes.TopCenter Then lengthTextSize.PinType = SdoShapePinTypes.TopLeft
+                                If lengthTextSize.PinType = SdoShapePinTypes.CenterBottom Then lengthTextSize.PinType = SdoShapePinTypes.LeftBottom
+                                If lengthTextSize.PinType = SdoShapePinTypes.CenterTop Then lengthTextSize.PinType = SdoShapePinTypes.LeftTop
                             Else
                                 If moveFlg = False Then
-                                    If lengthTextSize.PinType = SdoShapePinTypes.BottomLeft Then lengthTextSize.PinType = SdoShapePinTypes.BottomCenter
-                                    If lengthTextSize.PinType = SdoShapePinTypes.TopLeft Then lengthTextSize.PinType = SdoShapePinTypes.TopCenter
+                                    If lengthTextSize.PinType = SdoShapePinTypes.LeftBottom Then lengthTextSize.PinType = SdoShapePinTypes.CenterBottom
+                                    If lengthTextSize.PinType = SdoShapePinTypes.LeftTop Then lengthTextSize.PinType = SdoShapePinTypes.CenterTop
                                 End If
                             End If
 
@@ -1330,13 +1330,13 @@ Namespace DocumentObjects
                                 ' A pin type outside these cases leaves the label with the pin
                                 ' type AddText gave it.
                                 Select Case lengthTextSize.PinType
-                                    Case SdoShapePinTypes.BottomLeft
-                                        gazNames.PinType = SdoShapePinTypes.BottomLeft
-                                    Case SdoShapePinTypes.CenterLeft, SdoShapePinTypes.TopLeft
-                                        gazNames.PinType = SdoShapePinTypes.TopLeft
-                                    Case SdoShapePinTypes.BottomRight
-                                        gazNames.PinType = SdoShapePinTypes.BottomRight
-                                        gazNames.TextHAligin = SdoTextHAlignTypes.Right
+                                    Case SdoShapePinTypes.LeftBottom
+                                        gazNames.PinType = SdoShapePinTypes.LeftBottom
+                                    Case SdoShapePinTypes.LeftMiddle, SdoShapePinTypes.LeftTop
+                                        gazNames.PinType = SdoShapePinTypes.LeftTop
+                                    Case SdoShapePinTypes.RightBottom
+                                        gazNames.PinType = SdoShapePinTypes.RightBottom
+                                        gazNames.TextHAligin = SdoTextHAlignTypes.右揃え
                                 End Select
 
                                 gazNames.Width = lengthTextSize.Width
@@ -1360,13 +1360,13 @@ Namespace DocumentObjects
                                 liqNames = _sdoPage.Shapes.AddText(liqNameLine.X, liqNameLine.Y, ta.textL, 102)
 
                                 Select Case lengthTextSize.PinType
-                                    Case SdoShapePinTypes.BottomLeft
-                                        liqNames.PinType = SdoShapePinTypes.BottomLeft
-                                    Case SdoShapePinTypes.CenterLeft, SdoShapePinTypes.TopLeft
-                                        liqNames.PinType = SdoShapePinTypes.TopLeft
-                                    Case SdoShapePinTypes.BottomRight
-                                        liqNames.PinType = SdoShapePinTypes.BottomRight
-                                        liqNames.TextHAligin = SdoTextHAlignTypes.Right
+                                    Case SdoShapePinTypes.LeftBottom
+                                        liqNames.PinType = SdoShapePinTypes.LeftBottom
+                                    Case SdoShapePinTypes.LeftMiddle, SdoShapePinTypes.LeftTop
+                                        liqNames.PinType = SdoShapePinTypes.LeftTop
+                                    Case SdoShapePinTypes.RightBottom
+                                        liqNames.PinType = SdoShapePinTypes.RightBottom
+                                        liqNames.TextHAligin = SdoTextHAlignTypes.右揃え
                                 End Select
 
                                 liqNames.Width = lengthTextSize.Width
@@ -1412,21 +1412,21 @@ Namespace DocumentObjects
                                 ' NOTE:配管テキスト文字の表示位置修正_20131209
                                 Select Case lengthTextSize.PinType
 
-                                    Case SdoShapePinTypes.BottomCenter
-                                        lengthTextSize.PinType = SdoShapePinTypes.BottomLeft
+                                    Case SdoShapePinTypes.CenterBottom
+                                        lengthTextSize.PinType = SdoShapePinTypes.LeftBottom
 
-                                    Case SdoShapePinTypes.TopCenter
-                                        lengthTextSize.PinType = SdoShapePinTypes.TopLeft
+                                    Case SdoShapePinTypes.CenterTop
+                                        lengthTextSize.PinType = SdoShapePinTypes.LeftTop
 
                                 End Select
                             Else
                                 If moveFlg = False Then
                                     ' NOTE:配管テキスト文字の表示位置修正_20131209
                                     Select Case lengthTextSize.PinType
-                                        Case SdoShapePinTypes.BottomLeft
-                                            lengthTextSize.PinType = SdoShapePinTypes.BottomCenter
-                                        Case SdoShapePinTypes.TopLeft
-                                            lengthTextSize.PinType = SdoShapePinTypes.TopCenter
+                                        Case SdoShapePinTypes.LeftBottom
+                                            lengthTextSize.PinType = SdoShapePinTypes.CenterBottom
+                                        Case SdoShapePinTypes.LeftTop
+                                            lengthTextSize.PinType = SdoShapePinTypes.CenterTop
                                     End Select
 
                                     ' NOTE:冷房改修時バルブと配管の文字のかぶり修正_20130222
@@ -1464,14 +1464,14 @@ Namespace DocumentObjects
                                     strLinePHeightOffset = lPin.Y - textFontHeight_Renewal
                                     Select Case lengthTextSize.PinType
 
-                                        Case SdoShapePinTypes.BottomLeft, SdoShapePinTypes.BottomRight
+                                        Case SdoShapePinTypes.LeftBottom, SdoShapePinTypes.RightBottom
 
                                             lPin = lengthTextSize.Pin
                                             strLinePHeightOffset = lPin.Y - textFontHeight_Renewal
-                                        Case SdoShapePinTypes.CenterLeft
+                                        Case SdoShapePinTypes.LeftMiddle
                                             lPin = lengthTextSize.Pin
                                             strLinePHeightOffset = lPin.Y - textFontHeight_Renewal / 2
-                                        Case SdoShapePinTypes.TopLeft
+                                        Case SdoShapePinTypes.LeftTop
                                             lPin = lengthTextSize.Pin
                                             strLinePHeightOffset = lPin.Y + textFontHeight_Renewal
                                     End Select
@@ -1510,9 +1510,9 @@ Namespace DocumentObjects
                                 ' NOTE:配管テキスト文字の表示位置修正_20131209/20140123
                                 ' NOTE:⼆分割内の寸法表示位置修正_20140123
                                 Select Case lengthTextSize.PinType
-                                    Case SdoShapePinTypes.BottomLeft : gazNames.PinType = SdoShapePinTypes.BottomLeft
-                                    Case SdoShapePinTypes.CenterLeft, SdoShapePinTypes.TopLeft : gazNames.PinType = SdoShapePinTypes.TopLeft
-                                    Case SdoShapePinTypes.BottomRight : gazNames.PinType = SdoShapePinTypes.BottomRight
+                                    Case SdoShapePinTypes.LeftBottom : gazNames.PinType = SdoShapePinTypes.LeftBottom
+                                    Case SdoShapePinTypes.LeftMiddle, SdoShapePinTypes.LeftTop : gazNames.PinType = SdoShapePinTypes.LeftTop
+                                    Case SdoShapePinTypes.RightBottom : gazNames.PinType = SdoShapePinTypes.RightBottom
                                 End Select
 
                                 If moveFlg = True Then
@@ -1556,11 +1556,11 @@ Namespace DocumentObjects
                                 ' NOTE:配管テキスト文字の表示位置修正_20131209
                                 Select Case lengthTextSize.PinType
 
-                                    Case SdoShapePinTypes.BottomLeft : liqNames.PinType = SdoShapePinTypes.BottomLeft
+                                    Case SdoShapePinTypes.LeftBottom : liqNames.PinType = SdoShapePinTypes.LeftBottom
 
-                                    Case SdoShapePinTypes.CenterLeft, SdoShapePinTypes.TopLeft : liqNames.PinType = SdoShapePinTypes.TopLeft
+                                    Case SdoShapePinTypes.LeftMiddle, SdoShapePinTypes.LeftTop : liqNames.PinType = SdoShapePinTypes.LeftTop
 
-                                    Case SdoShapePinTypes.BottomRight : liqNames.PinType = SdoShapePinTypes.BottomRight
+                                    Case SdoShapePinTypes.RightBottom : liqNames.PinType = SdoShapePinTypes.RightBottom
 
                                 End Select
 
@@ -1610,7 +1610,7 @@ Namespace DocumentObjects
                         End If
 
                         clText = _sdoPage.Shapes.AddText(lPin.X, lPin.Y, strClText, 14)
-                        clText.PinType = SdoShapePinTypes.CenterRight
+                        clText.PinType = SdoShapePinTypes.RightMiddle
                         clText.TextFontName = SpgDrawingConfig.InformationFontName
                         clText.TextFontHeight = 15
                         clText.TextColor = System.Drawing.Color.DarkGreen
@@ -1719,7 +1719,7 @@ Namespace DocumentObjects
                 Delete_Flag = False
 
                 For Each revInAddText As SdoShape In _sdoPage.Shapes
-                    If revInAddText.ShapeType = SdoShapeTypes.Text AndAlso _
+                    If revInAddText.ShapeType = SdoShapeTypes.テキスト AndAlso _
                        revInAddText.LayerKey = 102 AndAlso _
                        TypeOf (revInAddText.Tag) Is Comment AndAlso _
                        CType(revInAddText.Tag, Comment).OwnerObject Is Nothing Then

@@ -99,7 +99,7 @@ Namespace DocumentObjects
 
             'まずは選択されている室内機のリストを取得
             For Each shape In _sdoPage.Selection
-                If shape.ShapeType = SdoShapeTypes.IndoorUnit AndAlso TypeOf shape.Tag Is IndoorUnit Then
+                If shape.ShapeType = SdoShapeTypes.イメージ AndAlso TypeOf shape.Tag Is IndoorUnit Then
                     unit = DirectCast(shape.Tag, IndoorUnit)
 
                     seleList.Add(unit)
@@ -145,7 +145,7 @@ Namespace DocumentObjects
 
             'まずは選択されている室内機のリストを取得
             For Each shape In _sdoPage.Selection
-                If shape.ShapeType = SdoShapeTypes.IndoorUnit AndAlso TypeOf shape.Tag Is IndoorUnit Then
+                If shape.ShapeType = SdoShapeTypes.イメージ AndAlso TypeOf shape.Tag Is IndoorUnit Then
                     unit = DirectCast(shape.Tag, IndoorUnit)
 
                     unit.ControlWiringGroupKey = 0
@@ -304,7 +304,7 @@ Namespace DocumentObjects
                                 textShape = _sdoPage.Shapes.AddText(slushPos.X, slushPos.Y, "*" & t.ToString, ReservedLayerKeys.GroupControlWire)
                                 textShape.TextFontName = SpgDrawingConfig.InformationFontName
                                 textShape.TextFontHeight = 18
-                                textShape.PinType = SdoShapePinTypes.BottomLeft
+                                textShape.PinType = SdoShapePinTypes.LeftBottom
                                 textShape.Refresh()
 
                                 'Line用の傾斜線
@@ -331,7 +331,7 @@ Namespace DocumentObjects
                                     textShape = _sdoPage.Shapes.AddText(slushPos.X, slushPos.Y, "*" & t.ToString, ReservedLayerKeys.GroupControlWire)
                                     textShape.TextFontName = SpgDrawingConfig.InformationFontName
                                     textShape.TextFontHeight = 18
-                                    textShape.PinType = SdoShapePinTypes.BottomLeft
+                                    textShape.PinType = SdoShapePinTypes.LeftBottom
                                     textShape.Refresh()
                                 End If
 
@@ -399,7 +399,7 @@ Namespace DocumentObjects
             ' controller type returns True.
             For i As Integer = 0 To 1
                 Dim pos As SdoPoint = If(i = 0, wire.Shape.Vertexes.Item(0), wire.Shape.Vertexes.Item(wire.Shape.Vertexes.Count - 1))
-                shape = _root.MainWindow.SdoWrapper.SearchSdoShapeEx(SdoPage, pos, ReservedLayerKeys.None, SdoShapeTypes.IndoorUnit, Nothing)
+                shape = _root.MainWindow.SdoWrapper.SearchSdoShapeEx(SdoPage, pos, ReservedLayerKeys.None, SdoShapeTypes.イメージ, Nothing)
 
                 If shape IsNot Nothing AndAlso shape.Tag IsNot Nothing Then
                     Select Case GetObjectType(shape.Tag)

@@ -105,9 +105,9 @@ Namespace DocumentObjects
                         ' Pin type depends on Direction, which sets how the label is anchored
                         ' beside the slashes.
                         If linkSystem.Direction = 0 Then
-                            textShape.PinType = SdoShapePinTypes.DrawingCenterLefthHorizontalRight
+                            textShape.PinType = SdoShapePinTypes.CenterMiddle
                         Else
-                            textShape.PinType = SdoShapePinTypes.DrawingLeftCenterVertical
+                            textShape.PinType = SdoShapePinTypes.LeftMiddle
                         End If
 
                         textShape.TextFontHeight = 10
@@ -201,7 +201,7 @@ Namespace DocumentObjects
 
                         ' リモートコントローラ画像を配置する
                         imageShape = Me._sdoPage.Shapes.AddImage(point, blockSize, Me._root.ImageManager.GetImage(filename), 3)  ' イメージシェイプ追加
-                        imageShape.PinType = SdoShapePinTypes.DrawingCenter                                     ' ピンタイプ設定
+                        imageShape.PinType = SdoShapePinTypes.CenterMiddle                                     ' ピンタイプ設定
                         imageShape.Pin = point                                                                  ' ピン設定
                         imageShape.Refresh()
 
@@ -213,7 +213,7 @@ Namespace DocumentObjects
                             point.Offset(20, 0)
                             ' リモートコントローラ画像を配置する
                             imageShape = Me._sdoPage.Shapes.AddImage(point, blockSize, Me._root.ImageManager.GetImage(filename), 3)  ' イメージシェイプ追加
-                            imageShape.PinType = SdoShapePinTypes.DrawingCenter                                     ' ピンタイプ設定
+                            imageShape.PinType = SdoShapePinTypes.CenterMiddle                                     ' ピンタイプ設定
                             imageShape.Pin = point                                                                  ' ピン設定
                             imageShape.Refresh()
                         End If
@@ -229,7 +229,7 @@ Namespace DocumentObjects
                             point2.Offset(20, 0)
                             ' タイマー画像を配置する
                             imageShape = Me._sdoPage.Shapes.AddImage(point2, blockSize, Me._root.ImageManager.GetImage(filename), 3)  ' イメージシェイプ追加
-                            imageShape.PinType = SdoShapePinTypes.DrawingCenter                                     ' ピンタイプ設定
+                            imageShape.PinType = SdoShapePinTypes.CenterMiddle                                     ' ピンタイプ設定
                             imageShape.Pin = point2                                                                 ' ピン設定
                             imageShape.Refresh()
                         End If
@@ -277,7 +277,7 @@ Namespace DocumentObjects
                         filename = "relayboard_for_indoor"
                         imageShape = Me._sdoPage.Shapes.AddImage(pointControllor, blockSize, _
                                                                  Me._root.ImageManager.GetImage(filename), 3)
-                        imageShape.PinType = SdoShapePinTypes.DrawingCenter                                     ' ピンタイプ設定
+                        imageShape.PinType = SdoShapePinTypes.CenterMiddle                                     ' ピンタイプ設定
                         imageShape.Pin = pointControllor                                                        ' ピン設定
                         imageShape.Refresh()
                     End If
@@ -325,7 +325,7 @@ Namespace DocumentObjects
                     filename = "relayboard_for_outdoor"
                     imageShape = Me._sdoPage.Shapes.AddImage(pointControllor, blockSize, _
                                                              Me._root.ImageManager.GetImage(filename), 3)
-                    imageShape.PinType = SdoShapePinTypes.DrawingCenter                                     ' ピンタイプ設定
+                    imageShape.PinType = SdoShapePinTypes.CenterMiddle                                     ' ピンタイプ設定
                     imageShape.Pin = pointControllor                                                        ' ピン設定
                     imageShape.Refresh()
                 End If
@@ -372,7 +372,7 @@ Namespace DocumentObjects
 
                         ' イメージシェイプ追加
                         imageShape = _sdoPage.Shapes.AddImage(point, blockSize, Me._root.ImageManager.GetImage("s_link_adapter"), 3)
-                        imageShape.PinType = SdoShapePinTypes.DrawingCenter     ' ピンタイプ設定
+                        imageShape.PinType = SdoShapePinTypes.CenterMiddle     ' ピンタイプ設定
                         imageShape.Pin = point                                  ' ピン設定
                         imageShape.Tag = "s_link_adapter"                       ' タグ設定
 
@@ -409,14 +409,14 @@ Namespace DocumentObjects
                     imageShape = _sdoPage.Shapes.AddImage(point, Me._root.ImageManager.GetImage("amy_terminal"), 3)
                     imageShape.Width = 30
                     imageShape.Height = 30
-                    imageShape.PinType = SdoShapePinTypes.DrawingCenterTop  ' ピンタイプ設定
+                    imageShape.PinType = SdoShapePinTypes.CenterTop  ' ピンタイプ設定
                     imageShape.Refresh()
                     'テキスト追加
                     Dim labelText As String = Me._root.TextManager.GetText(TextResourceKeys.印刷_操作配線系統図, 50)
                     Dim inputTextShape As SdoTextShape = _sdoPage.Shapes.AddText(point.X, point.Y + 30, labelText, 3)
 
                     ' 文字列スタイル
-                    inputTextShape.PinType = SdoShapePinTypes.DrawingCenterTop
+                    inputTextShape.PinType = SdoShapePinTypes.CenterTop
                     inputTextShape.TextFontHeight = 18
 
                     inputTextShape.Refresh()
@@ -437,7 +437,7 @@ Namespace DocumentObjects
                             point = New SdoPoint(Iu.Shape.Pin.X + 10, Iu.Shape.Pin.Y + 10)
                             filename = "econavi_sensor"
                             imageShape = _sdoPage.Shapes.AddImage(point, blockSize, Me._root.ImageManager.GetImage(filename), 3)  ' イメージシェイプ追加
-                            imageShape.PinType = SdoShapePinTypes.DrawingCenter                                                  ' ピンタイプ設定
+                            imageShape.PinType = SdoShapePinTypes.CenterMiddle                                                  ' ピンタイプ設定
                             imageShape.Pin = point
                             imageShape.Tag = "econavi_sensor"                                                                    ' タグ設定
                             Me._sdoPage.Shapes.SetOrderFront(imageShape, Iu.Shape)                                              ' イメージの前面に配置
@@ -450,7 +450,7 @@ Namespace DocumentObjects
                             sensopoint = New SdoPoint(Iu.Shape.Pin.X - 30, Iu.Shape.Pin.Y - 70)
                             filename = "econavi_sensor"
                             imageShape = _sdoPage.Shapes.AddImage(sensopoint, blockSize, Me._root.ImageManager.GetImage(filename), 3)  ' イメージシェイプ追加
-                            imageShape.PinType = SdoShapePinTypes.DrawingCenter                                                  ' ピンタイプ設定
+                            imageShape.PinType = SdoShapePinTypes.CenterMiddle                                                  ' ピンタイプ設定
                             imageShape.Pin = sensopoint
                             Me._sdoPage.Shapes.SetOrderFront(imageShape, Iu.Shape)                                              ' イメージの前面に配置
                             imageShape.Refresh()

@@ -322,7 +322,7 @@ Namespace DocumentObjects
                     If hitFlag AndAlso firstPt.Y = secondPt.Y And firstPt.X <> secondPt.X Then
                         firstElbDirection = If(firstPt.X < secondPt.X, True, False)  '判断は左右、True: Right、False：Left
                         LeakageBreakerImage = _sdoPage.Shapes.AddImage(pt, PullboxImageSize, _root.ImageManager.GetImage("elb"), ReservedLayerKeys.PowerSupplyWiringDecoration)
-                        LeakageBreakerImage.PinType = SdoShapePinTypes.Sdo空間
+                        LeakageBreakerImage.PinType = SdoShapePinTypes.CenterMiddle
                         If firstElbDirection Then
                             ' The breaker goes on the side away from the wire, 30 from the switch
                             ' pin. A pin X of 100 with the wire heading right gives 70; heading
@@ -343,7 +343,7 @@ Namespace DocumentObjects
                         ' e.g. X 45 for a breaker at 70.
                         Dim sampAdd As SdoTextShape = _sdoPage.Shapes.AddText(pt.X, pt.Y, strText, ReservedLayerKeys.PowerSupplyWiringDecoration)
 
-                        sampAdd.PinType = SdoShapePinTypes.Sdo空間
+                        sampAdd.PinType = SdoShapePinTypes.CenterMiddle
                         sampAdd.Pin = New SdoPoint(LeakageBreakerImage.Pin.X + If(firstElbDirection, -25, +25), LeakageBreakerImage.Pin.Y)
                         sampAdd.TextFontName = SpgDrawingConfig.InformationFontName
                         sampAdd.TextFontHeight = 18
@@ -356,7 +356,7 @@ Namespace DocumentObjects
                             ' The switch text is anchored at the top of the switch, on the edge
                             ' facing the breaker.
                             sampAdd = _sdoPage.Shapes.AddText(swShape.Pin.X + If(firstElbDirection, -swShape.Width / 2, swShape.Width / 2), swShape.Pin.Y - swShape.Height / 2, strText, ReservedLayerKeys.PowerSupplyWiringDecoration)
-                            sampAdd.PinType = If(firstElbDirection, SdoShapePinTypes.中央下段, SdoShapePinTypes.左端下段)
+                            sampAdd.PinType = If(firstElbDirection, SdoShapePinTypes.CenterBottom, SdoShapePinTypes.LeftBottom)
                             sampAdd.TextFontName = SpgDrawingConfig.InformationFontName
                             sampAdd.TextFontHeight = 11
                             sampAdd.Refresh()
@@ -368,7 +368,7 @@ Namespace DocumentObjects
                             ' The breaker text sits 5 inside the breaker edge that faces the
                             ' switch.
                             sampAdd = _sdoPage.Shapes.AddText(LeakageBreakerImage.Pin.X + If(firstElbDirection, LeakageBreakerImage.Width / 2 - 5, -LeakageBreakerImage.Width / 2 + 5), LeakageBreakerImage.Pin.Y - LeakageBreakerImage.Height / 2, strText, ReservedLayerKeys.PowerSupplyWiringDecoration)
-                            sampAdd.PinType = If(firstElbDirection, SdoShapePinTypes.左端下段, SdoShapePinTypes.中央下段)
+                            sampAdd.PinType = If(firstElbDirection, SdoShapePinTypes.LeftBottom, SdoShapePinTypes.CenterBottom)
                             sampAdd.TextFontName = SpgDrawingConfig.InformationFontName
                             sampAdd.TextFontHeight = 11
                             sampAdd.Refresh()
@@ -403,7 +403,7 @@ Namespace DocumentObjects
                                 pt = New SdoPoint(pt.X, pt.Y + 10)
                             End If
                             sampAdd = _sdoPage.Shapes.AddText(pt.X, pt.Y, strText, ReservedLayerKeys.PowerSupplyWiringDecoration)
-                            sampAdd.PinType = If(direction1 = LineDirectionKeys.Vertical, SdoShapePinTypes.中央下段, SdoShapePinTypes.左段中段)
+                            sampAdd.PinType = If(direction1 = LineDirectionKeys.Vertical, SdoShapePinTypes.CenterBottom, SdoShapePinTypes.LeftMiddle)
                             sampAdd.TextFontName = SpgDrawingConfig.InformationFontName
                             sampAdd.TextFontHeight = 18
                             sampAdd.Refresh()
@@ -446,7 +446,7 @@ Namespace DocumentObjects
                     LeakageBreakerImage = _sdoPage.Shapes.AddImage(pt, PullboxImageSize, _root.ImageManager.GetImage("pullbox"), ReservedLayerKeys.PowerSupplyWiringDecoration)
                     LeakageBreakerImage.Height = 10
                     LeakageBreakerImage.Width = 10
-                    LeakageBreakerImage.PinType = SdoShapePinTypes.Sdo空間
+                    LeakageBreakerImage.PinType = SdoShapePinTypes.CenterMiddle
                     LeakageBreakerImage.Pin = New SdoPoint(currentPoint.Point.X, currentPoint.Point.Y)
                     LeakageBreakerImage.Refresh()
                 End If

@@ -113,8 +113,8 @@ Namespace DocumentObjects
                     ' far end. If the middle piece came from the 50 m rule, the run is cut again
                     ' at the old front plus middle length. For example, pieces of 10, 15 and 5 are
                     ' cut again at 25, leaving 5 behind.
-                    RemoveReducer(kvp.Value.Item(0), kvp.Value.Item(1))
-                    RemoveReducer(kvp.Key, kvp.Value.Item(0))
+                    Me.RemoveReducer(kvp.Value.Item(0), kvp.Value.Item(1))
+                    Me.RemoveReducer(kvp.Key, kvp.Value.Item(0))
                     If isMain50 Then
                         If isformerSizeUpByMain50 Then
                             setDevideReducer(kvp.Key, sumLength, rearLength, SizeUpKinds.主配管50超)
@@ -124,7 +124,7 @@ Namespace DocumentObjects
                     ' A single-reducer run whose front came from the 50 m rule is kept while that
                     ' rule still applies.
                     If isMain50 AndAlso kvp.Key.SizeUpedByMain50 Then Continue For
-                    RemoveReducer(kvp.Key, kvp.Value.Item(0))
+                    Me.RemoveReducer(kvp.Key, kvp.Value.Item(0))
                 End If
             Next
             ' Emptied so the same dictionary can collect the runs found by the allocation loop;
@@ -356,8 +356,8 @@ Namespace DocumentObjects
             Dim renewalPipe As New Dictionary(Of Integer, String())
             For Each kvp As KeyValuePair(Of Tube, List(Of Tube)) In removeReducer
                 If kvp.Value.Count = 2 Then
-                    RemoveReducer(kvp.Value.Item(0), kvp.Value.Item(1))
-                    RemoveReducer(kvp.Key, kvp.Value.Item(0))
+                    Me.RemoveReducer(kvp.Value.Item(0), kvp.Value.Item(1))
+                    Me.RemoveReducer(kvp.Key, kvp.Value.Item(0))
                     If _operationMode = SpgGlobalModule.OperationModeKeys.リニューアル Then
                         ' Existing-pipe data of the removed pieces is kept under the front pipe's
                         ' key, three values per piece in gas, discharge, liquid order. The final
@@ -366,7 +366,7 @@ Namespace DocumentObjects
                                                 kvp.Value.Item(1).RenewalDischargePipe, kvp.Value.Item(1).RenewalLiquidPipe})
                     End If
                 ElseIf kvp.Value.Count = 1 Then
-                    RemoveReducer(kvp.Key, kvp.Value.Item(0))
+                    Me.RemoveReducer(kvp.Key, kvp.Value.Item(0))
                     If _operationMode = SpgGlobalModule.OperationModeKeys.リニューアル Then
                         renewalPipe.Add(kvp.Key.Key, {kvp.Value.Item(0).RenewalGazPipe, kvp.Value.Item(0).RenewalDischargePipe, kvp.Value.Item(0).RenewalLiquidPipe})
                     End If

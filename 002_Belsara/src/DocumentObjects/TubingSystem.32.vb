@@ -406,6 +406,24 @@ Namespace DocumentObjects
             Return ot
         End Function
 
+        ' ΔL40超リストの並び順：能力の小さい順、同じ能力なら配管長の短い順
+        ' (a tube shared by several entries stays with the last one, the largest capacity)
+        Private Shared Function upDataComp(ByVal x As upData, ByVal y As upData) As Integer
+            Dim result As Integer = x.iuCapacity.CompareTo(y.iuCapacity)
+            If result = 0 Then result = x.length.CompareTo(y.length)
+            Return result
+        End Function
+
+        ' 閾値内リストの並び順：配管長の短い順
+        Private Shared Function upDataCompLength(ByVal x As upData, ByVal y As upData) As Integer
+            Return x.length.CompareTo(y.length)
+        End Function
+
+        ' ΔL40超の適用順：分岐から遠い(配管長の長い)室内機から
+        Private Shared Function userList_Sort(ByVal x As upData, ByVal y As upData) As Integer
+            Return y.length.CompareTo(x.length)
+        End Function
+
         ' 室内機を分配レデューサー削除後、分配に関係のない短い風上側から長い風上側になるように並び替える
         Private Sub GetDeltaLSizeUpList(ByVal firstBranch As Branch,
                                         ByRef overList As List(Of upData),

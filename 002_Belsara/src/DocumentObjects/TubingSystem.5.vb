@@ -258,7 +258,7 @@ Namespace DocumentObjects
                 ' outdoor unit, which is then judged by its master data.
                 Dim idou As Object = Nothing  '室内機
                 For Each sha As Belsara.DrawingObjects.SdoShape In e
-                    If sha.ShapeType = SdoShapeTypes.EpsSpg_IndoorUnit Then
+                    If sha.ShapeType = SdoShapeTypes.イメージ Then
                         '室内機
                         If TypeOf (sha.Tag) Is Talvato.SpgGlobalModule.ShapeTagItem Then
                             Dim t As Talvato.SpgGlobalModule.ShapeTagItem = DirectCast(sha.Tag, Talvato.SpgGlobalModule.ShapeTagItem)
@@ -364,7 +364,7 @@ Namespace DocumentObjects
                 Dim idou As Object = Nothing  '室内機
                 Dim Fidou As FixedIndoorUnit = Nothing
                 For Each sha As Belsara.DrawingObjects.SdoShape In e
-                    If sha.ShapeType = SdoShapeTypes.EpsSpg_IndoorUnit Then
+                    If sha.ShapeType = SdoShapeTypes.イメージ Then
                         '室内機
                         If TypeOf (sha.Tag) Is Talvato.SpgGlobalModule.ShapeTagItem Then
                             Dim t As Talvato.SpgGlobalModule.ShapeTagItem = DirectCast(sha.Tag, Talvato.SpgGlobalModule.ShapeTagItem)
@@ -501,7 +501,7 @@ Namespace DocumentObjects
                 Dim idou As Object = Nothing  '室内機
                 Dim Fidou As FixedIndoorUnit = Nothing
                 For Each sha As Belsara.DrawingObjects.SdoShape In e
-                    If sha.ShapeType = SdoShapeTypes.EpsSpg_IndoorUnit Then
+                    If sha.ShapeType = SdoShapeTypes.イメージ Then
                         '室内機
                         If TypeOf (sha.Tag) Is Talvato.SpgGlobalModule.ShapeTagItem Then
                             Dim t As Talvato.SpgGlobalModule.ShapeTagItem = DirectCast(sha.Tag, Talvato.SpgGlobalModule.ShapeTagItem)

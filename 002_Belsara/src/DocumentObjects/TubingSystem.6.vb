@@ -245,7 +245,7 @@ Namespace DocumentObjects
                 For Each sh In e
                     ' Only shapes of type 校正計測線 are counted. The tag is resolved to master data,
                     ' whether it holds a ShapeTagItem, an indoor unit or an outdoor unit.
-                    If sh.ShapeType = SdoShapeTypes.校正計測線 Then
+                    If sh.ShapeType = SdoShapeTypes.イメージ Then
                         If TypeOf sh.Tag Is ShapeTagItem Then
                             Dim t As ShapeTagItem = CType(sh.Tag, ShapeTagItem)
                             tag = t.Item

@@ -99,6 +99,36 @@ Namespace DocumentObjects
             End Get
         End Property
 
+        ''' <summary>
+        ''' The capacity ratio in percent, read as ts(ch) by the checks, dialogs and prints.
+        ''' </summary>
+        Default Public ReadOnly Property Item(ByVal reiDan As CoolHeatKeys) As Double
+            Get
+                Return CapacityRatio(reiDan)
+            End Get
+        End Property
+
+        ''' <summary>室内外能力比 (the capacity ratio under the name the text export uses)</summary>
+        Public ReadOnly Property ContainingCapacityRatio(ByVal reiDan As CoolHeatKeys) As Double
+            Get
+                Return CapacityRatio(reiDan)
+            End Get
+        End Property
+
+        ''' <summary>The capacity ratio printed on the system diagram.</summary>
+        Public ReadOnly Property Hp(ByVal reiDan As CoolHeatKeys) As Double
+            Get
+                Return CapacityRatio(reiDan)
+            End Get
+        End Property
+
+        ''' <summary>The capacity ratio shown in the actual-capacity dialog.</summary>
+        Public ReadOnly Property USRCP(ByVal reiDan As CoolHeatKeys) As Double
+            Get
+                Return CapacityRatio(reiDan)
+            End Get
+        End Property
+
         Public ReadOnly Property MainTube As Tube
             Get
                 Return _mainTube

@@ -572,7 +572,7 @@ Partial Class TubingSystem
                 End If
             Case ObjectTypeKeys.分岐菅
                 Dim TypedObj As Branch = startObj
-                For Each Item In TypedObj.OutItems
+                For Each Item As Object In TypedObj.OutItems
                     ' A branch outlet tube connected to an ice thermal storage unit is not
                     ' followed, so indoor units behind it are not collected.
                     Dim helf As Boolean = False
@@ -587,7 +587,7 @@ Partial Class TubingSystem
                 Next
             Case ObjectTypeKeys.ヘッダー
                 Dim TypedObj As HeaderJoint = startObj
-                For Each Item In TypedObj.OutItems
+                For Each Item As Object In TypedObj.OutItems
                     result.AddRange(GetBottomConnectedIndoorUnits(Item))
                 Next
             Case ObjectTypeKeys.電磁弁
@@ -602,7 +602,7 @@ Partial Class TubingSystem
                 End If
             Case ObjectTypeKeys.集合電磁弁
                 Dim TypedObj As CompoundSolenoidValve = startObj
-                For Each Item In TypedObj.OutItems
+                For Each Item As Object In TypedObj.OutItems
                     result.AddRange(GetBottomConnectedIndoorUnits(Item))
                 Next
                 ' Units behind Out3WayTube are added after those behind the ordinary outputs.
@@ -619,7 +619,7 @@ Partial Class TubingSystem
                 result.Add(TypedObj)
             Case ObjectTypeKeys.トリプル
                 Dim TypedObj As TripleBranch = startObj
-                For Each Item In TypedObj.OutItems
+                For Each Item As Object In TypedObj.OutItems
                     result.AddRange(GetBottomConnectedIndoorUnits(Item))
                 Next
         End Select

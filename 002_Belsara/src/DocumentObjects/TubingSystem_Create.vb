@@ -178,6 +178,8 @@ Partial Friend Class TubingSystem
     End Sub
 
     Private Sub ResetSizeUpedByDeltaL(ByRef tb As Tube)
+        ' The tube is now upsized as a main tube, so it no longer counts as a ΔL40 size-up.
+        tb.SizeUpedByDeltaL = False
     End Sub
 
     '配管分割処理

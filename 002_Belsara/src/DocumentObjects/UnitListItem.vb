@@ -67,6 +67,17 @@ Namespace DocumentObjects
             End Set
         End Property
         ''' <summary>
+        ''' The count under the name the print of the total table reads.
+        ''' </summary>
+        Public Property Item(tubingSystemKey As Integer) As Integer
+            Get
+                Return Count(tubingSystemKey)
+            End Get
+            Set(value As Integer)
+                Count(tubingSystemKey) = value
+            End Set
+        End Property
+        ''' <summary>
         ''' Like Count, a read adds a 0.0 entry for a new key.
         ''' </summary>
         Public Overloads Property Length(tubingSystemKey As Integer) As Double

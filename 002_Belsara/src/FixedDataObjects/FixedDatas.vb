@@ -223,6 +223,7 @@ Namespace FixedDataObjects
             SolenoidValves = New FixedSolenoidValves(_dbcon)
             BallValves = New FixedBallValves(_dbcon)
             RAPValves = New FixedRAPValves(_dbcon)
+            EEEValves = New FixedEEEValves(_dbcon)
             TubingSizePossibleRange = New FixedTubingSizePossibleRange(_dbcon)
             IceThermalStorageUnits = New FixedIceThermalStorageUnits(_dbcon)
             CompoundSolenoidValves = New FixedCompoundSolenoidValves(_dbcon)

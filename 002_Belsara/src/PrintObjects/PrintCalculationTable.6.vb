@@ -623,15 +623,15 @@ Namespace PrintObjects
             ' 横線を出力する。
             g.DrawLine(_linePen, _
                     _colsC(CColKeys.空気条件_温湿度).Left, _
-                    _currentY + (_normalFontHeight * 2) + (_normalFontTopSpace * 1.5), _
+                    _currentY + (_normalFontHeight * 2) + (_normalFontTopSpace * 1.5F), _
                     _colsC(CColKeys.空気条件_補正係数).Right, _
-                    _currentY + (_normalFontHeight * 2) + (_normalFontTopSpace * 1.5))
+                    _currentY + (_normalFontHeight * 2) + (_normalFontTopSpace * 1.5F))
 
             g.DrawLine(_linePen, _
                     _colsC(CColKeys.配管相当長_高低差).Left, _
-                    _currentY + (_normalFontHeight * 2) + (_normalFontTopSpace * 1.5), _
+                    _currentY + (_normalFontHeight * 2) + (_normalFontTopSpace * 1.5F), _
                     _colsC(CColKeys.配管相当長_補正係数).Right, _
-                    _currentY + (_normalFontHeight * 2) + (_normalFontTopSpace * 1.5))
+                    _currentY + (_normalFontHeight * 2) + (_normalFontTopSpace * 1.5F))
 
             ' This advances by 3 font heights plus 3 top spaces. For example, with height 12 and
             ' top space 2, the header block is 42 high. The outer rectangle below uses that

@@ -52,6 +52,27 @@ Namespace PrintObjects
             Right
         End Enum
 
+        ''' <summary>
+        ''' コンストラクタ
+        ''' </summary>
+        ''' <param name="root">ルートオブジェクト</param>
+        ''' <param name="documentName">印刷の名前</param>
+        ''' <remarks></remarks>
+        Protected Sub New(ByVal root As Root, ByVal documentName As String)
+            Me._root = root
+            Me._document = root.ActiveDocument
+            Me._pd = New System.Drawing.Printing.PrintDocument
+            Me._pd.DocumentName = documentName
+            Me._linePen = New Pen(Color.Black)
+
+            ' フォントサイズは"."区切りで保存されている
+            Dim fontName As String = root.TextManager.GetText(TextResourceKeys.DefaultPrintFont)
+            Dim titleFontSize As Single = Single.Parse(root.TextManager.GetText(TextResourceKeys.DefaultPrintTitleFontSize), Globalization.CultureInfo.InvariantCulture)
+            Dim normalFontSize As Single = Single.Parse(root.TextManager.GetText(TextResourceKeys.DefaultPrintFontSize), Globalization.CultureInfo.InvariantCulture)
+            Me._titleFont = New Font(fontName, titleFontSize * Me.GetFontRate())
+            Me._normalFont = New Font(fontName, normalFontSize * Me.GetFontRate())
+        End Sub
+
         ''' <summary>PrintPage発生</summary>
         ''' <remarks></remarks>
         Protected MustOverride Sub PrintPageEventHandler(ByVal sender As Object, ByVal e As PrintPageEventArgs)

@@ -428,23 +428,23 @@ Namespace PrintObjects
                     g.DrawLine(_linePen, _infoArea.Left, _currentY + _normalFontHeight * 4, _infoArea.Right, _currentY + _normalFontHeight * 4)
 
 
-                    dispString = _root.TextManager.GetText(Talvato.SpgGlobalModule.TextResourceKeys.印刷_冷媒配管系統図, TestResourceOffsetKeys.Base, 41)
+                    dispString = _root.TextManager.GetText(TextResourceKeys.印刷_冷媒配管系統図, TestResourceOffsetKeys.Base, 41)
                     _textSize = g.MeasureString(dispString, _normalFont)
                     g.DrawString(dispString, _normalFont, Brushes.Black, SplitColumnsHeaders(RenewalTubeColumnsHeader.液管サイズ).Left + (SplitColumnsHeaders(RenewalTubeColumnsHeader.液管サイズ).Width + SplitColumnsHeaders(RenewalTubeColumnsHeader.追加冷媒量).Width - _textSize.Width) / 2, _currentY + _normalFontMarginTop)
 
-                    dispString = _root.TextManager.GetText(Talvato.SpgGlobalModule.TextResourceKeys.印刷_冷媒配管系統図, TestResourceOffsetKeys.Base, 50)
+                    dispString = _root.TextManager.GetText(TextResourceKeys.印刷_冷媒配管系統図, TestResourceOffsetKeys.Base, 50)
                     _textSize = g.MeasureString(dispString, _normalFont)
                     g.DrawString(dispString, _normalFont, Brushes.Black, SplitColumnsHeaders(RenewalTubeColumnsHeader.液管サイズ).Left + (SplitColumnsHeaders(RenewalTubeColumnsHeader.液管サイズ).Width + SplitColumnsHeaders(RenewalTubeColumnsHeader.追加冷媒量).Width - _textSize.Width) / 2, _currentY + _normalFontHeight + _normalFontMarginTop)
 
-                    dispString = _root.TextManager.GetText(Talvato.SpgGlobalModule.TextResourceKeys.印刷_冷媒配管系統図, TestResourceOffsetKeys.Base, 51)
+                    dispString = _root.TextManager.GetText(TextResourceKeys.印刷_冷媒配管系統図, TestResourceOffsetKeys.Base, 51)
                     _textSize = g.MeasureString(dispString, _normalFont)
                     g.DrawString(dispString, _normalFont, Brushes.Black, SplitColumnsHeaders(RenewalTubeColumnsHeader.液管サイズ).Left + (SplitColumnsHeaders(RenewalTubeColumnsHeader.液管サイズ).Width + SplitColumnsHeaders(RenewalTubeColumnsHeader.追加冷媒量).Width - _textSize.Width) / 2, _currentY + _normalFontHeight * 2 + _normalFontMarginTop)
 
-                    dispString = _root.TextManager.GetText(Talvato.SpgGlobalModule.TextResourceKeys.印刷_冷媒配管系統図, TestResourceOffsetKeys.Base, 52)
+                    dispString = _root.TextManager.GetText(TextResourceKeys.印刷_冷媒配管系統図, TestResourceOffsetKeys.Base, 52)
                     _textSize = g.MeasureString(dispString, _normalFont)
                     g.DrawString(dispString, _normalFont, Brushes.Black, SplitColumnsHeaders(RenewalTubeColumnsHeader.液管サイズ).Left + (SplitColumnsHeaders(RenewalTubeColumnsHeader.液管サイズ).Width + SplitColumnsHeaders(RenewalTubeColumnsHeader.追加冷媒量).Width - _textSize.Width) / 2, _currentY + _normalFontHeight * 3 + _normalFontMarginTop)
 
-                    dispString = _root.TextManager.GetText(Talvato.SpgGlobalModule.TextResourceKeys.印刷_冷媒配管系統図, TestResourceOffsetKeys.Base, 44)
+                    dispString = _root.TextManager.GetText(TextResourceKeys.印刷_冷媒配管系統図, TestResourceOffsetKeys.Base, 44)
                     _textSize = g.MeasureString(dispString, _normalFont)
                     g.DrawString(dispString, _normalFont, Brushes.Black, SplitColumnsHeaders(RenewalTubeColumnsHeader.液管サイズ).Left + (SplitColumnsHeaders(RenewalTubeColumnsHeader.液管サイズ).Width + SplitColumnsHeaders(RenewalTubeColumnsHeader.追加冷媒量).Width - _textSize.Width) / 2, _currentY + _normalFontHeight * 4 + _normalFontMarginTop)
 

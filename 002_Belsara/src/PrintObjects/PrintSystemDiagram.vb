@@ -93,6 +93,8 @@ Namespace PrintObjects
             For Each layer As SdoLayer In sdoPage.Layers
                 layer.FunctionPointsVisible = False
             Next
+            ' 印刷する系統図の図形を作成
+            Me._printItem.InitShapes(sdoPage.Shapes, sdoPage)
             ' Distinct diagram types, in order of first appearance among the details.
             Me._usedDiagrams = New List(Of InputModeTypes)
             For Each detail As PrintItemDetail In Me._printItem.Details
@@ -161,7 +163,164 @@ Namespace PrintObjects
             Me._pageNumber = 0
             Me._systemIndex = 0
             Me._lastPrintedBlockKey = PrintBlockKeys.None
+            Me._lastPageBreak = PrintBlockKeys.None
         End Sub
+
+        ''' <summary>
+        ''' 系統図の印刷イベントハンドラー
+        ''' </summary>
+        ''' <remarks>
+        ''' The page is split into the diagram on the left (square, like the print item's sheet) and
+        ''' the tables on the right. Each table block is measured first; a block that would run past
+        ''' the bottom moves to the next page, except the first block of a page, which is drawn
+        ''' anyway so a block taller than a page cannot stop the printing.
+        ''' </remarks>
+        Protected Overrides Sub PrintPageEventHandler(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+            Dim drawArea As RectangleF = Me.GetDrawArea(e)
+            Me._pageNumber += 1
+
+            Me._textSize = e.Graphics.MeasureString("M", Me._normalFont)
+            Me._normalFontWidth = Me._textSize.Width
+            ' A row is the text height plus 15%, and the text sits in the middle of the row.
+            Me._normalFontHeight = Me._textSize.Height * 1.15F
+            Me._normalFontMarginTop = Me._textSize.Height * 0.075F
+
+            ' 系統図領域と情報領域
+            Dim graphSize As Single = Math.Min(drawArea.Height, drawArea.Width * 0.6F)
+            Me._graphArea = New RectangleF(drawArea.Left, drawArea.Top, graphSize, graphSize)
+            Me._infoArea = New RectangleF(Me._graphArea.Right + Me._normalFontWidth, _
+                                          drawArea.Top + Me._textSize.Height, _
+                                          drawArea.Right - Me._graphArea.Right - Me._normalFontWidth, _
+                                          drawArea.Bottom - drawArea.Top - Me._textSize.Height)
+
+            ' 2ページ目以降はオプションの設定により系統図かコメントを印刷する
+            If Me._pageNumber = 1 OrElse Me._root.AppConfig.SystemDiagramPrintMode = SystemDiagramPrintModeKeys.系統図 Then
+                Me.DrawSystemDiagram(e)
+            Else
+                Dim comment As String = "系統図は「" & _pageHeader & "1」を参照してください。"
+                Dim format As New StringFormat
+                format.Alignment = StringAlignment.Center
+                format.LineAlignment = StringAlignment.Center
+                e.Graphics.DrawString(comment, Me._titleFont, Brushes.Black, Me._graphArea, format)
+                e.Graphics.DrawRectangle(Me._linePen, Me._graphArea.Left, Me._graphArea.Top, Me._graphArea.Width, Me._graphArea.Height)
+            End If
+
+            Me.SetTitle(e)
+            e.HasMorePages = False
+            For Each key As PrintBlockKeys In [Enum].GetValues(GetType(PrintBlockKeys))
+                If key <= Me._lastPrintedBlockKey OrElse key = PrintBlockKeys.タイトル Then Continue For
+                If Me.IsPrintBlock(key) Then
+                    ' 限界濃度と備考は測らずに印刷する
+                    If key = PrintBlockKeys.限界濃度 Then
+                        Me.SetLimitDensity(e)
+                    ElseIf key = PrintBlockKeys.備考 Then
+                        Me.SetNote(e)
+                    Else
+                        If Me.SetBlock(key, e, True) > Me._infoArea.Bottom AndAlso Me._lastPageBreak <> key Then
+                            '改ページ
+                            Me._lastPageBreak = key
+                            e.HasMorePages = True
+                            Exit For
+                        End If
+                        Me.SetBlock(key, e, False)
+                    End If
+                End If
+                Me._lastPrintedBlockKey = key
+            Next
+
+            If Not e.HasMorePages Then
+                ' 最終ページ
+                If Me._outputMode = OutputModes.Preview Then
+                    Me.PerformPageCountRefresh()
+                End If
+                ' 次の印刷(プレビュー後の印刷など)は最初のブロックから
+                Me._lastPrintedBlockKey = PrintBlockKeys.None
+                Me._lastPageBreak = PrintBlockKeys.None
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' 系統図を系統図領域に描画する
+        ''' </summary>
+        Private Sub DrawSystemDiagram(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+            Dim page As SdoPage = Me._sdoWrapper.Pages.ItemAt(0)
+            Dim worldSize As SdoSize = page.PaperWorldSize
+            Dim state As GraphicsState = e.Graphics.Save()
+            ' The world is drawn from device (0, 0), so the origin moves to the diagram area.
+            e.Graphics.TranslateTransform(Me._graphArea.Left, Me._graphArea.Top)
+            e.Graphics.SetClip(New RectangleF(0, 0, Me._graphArea.Width, Me._graphArea.Height))
+            Using sdoGraphics As New SdoGraphics()
+                sdoGraphics.Allocate(Me._graphArea.Size, e.Graphics)
+                ' World Y grows upward, so the top of the sheet is its height.
+                sdoGraphics.ViewWorldLeft = 0
+                sdoGraphics.ViewWorldTop = worldSize.Height
+                sdoGraphics.ViewWorldWidth = worldSize.Width
+                sdoGraphics.ViewWorldHeight = worldSize.Height
+                Using drawArgs As New SdoShapeDrawArgs(sdoGraphics)
+                    drawArgs.PrintMode = True
+                    drawArgs.PaperDraw = False
+                    drawArgs.GridDraw = False
+                    drawArgs.FunctionPointsDraw = False
+                    drawArgs.StartingPointDraw = False
+                    drawArgs.Monochrome = Not Me._root.AppConfig.Print_ColorMode
+                    page.Draw(drawArgs)
+                End Using
+            End Using
+            e.Graphics.Restore(state)
+            e.Graphics.DrawRectangle(Me._linePen, Me._graphArea.Left, Me._graphArea.Top, Me._graphArea.Width, Me._graphArea.Height)
+        End Sub
+
+        ''' <summary>
+        ''' ブロックを印刷するかどうか(系統図の種類とオプションの系統図出力項目による)
+        ''' </summary>
+        Private Function IsPrintBlock(ByVal key As PrintBlockKeys) As Boolean
+            Select Case key
+                Case PrintBlockKeys.備考
+                    Return True
+                Case PrintBlockKeys.限界濃度, PrintBlockKeys.Renewal_配管サイズ判定結果, PrintBlockKeys.Renewal_冷凍機油追加チャージ量
+                    Return Me._usedDiagrams.Contains(InputModeTypes.冷媒配管)
+                Case PrintBlockKeys.配管サイズ, PrintBlockKeys.Renewal_配管サイズ
+                    Return Me.IsPrintSection(InputModeTypes.冷媒配管, SystemDiagramSectionKeys.冷媒配管_配管サイズ)
+                Case PrintBlockKeys.配管長チェック
+                    Return Me.IsPrintSection(InputModeTypes.冷媒配管, SystemDiagramSectionKeys.冷媒配管_配管長チェック)
+                Case PrintBlockKeys.継手リスト
+                    Return Me.IsPrintSection(InputModeTypes.冷媒配管, SystemDiagramSectionKeys.冷媒配管_継ぎ手一覧)
+                Case PrintBlockKeys.機器リスト
+                    Return Me.IsPrintSection(InputModeTypes.冷媒配管, SystemDiagramSectionKeys.冷媒配管_機器一覧)
+                Case PrintBlockKeys.操作配線線種
+                    Return Me.IsPrintSection(InputModeTypes.操作配線, SystemDiagramSectionKeys.操作配線_線種)
+                Case PrintBlockKeys.コントローラ一覧
+                    Return Me.IsPrintSection(InputModeTypes.操作配線, SystemDiagramSectionKeys.操作配線_コントローラ一覧)
+                Case PrintBlockKeys.配線部材等の名称, PrintBlockKeys.電源配線線種, PrintBlockKeys.電源線こう長
+                    Return Me._usedDiagrams.Contains(InputModeTypes.電源配線)
+            End Select
+            Return False
+        End Function
+
+        Private Function IsPrintSection(ByVal diagram As InputModeTypes, ByVal section As SystemDiagramSectionKeys) As Boolean
+            Return Me._usedDiagrams.Contains(diagram) AndAlso Me._root.AppConfig.PrintSystemDiagramSection(section)
+        End Function
+
+        ''' <summary>
+        ''' ブロックを印刷する。getBlockSizeがTrueなら印刷せずに下端のY座標だけを返す
+        ''' </summary>
+        Private Function SetBlock(ByVal key As PrintBlockKeys, ByVal e As System.Drawing.Printing.PrintPageEventArgs, ByVal getBlockSize As Boolean) As Single
+            Select Case key
+                Case PrintBlockKeys.配管サイズ : Return Me.SetTubingSize(e, getBlockSize)
+                Case PrintBlockKeys.Renewal_配管サイズ : Return Me.SetRenewalTubingSize(e, getBlockSize)
+                Case PrintBlockKeys.Renewal_配管サイズ判定結果 : Return Me.SetRenewalSizeJudgeResult(e, getBlockSize)
+                Case PrintBlockKeys.Renewal_冷凍機油追加チャージ量 : Return Me.SetRenewalOilAddVolumes(e, getBlockSize)
+                Case PrintBlockKeys.配管長チェック : Return Me.SetRefrigerantTubingLength(e, getBlockSize)
+                Case PrintBlockKeys.継手リスト : Return Me.SetJointType(e, getBlockSize)
+                Case PrintBlockKeys.機器リスト : Return Me.SetUnitList(e, getBlockSize)
+                Case PrintBlockKeys.操作配線線種 : Return Me.SetControlWireType(e, getBlockSize)
+                Case PrintBlockKeys.コントローラ一覧 : Return Me.SetController(e, getBlockSize)
+                Case PrintBlockKeys.配線部材等の名称 : Return Me.SetPowerSupplyWiringMark(e, getBlockSize)
+                Case PrintBlockKeys.電源配線線種 : Return Me.SetPowerSupplyWireType(e, getBlockSize)
+                Case PrintBlockKeys.電源線こう長 : Return Me.SetPowerSupplyWireWidth(e, getBlockSize)
+            End Select
+            Return 0
+        End Function
 
         Private Sub SetTitle(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
             Dim g As Graphics = e.Graphics
@@ -320,10 +479,10 @@ Namespace PrintObjects
                             If tubingSystem.OutdoorUnitDivision Is Nothing = False Then
                                 If tubingSystem.OutdoorUnitDivision.CalcPatternKey = CalcPatternKeys.能力計算DLL Then
                                     text = Me._root.TextManager.GetFormattedText(50339, _
-                                                                                 tubingSystem.Hp(SpgGlobalModule.CoolHeatKeys.冷房).ToString("0.00"), _
-                                                                                 tubingSystem.Hp(SpgGlobalModule.CoolHeatKeys.暖房).ToString("0.00"))
+                                                                                 tubingSystem.Hp(CoolHeatKeys.冷房).ToString("0.00"), _
+                                                                                 tubingSystem.Hp(CoolHeatKeys.暖房).ToString("0.00"))
                                 Else
-                                    text = tubingSystem.Hp(SpgGlobalModule.CoolHeatKeys.冷房).ToString("0.00") & "%"
+                                    text = tubingSystem.Hp(CoolHeatKeys.冷房).ToString("0.00") & "%"
                                 End If
                             End If
                     End Select

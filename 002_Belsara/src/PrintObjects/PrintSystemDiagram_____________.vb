@@ -63,7 +63,7 @@ Partial Class PrintSystemDiagram
                 Dim cnt As Integer = 0
                 Dim addmessage As String = "・分岐後主管サイズは、主管サイズを超えないこと。" & vbNewLine & "・既設の冷媒配管は第1種冷媒配管もしくはそれ以上の設計圧力であること。" & vbNewLine & "・分岐管の最高使用圧力は3.3MPa以上であること。または、当社純正品であること。" & vbNewLine & "  純正品を使用する場合は下記の継手種類品番を参照ください。"
                 For Each keyTubingSystem As KeyValuePair(Of Integer, TubingSystem) In _usedTubingSystems
-                    If keyTubingSystem.Value.OperationMode = SpgGlobalModule.OperationModeKeys.リニューアル Then
+                    If keyTubingSystem.Value.OperationMode = OperationModeKeys.リニューアル Then
                         cnt += 1
                     End If
                 Next

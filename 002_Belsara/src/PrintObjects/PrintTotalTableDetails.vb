@@ -354,7 +354,7 @@ Namespace PrintObjects
                         Case TitleColumns.周波数
                             ' Prints the enum member name, so renaming a CycleKeys member changes
                             ' the printed text.
-                            value = CType(_document.Properties.Cycle, SpgGlobalModule.CycleKeys).ToString
+                            value = CType(_document.Properties.Cycle, CycleKeys).ToString
                     End Select
                     _textSize = .MeasureString(value, _normalFont)
                     If i = TitleColumns.物件名称 Or i = TitleColumns.周波数 Then

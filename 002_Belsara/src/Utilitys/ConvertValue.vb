@@ -7,6 +7,7 @@ Namespace Utilitys
     ''' Nothing, blank and unparsable text all give 0, so "0" cannot be told from invalid input. The
     ''' other To* functions follow the same rule with their own zero or False.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToInt(ByVal s As String) As Integer
       Dim ret As Integer = 0
       If (s Is Nothing) OrElse (s.Trim.Length = 0) Then
@@ -35,6 +36,7 @@ Namespace Utilitys
       Return ret
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToDouble(ByVal s As String) As Double
       Dim ret As Double = 0
       If (s Is Nothing) OrElse (s.Trim.Length = 0) Then
@@ -44,6 +46,7 @@ Namespace Utilitys
       Return ret
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToBool(ByVal s As String) As Boolean
       Dim ret As Boolean = False
       If (s Is Nothing) OrElse (s.Trim.Length = 0) Then

@@ -1,0 +1,157 @@
+' Stand-in for System.Data.OleDb (Mono's is not implemented and the Jet provider is Windows
+' only), compiled into the program so that its own OleDb calls bind to these classes. The
+' program's SQL runs as it stands on SQLite through Mono.Data.Sqlite. The database is the file
+' the connection string's Data Source names (backslashes read as folder separators); when that
+' file is missing and a SQL script of the same name plus ".sql" lies beside it, the script is
+' run once into an in-memory database that every connection to that name shares. Values come
+' back typed by the declared column types described in stubs/README.md.
+
+Namespace Global.System.Data.OleDb
+
+    Public Class OleDbConnection
+        Implements IDisposable
+
+        Private Shared ReadOnly _scriptDatabases As New Dictionary(Of String, Mono.Data.Sqlite.SqliteConnection)(StringComparer.Ordinal)
+        Private _sqlite As Mono.Data.Sqlite.SqliteConnection
+        Private _state As ConnectionState = ConnectionState.Closed
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(connectionString As String)
+            Me.ConnectionString = connectionString
+        End Sub
+
+        Public Property ConnectionString As String = ""
+
+        Public ReadOnly Property State As ConnectionState
+            Get
+                Return _state
+            End Get
+        End Property
+
+        ''' <summary>The Data Source named in the connection string, as a path of this system.</summary>
+        Public ReadOnly Property DataSource As String
+            Get
+                For Each part As String In ConnectionString.Split(";"c)
+                    Dim eq As Integer = part.IndexOf("="c)
+                    If eq > 0 AndAlso String.Equals(part.Substring(0, eq).Trim(), "Data Source", StringComparison.OrdinalIgnoreCase) Then
+                        Return part.Substring(eq + 1).Trim().Trim(""""c).Replace("\"c, IO.Path.DirectorySeparatorChar)
+                    End If
+                Next
+                Return ""
+            End Get
+        End Property
+
+        Public Sub Open()
+            If _state = ConnectionState.Open Then Throw New InvalidOperationException("The connection is already open.")
+            Dim path As String = DataSource
+            If IO.File.Exists(path) Then
+                _sqlite = New Mono.Data.Sqlite.SqliteConnection("Data Source=" & path & ";Read Only=True;FailIfMissing=True")
+                _sqlite.Open()
+            ElseIf IO.File.Exists(path & ".sql") Then
+                _sqlite = ScriptDatabase(path & ".sql")
+            Else
+                Throw New OleDbException("Could not find file '" & path & "'.")
+            End If
+            _state = ConnectionState.Open
+        End Sub
+
+        ''' <summary>The shared in-memory database built from a SQL script.</summary>
+        Private Shared Function ScriptDatabase(scriptPath As String) As Mono.Data.Sqlite.SqliteConnection
+            Dim full As String = IO.Path.GetFullPath(scriptPath)
+            SyncLock _scriptDatabases
+                Dim db As Mono.Data.Sqlite.SqliteConnection = Nothing
+                If Not _scriptDatabases.TryGetValue(full, db) Then
+                    db = New Mono.Data.Sqlite.SqliteConnection("Data Source=:memory:")
+                    db.Open()
+                    Using cmd As New Mono.Data.Sqlite.SqliteCommand(IO.File.ReadAllText(full, Text.Encoding.UTF8), db)
+                        cmd.ExecuteNonQuery()
+                    End Using
+                    _scriptDatabases.Add(full, db)
+                End If
+                Return db
+            End SyncLock
+        End Function
+
+        Public Sub Close()
+            If _sqlite IsNot Nothing AndAlso Not _scriptDatabases.ContainsValue(_sqlite) Then _sqlite.Dispose()
+            _sqlite = Nothing
+            _state = ConnectionState.Closed
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Close()
+        End Sub
+
+        ''' <summary>Runs a query and returns its rows, read to the end, with Access's value types.</summary>
+        Friend Function Query(sql As String) As OleDbDataReader
+            If _state <> ConnectionState.Open Then Throw New InvalidOperationException("ExecuteReader requires an open connection.")
+            Dim names As New List(Of String)
+            Dim types As New List(Of Type)
+            Dim rows As New List(Of Object())
+            ' A database built from a script is one connection shared by every OleDbConnection.
+            SyncLock _sqlite
+                Try
+                    Using cmd As New Mono.Data.Sqlite.SqliteCommand(sql, _sqlite)
+                        Using rd As Mono.Data.Sqlite.SqliteDataReader = cmd.ExecuteReader()
+                            For i As Integer = 0 To rd.FieldCount - 1
+                                names.Add(rd.GetName(i))
+                                types.Add(AccessType(rd.GetDataTypeName(i)))
+                            Next
+                            While rd.Read()
+                                Dim values(rd.FieldCount - 1) As Object
+                                For i As Integer = 0 To rd.FieldCount - 1
+                                    values(i) = ToAccessValue(rd, i, types(i))
+                                Next
+                                rows.Add(values)
+                            End While
+                        End Using
+                    End Using
+                Catch ex As Mono.Data.Sqlite.SqliteException
+                    Throw New OleDbException(ex.Message, ex)
+                End Try
+            End SyncLock
+            Return New OleDbDataReader(names, types, rows)
+        End Function
+
+        ''' <summary>The .NET type Access gives a column of this declared type (see stubs/README.md).</summary>
+        Friend Shared Function AccessType(declared As String) As Type
+            Select Case If(declared, "").Trim().ToUpperInvariant()
+                Case "LONG" : Return GetType(Integer)
+                Case "SHORT" : Return GetType(Short)
+                Case "BYTE" : Return GetType(Byte)
+                Case "DOUBLE" : Return GetType(Double)
+                Case "SINGLE" : Return GetType(Single)
+                Case "CURRENCY", "DECIMAL" : Return GetType(Decimal)
+                Case "BIT" : Return GetType(Boolean)
+                Case "TEXT", "MEMO" : Return GetType(String)
+                Case "DATETIME" : Return GetType(DateTime)
+                Case Else : Return GetType(Object)
+            End Select
+        End Function
+
+        Private Shared Function ToAccessValue(rd As Mono.Data.Sqlite.SqliteDataReader, i As Integer, t As Type) As Object
+            If rd.IsDBNull(i) Then Return DBNull.Value
+            If t Is GetType(String) Then Return rd.GetString(i)
+            If t Is GetType(DateTime) Then Return Convert.ToDateTime(rd.GetValue(i), Globalization.CultureInfo.InvariantCulture)
+            Dim v As Object = rd.GetValue(i)
+            If t Is GetType(Object) Then Return v
+            If t Is GetType(Boolean) AndAlso TypeOf v Is String Then Return Boolean.Parse(CStr(v))
+            Return Convert.ChangeType(v, t, Globalization.CultureInfo.InvariantCulture)
+        End Function
+    End Class
+
+    Public Class OleDbException
+        Inherits Exception
+
+        Public Sub New(message As String)
+            MyBase.New(message)
+        End Sub
+
+        Public Sub New(message As String, inner As Exception)
+            MyBase.New(message, inner)
+        End Sub
+    End Class
+
+End Namespace

@@ -1,0 +1,343 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports System.Xml
+Imports Belsara.DrawingObjects
+Imports Xunit
+
+Namespace DrawingLibrary
+
+    ''' <summary>
+    ''' The drawing library's jobs, driven the way the program drives them: a root with a page,
+    ''' shapes added in code, saved and loaded as XML, edited and undone, copied and pasted with
+    ''' the mouse, zoomed, and exported to DXF.
+    ''' </summary>
+    Public Class DrawingJobTests
+
+        Private Shared Function NewPage(root As SdoRoot) As SdoPage
+            Return root.Pages.Add()
+        End Function
+
+        ''' <summary>A page shown in a panel, as SdoWrapperBase.AddSdoPage hosts it.</summary>
+        Private Shared Function NewWindowPage(root As SdoRoot) As SdoPage
+            Dim page As SdoPage = root.Pages.Add()
+            Dim panel As New Panel With {.Size = New Size(640, 480)}
+            page.OwnerContainer = panel
+            page.Activate()
+            Return page
+        End Function
+
+        Private Shared Sub Mouse(page As SdoPage, method As String, button As MouseButtons, world As SdoPoint)
+            Dim p As Point = page.ScreenGraphics.GetDevicePoint(world)
+            Dim args As New MouseEventArgs(button, 1, p.X, p.Y, 0)
+            GetType(Control).GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(page.WindowClient, New Object() {args})
+        End Sub
+
+        Private Shared Sub Click(page As SdoPage, world As SdoPoint)
+            Mouse(page, "OnMouseMove", MouseButtons.None, world)
+            Mouse(page, "OnMouseDown", MouseButtons.Left, world)
+            Mouse(page, "OnMouseUp", MouseButtons.Left, world)
+        End Sub
+
+        <Fact>
+        Public Sub ShapesSavedToXmlLoadBackEqual()
+            Using root As New SdoRoot
+                Dim page As SdoPage = NewPage(root)
+                page.Shapes.AddLine(0, 0, 100, 50)
+                page.Shapes.AddRectangle(10, 10, 60, 40).Angle = 30
+                page.Shapes.AddCircle(200, 200, 25)
+                page.Shapes.AddArc(300, 300, 350, 300, 300, 350, 50)
+                page.Shapes.AddEllipse(0, 100, 80, 140)
+                Dim polyline As SdoPolylineShape = page.Shapes.AddPolyline()
+                polyline.Vertexes.Add(0, 0)
+                polyline.Vertexes.Add(40, 0)
+                polyline.Vertexes.Add(40, 40)
+                polyline.FunctionPoints.Add(New SdoFunctionPoint(SdoFunctionPointTypes.LocationPoint, New SdoPoint(40, 40), 0, True, "end", Nothing))
+                polyline.Refresh()
+                page.Shapes.AddText(5, 5, "label")
+                page.GridVisible = True
+                page.PaperKey = SdoPaperKeys.A3
+
+                Dim doc As XmlDocument = Utilitys.XmlTools.CreateXmlDocument()
+                Dim elem As XmlElement = doc.CreateElement("Page")
+                doc.AppendChild(elem)
+                page.AppendXml(elem)
+
+                Dim loaded As SdoPage = NewPage(root)
+                loaded.LoadXml(elem, Globalization.CultureInfo.InvariantCulture)
+
+                Assert.Equal(SdoPaperKeys.A3, loaded.PaperKey)
+                Assert.True(loaded.GridVisible)
+                Assert.Equal(page.Shapes.Count, loaded.Shapes.Count)
+                For Each shape As SdoShape In page.Shapes
+                    Dim copy As SdoShape = loaded.Shapes(shape.Key)
+                    Assert.Equal(shape.ShapeType, copy.ShapeType)
+                    Assert.True(shape.Compare(copy), shape.ShapeType.ToString())
+                    Assert.Equal(shape.WorkDatas.Count, copy.WorkDatas.Count)
+                Next
+                Dim point As SdoFunctionPoint = loaded.Shapes(polyline.Key).FunctionPoints.Item(0)
+                Assert.Equal(SdoFunctionPointTypes.LocationPoint, point.Type)
+                Assert.True(point.PageLink)
+                Assert.Equal("end", point.Note)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub DeletedShapeComesBackOnUndoAndGoesAgainOnRedo()
+            Using root As New SdoRoot
+                Dim page As SdoPage = NewPage(root)
+                Dim line As SdoLineShape = page.Shapes.AddLine(0, 0, 100, 50)
+                Dim key As SdoShapeKeys = line.Key
+                line.Select()
+
+                page.Delete()
+                Assert.False(page.Shapes.Contains(key))
+                Assert.True(page.CanUndo())
+
+                page.Undo()
+                Assert.True(page.Shapes.Contains(key))
+                Assert.Equal(New SdoPoint(100, 50), page.Shapes(key).Vertexes(1))
+                Assert.True(page.CanRedo())
+
+                page.Redo()
+                Assert.False(page.Shapes.Contains(key))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub HandleDragResizesAndUndoRestores()
+            Using root As New SdoRoot
+                Dim page As SdoPage = NewWindowPage(root)
+                Dim rect As SdoRectangleShape = page.Shapes.AddRectangle(0, 0, 100, 50)
+                rect.Select()
+                page.Draw()
+                Dim corner As New SdoPoint(100, 50)
+
+                ' Drag the right-top handle 20 units right and 10 up.
+                Mouse(page, "OnMouseMove", MouseButtons.None, corner)
+                Mouse(page, "OnMouseDown", MouseButtons.Left, corner)
+                Dim target As New SdoPoint(120, 60)
+                Mouse(page, "OnMouseMove", MouseButtons.Left, target)
+                Mouse(page, "OnMouseUp", MouseButtons.Left, target)
+
+                Assert.Equal(120, rect.Width, 0)
+                Assert.Equal(60, rect.Height, 0)
+                Assert.True(rect.Pin.Identical(0, 0))
+
+                page.Undo()
+                Dim restored As SdoShape = page.Shapes(rect.Key)
+                Assert.Equal(100, restored.Width, 6)
+                Assert.Equal(50, restored.Height, 6)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub CopiedSelectionPastesWhereClicked()
+            Using root As New SdoRoot
+                Dim page As SdoPage = NewWindowPage(root)
+                Dim circle As SdoCircleShape = page.Shapes.AddCircle(50, 50, 10)
+                circle.Select()
+                Assert.True(page.CanCopy())
+
+                page.Copy()
+                Assert.Equal(1, root.ClipboardPage.Shapes.Count)
+                page.Paste()
+                Assert.Equal(SdoActionModes.貼り付け, page.ActionMode)
+                Click(page, New SdoPoint(150, 80))
+
+                Assert.Equal(2, page.Shapes.Count)
+                Dim pasted As SdoShape = page.Shapes.Last()
+                Assert.Equal(SdoShapeTypes.円, pasted.ShapeType)
+                Assert.Equal(150, pasted.Center.X, 0)
+                Assert.Equal(80, pasted.Center.Y, 0)
+                Assert.Equal(10, pasted.Radius, 6)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ZoomChangesTheVisibleWorldArea()
+            Using root As New SdoRoot
+                Dim page As SdoPage = NewWindowPage(root)
+                Dim zoomed As Integer = 0
+                AddHandler page.ZoomChanged, Sub(s, e) zoomed += 1
+                page.SetZoom(100, New Point(0, 0))
+                Dim width100 As Double = page.ScreenGraphics.ViewWorldWidth
+
+                page.SetZoom(200, page.ScreenGraphics.ViewDeviceCenter)
+                Assert.Equal(200, page.Zoom, 6)
+                Assert.Equal(width100 / 2, page.ScreenGraphics.ViewWorldWidth, 6)
+                Dim area As SdoRectRegion = page.ScreenGraphics.ViewAreaOptimized
+                Assert.Equal(page.ScreenGraphics.ViewWorldWidth, area.X2 - area.X1, 6)
+
+                page.ZoomOut(2)
+                Assert.Equal(100, page.Zoom, 6)
+                Assert.True(zoomed >= 2)
+
+                ' Area zoom: two clicks span the rectangle that then fills the view.
+                page.OperationMode = SdoOperationModes.AreaZoom
+                Assert.Same(SdoConstants.AreaZoomCursor, page.WindowClient.Cursor)
+                Dim view As SdoRectRegion = page.ScreenGraphics.ViewAreaOptimized
+                Dim corner1 As New SdoPoint(view.X1 + 100, view.Y1 + 100)
+                Dim corner2 As New SdoPoint(view.X1 + 180, view.Y1 + 160)
+                Click(page, corner1)
+                Click(page, corner2)
+                Assert.True(page.Zoom > 100)
+                Dim zoomedArea As SdoRectRegion = page.ScreenGraphics.ViewAreaOptimized
+                Assert.True(SdoTools.PointInRect(zoomedArea, corner1.X + 40, corner1.Y + 30))
+                Assert.Equal(SdoOperationModes.Shape, page.OperationMode)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub PageExportedToDxfReadsBackItsEntities()
+            Dim template As String = FindRepoFile("002_Belsara/src/MasterData/ACLT2000.dxf")
+            Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "h2_export_" & Guid.NewGuid().ToString("N") & ".dxf")
+            Try
+                Using root As New SdoRoot
+                    Dim page As SdoPage = NewPage(root)
+                    page.Layers.Add(5, "Tubing")
+                    page.Shapes.AddLine(0, 0, 100, 0, 5).LineColor = Color.Red
+                    page.Shapes.AddCircle(50, 50, 20, 5)
+                    page.Shapes.AddText(10, 10, "ABC", 5)
+
+                    Dim stream As New DirectDXFStream
+                    stream.LoadFile(template)
+                    Dim pageDxf As New DirectDXFforPage(page)
+                    pageDxf.Append(stream, exportFile)
+                    Assert.True(stream.SaveFile(exportFile))
+                    stream.Dispose()
+
+                    Dim text As String = IO.File.ReadAllText(exportFile)
+                    Assert.Contains(vbLf & "LINE", text.Replace(vbCr, ""))
+                    Assert.Contains(vbLf & "CIRCLE", text.Replace(vbCr, ""))
+
+                    Dim readBack As New DirectDXFStream
+                    readBack.LoadFile(exportFile)
+                    Dim loaded As SdoPage = NewPage(root)
+                    Dim loader As New DirectDXFforPage(loaded)
+                    loader.Load(readBack)
+                    readBack.Dispose()
+
+                    Dim types As New List(Of SdoShapeTypes)
+                    For Each shape As SdoShape In loaded.Shapes
+                        types.Add(shape.ShapeType)
+                    Next
+                    Assert.Contains(SdoShapeTypes.線分, types)
+                    Assert.Contains(SdoShapeTypes.円, types)
+                    Assert.Contains(SdoShapeTypes.テキスト, types)
+                    Dim circle As SdoShape = loaded.Shapes.GetTopMostDrawShape(SdoShapeTypes.円)
+                    Assert.Equal(20, circle.Radius, 3)
+                End Using
+            Finally
+                If IO.File.Exists(exportFile) Then IO.File.Delete(exportFile)
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub JwwDrawingLoadsItsLineAndCircle()
+            Dim jwwFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "h2_import_" & Guid.NewGuid().ToString("N") & ".jww")
+            Try
+                WriteJww(jwwFile)
+                Using root As New SdoRoot
+                    Dim stream As New DirectJWWStream
+                    Assert.True(stream.LoadFile(jwwFile))
+                    Assert.Equal(1, stream.Items.DrawData.DataSet.LineDataCount)
+                    Assert.Equal(1, stream.Items.DrawData.DataSet.CircleArcDataCount)
+
+                    Dim page As SdoPage = NewPage(root)
+                    Dim loader As New DirectJWWforPage(page)
+                    Assert.True(loader.Load(New Panel, stream))
+
+                    ' The drawing is moved so its lower-left corner (10, 20) lands on the origin.
+                    Dim line As SdoShape = page.Shapes.GetTopMostDrawShape(SdoShapeTypes.線分)
+                    Near(New SdoPoint(0, 0), line.Vertexes(0))
+                    Near(New SdoPoint(100, 50), line.Vertexes(1))
+                    Dim circle As SdoShape = page.Shapes.GetTopMostDrawShape(SdoShapeTypes.円)
+                    Near(New SdoPoint(40, 30), circle.Center)
+                    Assert.Equal(25, circle.Radius, 6)
+                End Using
+            Finally
+                If IO.File.Exists(jwwFile) Then IO.File.Delete(jwwFile)
+            End Try
+        End Sub
+
+        Private Shared Sub Near(expected As SdoPoint, actual As SdoPoint)
+            Assert.Equal(expected.X, actual.X, 6)
+            Assert.Equal(expected.Y, actual.Y, 6)
+        End Sub
+
+        ''' <summary>
+        ''' A version 3.51 JWW file in the field order DirectJWWStream reads: an all-default header
+        ''' with scale 1, then one line (CDataSen) and one full circle (CDataEnko), and no lists.
+        ''' </summary>
+        Private Shared Sub WriteJww(path As String)
+            Using w As New IO.BinaryWriter(IO.File.Create(path))
+                Dim ints = Sub(n As Integer)
+                               For k As Integer = 1 To n : w.Write(0I) : Next
+                           End Sub
+                Dim dbls = Sub(n As Integer)
+                               For k As Integer = 1 To n : w.Write(0.0R) : Next
+                           End Sub
+                Dim texts = Sub(n As Integer)
+                                For k As Integer = 1 To n : w.Write(CByte(0)) : Next
+                            End Sub
+                Dim repeat = Sub(n As Integer, body As Action)
+                                 For k As Integer = 1 To n : body() : Next
+                             End Sub
+                w.Write(System.Text.Encoding.ASCII.GetBytes("JwwData."))
+                w.Write(351I)
+                texts(1)
+                ints(2)
+                repeat(16, Sub()
+                               ints(2) : w.Write(1.0R) : ints(1) : ints(32)
+                           End Sub)
+                ints(14) : ints(5) : ints(1) : ints(1)
+                dbls(3) : ints(2) : dbls(5)
+                texts(256) : texts(16)
+                dbls(2) : ints(1) : dbls(1)
+                dbls(2) : ints(1) : dbls(6)
+                repeat(8, Sub()
+                              dbls(3) : ints(1)
+                          End Sub)
+                dbls(3) : ints(1) : dbls(3) : ints(1)
+                dbls(10) : dbls(1)
+                ints(20)
+                repeat(10, Sub()
+                               ints(2) : dbls(1)
+                           End Sub)
+                ints(32) : ints(25) : ints(16)
+                ints(16) : dbls(9) : ints(2)
+                repeat(10, Sub()
+                               dbls(3) : ints(1)
+                           End Sub)
+                dbls(3) : ints(2) : dbls(2) : ints(1)
+                dbls(3) : dbls(3)
+
+                Dim prefix = Sub(className As String)
+                                 w.Write(CShort(-1)) : w.Write(CShort(0))
+                                 w.Write(CShort(className.Length)) : w.Write(System.Text.Encoding.ASCII.GetBytes(className))
+                                 w.Write(0I) : w.Write(CByte(1))
+                                 For k As Integer = 1 To 5 : w.Write(CShort(0)) : Next
+                             End Sub
+                w.Write(CShort(2))
+                prefix("CDataSen")
+                w.Write(10.0R) : w.Write(20.0R) : w.Write(110.0R) : w.Write(70.0R)
+                prefix("CDataEnko")
+                w.Write(50.0R) : w.Write(50.0R) : w.Write(25.0R) : w.Write(0.0R) : w.Write(2 * Math.PI) : w.Write(0.0R) : w.Write(1.0R) : w.Write(1I)
+                w.Write(CShort(0))
+            End Using
+        End Sub
+
+        Friend Shared Function FindRepoFile(relative As String) As String
+            Dim dir As New IO.DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+            While dir IsNot Nothing
+                Dim candidate As String = IO.Path.Combine(dir.FullName, relative)
+                If IO.File.Exists(candidate) Then Return candidate
+                dir = dir.Parent
+            End While
+            Throw New IO.FileNotFoundException(relative)
+        End Function
+
+    End Class
+
+End Namespace
