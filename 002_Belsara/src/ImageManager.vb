@@ -18,8 +18,9 @@ Public Class ImageManager
     Public Sub New()
         _images = New Hashtable()
         ' Only PNG files exactly one level below this folder are read. If the folder is missing,
-        ' GetDirectories throws and construction fails.
-        Dim folder As String = Application.StartupPath & "\Pictures"
+        ' GetDirectories throws and construction fails. The folder is the program's own, which is
+        ' also where it lies when a test host runs the program's code.
+        Dim folder As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Pictures")
         Dim subfolders As String()
         Dim file As String
         Dim img As Image = Nothing

@@ -290,6 +290,17 @@ Partial Friend Class MainWindow
 
 
     ''' <summary>
+    ''' Without a window manager (Mono under Xvfb) a shown window is not activated by itself, so the
+    ''' delayed start-up of the first Activated is run here when it has not run yet.
+    ''' </summary>
+    Private Sub MainWindow_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
+        If _initializeActivated Then
+            Me.OnActivated(EventArgs.Empty)
+        End If
+    End Sub
+
+
+    ''' <summary>
     ''' メインウィンドウのDragDropイベントが発生したときの処理を行います。
     ''' </summary>
     Private Sub MainWindow_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragDrop

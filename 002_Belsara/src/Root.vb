@@ -198,10 +198,11 @@ Class Root
     Me._textManager.Dispose()
     Me._textManager = Nothing
 
-    ' _imageManager is set only by InitializeImageManager, so that call must have happened during
-    ' the session.
-    Me._imageManager.Dispose()
-    Me._imageManager = Nothing
+    ' _imageManager is set only by InitializeImageManager, at the main window's first activation.
+    If Me._imageManager IsNot Nothing Then
+      Me._imageManager.Dispose()
+      Me._imageManager = Nothing
+    End If
 
 
   End Sub

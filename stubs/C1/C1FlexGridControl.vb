@@ -412,9 +412,27 @@ Namespace C1.Win.C1FlexGrid
 #Region "Geometry"
 
         Friend Sub LayoutChanged()
-            If Not _redraw OrElse _rows Is Nothing OrElse _cols Is Nothing Then Return
+            If _rows Is Nothing OrElse _cols Is Nothing Then Return
+            KeepCursorInside()
+            If Not _redraw Then Return
             UpdateScrollBars()
             Invalidate()
+        End Sub
+
+        ''' <summary>
+        ''' Keeps the cursor on a scrollable cell: the first one while it has none, the nearest
+        ''' one after rows or columns go; -1 while the grid has no scrollable cell.
+        ''' </summary>
+        Private Sub KeepCursorInside()
+            If _rows.Count <= _rows.Fixed OrElse _cols.Count <= _cols.Fixed Then
+                _row = -1
+                _col = -1
+            Else
+                _row = If(_row < _rows.Fixed, _rows.Fixed, Math.Min(_row, _rows.Count - 1))
+                _col = If(_col < _cols.Fixed, _cols.Fixed, Math.Min(_col, _cols.Count - 1))
+            End If
+            _rowSel = _row
+            _colSel = If(SelectionMode = SelectionModeEnum.Row AndAlso _row >= 0, _cols.Count - 1, _col)
         End Sub
 
         Private ReadOnly Property BorderWidth As Integer
@@ -796,9 +814,6 @@ Namespace C1.Win.C1FlexGrid
 
         Protected Overrides Sub OnGotFocus(e As EventArgs)
             MyBase.OnGotFocus(e)
-            If _row < 0 AndAlso _rows.Count > _rows.Fixed AndAlso _cols.Count > _cols.Fixed Then
-                [Select](_rows.Fixed, _cols.Fixed)
-            End If
             Invalidate()
         End Sub
 

@@ -971,6 +971,7 @@ INSERT INTO [Text] ([ID], [Text]) VALUES (70723, 'ToolStripButton3');
 INSERT INTO [Text] ([ID], [Text]) VALUES (70724, 'ToolStripButton4');
 INSERT INTO [Text] ([ID], [Text]) VALUES (70725, 'Zoom:');
 INSERT INTO [Text] ([ID], [Text]) VALUES (70726, 'Size:');
+INSERT INTO [Text] ([ID], [Text]) VALUES (70901, '$$1 を削除しますか？');
 INSERT INTO [Text] ([ID], [Text]) VALUES (71000, 'Print ItemProperty');
 INSERT INTO [Text] ([ID], [Text]) VALUES (71020, 'OK');
 INSERT INTO [Text] ([ID], [Text]) VALUES (71021, 'Cancel');
