@@ -18,8 +18,10 @@ Public Class ImageManager
     Public Sub New()
         _images = New Hashtable()
         ' Only PNG files exactly one level below this folder are read. If the folder is missing,
-        ' GetDirectories throws and construction fails. The folder is the program's own, which is
-        ' also where it lies when a test host runs the program's code.
+        ' GetDirectories throws and construction fails. The paths found are handed to the image
+        ' decoder as they are, so they are joined with the system's own separator. The program's
+        ' folder is taken from the application domain, the same folder as StartupPath unless a test
+        ' host runs the program's code.
         Dim folder As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Pictures")
         Dim subfolders As String()
         Dim file As String

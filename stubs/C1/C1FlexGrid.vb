@@ -8,9 +8,9 @@
 ' lines and lines starting with "'" are skipped. Names and values are case-insensitive.
 '
 ' ColumnInfo
-'   first line:  Count=<columns>;Fixed=<fixed columns>[;Rows=<rows>][;RowsFixed=<fixed rows>][;DefaultWidth=<px>]
+'   first line:  Count=<columns>;Fixed=<fixed columns> (fixed rows: 1 unless the code sets Rows.Fixed)
 '   other lines: <column index>:<key>=<value>;<key>=<value>...
-'     keys: Width (pixels), Caption (text of row 0), Name, TextAlign (a TextAlignEnum name such
+'     keys: Width (pixels), Caption (text of row 0), TextAlign (a TextAlignEnum name such
 '     as CenterCenter), DataType (a type name such as System.Int32 or System.String), EditMask
 '     (one "&" per allowed character), Visible, AllowEditing, AllowMerging (True/False)
 '   example:
@@ -353,13 +353,6 @@ Namespace C1.Win.C1FlexGrid
 
         Public Property UserData As Object
         Public Property AllowEditing As Boolean = True
-        Public Property AllowMerging As Boolean
-
-        Public ReadOnly Property Index As Integer
-            Get
-                Return _grid.Rows.IndexOf(Me)
-            End Get
-        End Property
 
         Public Property Height As Integer
             Get
@@ -415,18 +408,11 @@ Namespace C1.Win.C1FlexGrid
             _grid = grid
         End Sub
 
-        Public Property Name As String
         Public Property Caption As String
         Public Property DataType As Type
         Public Property EditMask As String
         Public Property AllowEditing As Boolean = True
         Public Property AllowMerging As Boolean
-
-        Public ReadOnly Property Index As Integer
-            Get
-                Return _grid.Cols.IndexOf(Me)
-            End Get
-        End Property
 
         Public Property Width As Integer
             Get
@@ -543,15 +529,6 @@ Namespace C1.Win.C1FlexGrid
             End Get
         End Property
 
-        Public Function IndexOf(row As Row) As Integer
-            Return _list.IndexOf(row)
-        End Function
-
-        Public Function Add() As Row
-            Count += 1
-            Return _list(_list.Count - 1)
-        End Function
-
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return _list.GetEnumerator()
         End Function
@@ -616,19 +593,6 @@ Namespace C1.Win.C1FlexGrid
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(name As String) As Column
-            Get
-                For Each c As Column In _list
-                    If String.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase) Then Return c
-                Next
-                Return Nothing
-            End Get
-        End Property
-
-        Public Function IndexOf(col As Column) As Integer
-            Return _list.IndexOf(col)
-        End Function
-
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return _list.GetEnumerator()
         End Function
@@ -650,31 +614,7 @@ Namespace C1.Win.C1FlexGrid
             c2 = Math.Max(col1, col2)
         End Sub
 
-        Public ReadOnly Property TopRow As Integer
-            Get
-                Return r1
-            End Get
-        End Property
-
-        Public ReadOnly Property LeftCol As Integer
-            Get
-                Return c1
-            End Get
-        End Property
-
-        Public ReadOnly Property BottomRow As Integer
-            Get
-                Return r2
-            End Get
-        End Property
-
-        Public ReadOnly Property RightCol As Integer
-            Get
-                Return c2
-            End Get
-        End Property
-
-        Public Function Contains(row As Integer, col As Integer) As Boolean
+        Friend Function Contains(row As Integer, col As Integer) As Boolean
             Return row >= r1 AndAlso row <= r2 AndAlso col >= c1 AndAlso col <= c2
         End Function
 

@@ -324,9 +324,6 @@ Namespace C1.Win.C1FlexGrid
                     Dim head As Dictionary(Of String, String) = ParsePairs(line)
                     If head.ContainsKey("Count") Then _cols.Count = Integer.Parse(head("Count"), CultureInfo.InvariantCulture)
                     If head.ContainsKey("Fixed") Then _cols.Fixed = Integer.Parse(head("Fixed"), CultureInfo.InvariantCulture)
-                    If head.ContainsKey("Rows") Then _rows.Count = Integer.Parse(head("Rows"), CultureInfo.InvariantCulture)
-                    If head.ContainsKey("RowsFixed") Then _rows.Fixed = Integer.Parse(head("RowsFixed"), CultureInfo.InvariantCulture)
-                    If head.ContainsKey("DefaultWidth") Then _cols.DefaultSize = Integer.Parse(head("DefaultWidth"), CultureInfo.InvariantCulture)
                     Continue For
                 End If
                 Dim colon As Integer = line.IndexOf(":"c)
@@ -338,7 +335,6 @@ Namespace C1.Win.C1FlexGrid
                     Select Case kv.Key.ToLowerInvariant()
                         Case "width" : c.Width = Integer.Parse(kv.Value, CultureInfo.InvariantCulture)
                         Case "caption" : c.Caption = kv.Value
-                        Case "name" : c.Name = kv.Value
                         Case "textalign" : c.TextAlign = CType([Enum].Parse(GetType(TextAlignEnum), kv.Value, True), TextAlignEnum)
                         Case "datatype" : c.DataType = Type.GetType(kv.Value, True, True)
                         Case "editmask" : c.EditMask = kv.Value
@@ -375,7 +371,10 @@ Namespace C1.Win.C1FlexGrid
             Dim text As String = GetDataDisplay(row, col)
             If text = "" Then Return GetCellRange(row, col)
             Dim r1 As Integer = row, r2 As Integer = row, c1 As Integer = col, c2 As Integer = col
-            If _cols(col).AllowMerging Then
+            ' Cells merge down a column whose AllowMerging is set; header (fixed row) cells
+            ' merge with equal neighbours both ways.
+            Dim headerRow As Boolean = row < _rows.Fixed
+            If _cols(col).AllowMerging OrElse headerRow Then
                 While r1 > 0 AndAlso SameCellsAbove(r1, col, text)
                     r1 -= 1
                 End While
@@ -383,7 +382,7 @@ Namespace C1.Win.C1FlexGrid
                     r2 += 1
                 End While
             End If
-            If r1 = r2 AndAlso _rows(row).AllowMerging Then
+            If r1 = r2 AndAlso headerRow Then
                 While c1 > 0 AndAlso _cols(c1 - 1).Visible AndAlso GetDataDisplay(row, c1 - 1) = text
                     c1 -= 1
                 End While

@@ -4,7 +4,8 @@
 ' the connection string's Data Source names (backslashes read as folder separators); when that
 ' file is missing and a SQL script of the same name plus ".sql" lies beside it, the script is
 ' run once into an in-memory database that every connection to that name shares. Values come
-' back typed by the declared column types described in stubs/README.md.
+' back typed by the declared column types described in stubs/README.md. (Under a test host,
+' a Data Source below the start folder is also looked for below the application base folder.)
 
 Namespace Global.System.Data.OleDb
 
@@ -45,7 +46,7 @@ Namespace Global.System.Data.OleDb
 
         Public Sub Open()
             If _state = ConnectionState.Open Then Throw New InvalidOperationException("The connection is already open.")
-            Dim path As String = DataSource
+            Dim path As String = Locate(DataSource)
             If IO.File.Exists(path) Then
                 _sqlite = New Mono.Data.Sqlite.SqliteConnection("Data Source=" & path & ";Read Only=True;FailIfMissing=True")
                 _sqlite.Open()
@@ -56,6 +57,18 @@ Namespace Global.System.Data.OleDb
             End If
             _state = ConnectionState.Open
         End Sub
+
+        ''' <summary>
+        ''' The Data Source, or, when neither it nor its script exists and it lies under the
+        ''' program's start folder, the same place under the application's base folder (the two
+        ''' differ only when a test host runs the program's code).
+        ''' </summary>
+        Private Shared Function Locate(path As String) As String
+            If IO.File.Exists(path) OrElse IO.File.Exists(path & ".sql") Then Return path
+            Dim startup As String = Windows.Forms.Application.StartupPath.TrimEnd(IO.Path.DirectorySeparatorChar)
+            If Not path.StartsWith(startup & IO.Path.DirectorySeparatorChar, StringComparison.Ordinal) Then Return path
+            Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, path.Substring(startup.Length + 1))
+        End Function
 
         ''' <summary>The shared in-memory database built from a SQL script.</summary>
         Private Shared Function ScriptDatabase(scriptPath As String) As Mono.Data.Sqlite.SqliteConnection

@@ -123,7 +123,7 @@ Partial Friend Class DXFExportDialog
 
         ' If the template is missing, the export stops before any page is built or file is
         ' written.
-        staticTemplatePath = System.IO.Path.Combine(System.IO.Path.Combine(Application.StartupPath, "MasterData"), "ACLT2000.dxf")
+        staticTemplatePath = System.IO.Path.Combine(System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MasterData"), "ACLT2000.dxf")
         '枠の存在チェック
         If System.IO.File.Exists(staticTemplatePath) = False Then
             MessageBox.Show("DXF Template File Not found." + ControlChars.CrLf + staticTemplatePath, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -206,7 +206,7 @@ Partial Friend Class DXFExportDialog
                                                     End If
                                                 End If
                                                 '一旦エクスポートアイテムを読み込み、プレースホルダの位置にオフセットしながらスケール変更処理
-                                                Dim exportFileName As String = System.IO.Path.Combine(Application.StartupPath(), "ExportDatas\" + imageshape.Image.Tag.ToString + ".xml")
+                                                Dim exportFileName As String = System.IO.Path.Combine(System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ExportDatas"), imageshape.Image.Tag.ToString + ".xml")
                                                 If System.IO.File.Exists(exportFileName) = True Then
                                                     Dim loadXml As Xml.XmlDocument = Utilitys.XmlTools.LoadXml(exportFileName)
                                                     If loadXml IsNot Nothing Then

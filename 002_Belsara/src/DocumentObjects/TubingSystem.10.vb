@@ -155,7 +155,7 @@ Namespace DocumentObjects
 
                 For Each xHead As SdoShape In _sdoPage.Shapes
                     If xHead.LayerKey = LayerKeys.配管要素レイヤ And _
-                        xHead.ShapeType = SdoShapeTypes.線分 AndAlso xHead.Vertexes.Count > 0 Then
+                        xHead.ShapeType = SdoShapeTypes.直角ポリライン AndAlso xHead.Vertexes.Count > 0 Then
                         For I1 As Integer = 0 To 1
                             Dim xPoint As SdoPoint
                             ' The count starts at 1 for the head line itself, so 3 means exactly
@@ -169,7 +169,7 @@ Namespace DocumentObjects
                             End If
                             For Each xBody As SdoShape In _sdoPage.Shapes
                                 If xBody.LayerKey = LayerKeys.配管要素レイヤ And _
-                                    xBody.ShapeType = SdoShapeTypes.線分 And _
+                                    xBody.ShapeType = SdoShapeTypes.直角ポリライン And _
                                     xBody IsNot xHead AndAlso xBody.Vertexes.Count > 0 Then
                                     Dim xBodyPoint(1) As SdoPoint
                                     ' Each other line counts once, whichever of its ends touches

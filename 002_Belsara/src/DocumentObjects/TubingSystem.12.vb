@@ -42,7 +42,7 @@ Partial Friend Class TubingSystem
                 If ShapeSdoTube.LayerKey = 2 Then
                     ' Only layer-2 lines with at least two vertexes are examined, and each of
                     ' their two ends is tested as a possible junction.
-                    If ShapeSdoTube.ShapeType = SdoShapeTypes.線分 Then
+                    If ShapeSdoTube.ShapeType = SdoShapeTypes.直角ポリライン Then
                         '直線の場合
 
                         If ShapeSdoTube.Vertexes.Count >= 2 Then
@@ -114,7 +114,7 @@ Partial Friend Class TubingSystem
                                         ' Any matching line adds to MatchCount, but only
                                         ' horizontal or vertical end segments fill a slot. A later
                                         ' line in the same direction replaces an earlier one.
-                                        If ShapeSdoControlWire.ShapeType = SdoShapeTypes.線分 AndAlso ShapeSdoControlWire IsNot ShapeSdoTube Then
+                                        If ShapeSdoControlWire.ShapeType = SdoShapeTypes.直角ポリライン AndAlso ShapeSdoControlWire IsNot ShapeSdoTube Then
                                             'Lineの時(自分自身以外)
 
                                             '比較するLine座標の左側の座標が存在したらvertexes数を一つ数える

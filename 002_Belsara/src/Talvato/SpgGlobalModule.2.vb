@@ -16,6 +16,7 @@ Namespace Global.Talvato
         ''' Tag of toolbox entries and of the shapes made from them: the kind of object, the master item
         ''' (or a nested ShapeTagItem), and for units of a set the whole set as SubItem.
         ''' </summary>
+        <Serializable()>
         Public Class ShapeTagItem
             Public ItemType As ObjectTypeKeys = ObjectTypeKeys.None
             Public Item As Object = Nothing
@@ -55,6 +56,7 @@ Namespace Global.Talvato
         End Class
 
         ''' <summary>Summer and winter values of one temperature.</summary>
+        <Serializable()>
         Public Class TemperaturePair
             Public Summer As Double
             Public Winter As Double

@@ -38,9 +38,11 @@ Namespace DocumentTests
             Me._documents = New Documents(Me)
             Me._dialogs = New Dialogs(Me)
             Me._mainWindow = New MainWindow(Me, "")
-            ' Showing the window runs its Load, which loads the master data.
+            ' Showing the window runs its Load (master data) and, once shown, its first
+            ' activation (image manager).
             Me._mainWindow.Show()
             Application.DoEvents()
+            If Me._imageManager Is Nothing Then CallMainWindow("OnActivated", EventArgs.Empty)
         End Sub
 
         ''' <summary>

@@ -29,7 +29,7 @@ Namespace FoundationTests
                     f.Controls.Add(lbl)
                     tm.InitializeWindow(f)
                     Assert.Equal("&File", lbl.Text)
-                    Assert.Equal(tm.GetText(TextResourceKeys.DefaultFixedFont), f.Font.OriginalFontName)
+                    Assert.Equal(CSng(tm.GetText(TextResourceKeys.DefaultFixedFontSize)), f.Font.Size)
                 End Using
             End Using
         End Sub

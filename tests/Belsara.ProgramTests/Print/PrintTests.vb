@@ -1,6 +1,7 @@
 Imports System.Drawing.Printing
 Imports System.IO
 Imports System.Reflection
+Imports System.Windows.Forms
 Imports Belsara
 Imports Belsara.DialogObjects
 Imports Belsara.DocumentObjects
@@ -20,13 +21,19 @@ Namespace PrintTests
     <Collection("Program")>
     Public Class PrintTests
 
-        ''' <summary>A new document (File ▸ New) with a second system added.</summary>
+        ''' <summary>
+        ''' The active document (a new one, File ▸ New, if none is open) with systems added until it
+        ''' holds two.
+        ''' </summary>
         Private Shared Function TwoSystemDocument() As Document
             Dim host As ProgramHost = ProgramHost.Instance
-            Dim doc As Document = host.NewDocument()
-            doc.TubingSystems.Add(doc.TubingSystems.GetUniqueText(host.TextManager.GetText(27200)))
-            GetType(MainWindow).GetMethod("RefreshSystemTabAndSdoPages", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public) _
-                .Invoke(host.MainWindow, New Object() {False})
+            Dim doc As Document = If(host.ActiveDocument, host.NewDocument())
+            While doc.TubingSystems.Count < 2
+                doc.TubingSystems.Add(doc.TubingSystems.GetUniqueText(host.TextManager.GetText(27200)))
+                GetType(MainWindow).GetMethod("RefreshSystemTabAndSdoPages", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public) _
+                    .Invoke(host.MainWindow, New Object() {False})
+            End While
+            Assert.Equal(2, doc.TubingSystems.Count)
             Return doc
         End Function
 
@@ -90,6 +97,35 @@ Namespace PrintTests
         Public Sub ErrorListPrintsItsPage()
             TwoSystemDocument()
             Assert.Equal(1, PreviewPages(New PrintErrorList(ProgramHost.Instance)))
+        End Sub
+
+        ''' <summary>
+        ''' The print dialog's PDF button path (select all, then OnPrintButton_Click with PDF) writes
+        ''' one PDF page for each page of each checked report: here one page a report and one a
+        ''' system diagram print item (three diagram kinds for each of the two systems).
+        ''' </summary>
+        <Fact>
+        Public Sub PdfButtonWritesThePagesOfEveryCheckedReport()
+            TwoSystemDocument()
+            Dim pdfPath As String = Path.Combine(Path.GetTempPath(), "Belsara.ProgramTests." & Guid.NewGuid().ToString("N") & ".pdf")
+            Using dialog As New DialogObjects.printDialog(ProgramHost.Instance)
+                dialog.Show()
+                Application.DoEvents()
+                dialog.selectAllPrintItemButton.PerformClick()
+                Dim reports As Integer = 0
+                For Each tn As TreeNode In dialog.printItemTreeView.Nodes
+                    reports += If(tn.Tag Is Nothing, tn.Nodes.Count, 1)
+                Next
+                GetType(DialogObjects.printDialog).GetMethod("OnPrintButton_Click", BindingFlags.Instance Or BindingFlags.NonPublic) _
+                    .Invoke(dialog, New Object() {PrintDocumentBase.OutputModes.PDF, pdfPath})
+                dialog.Close()
+
+                Assert.True(reports >= 11)
+                Using pdf As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(pdfPath, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+                    Assert.Equal(reports, pdf.PageCount)
+                End Using
+            End Using
+            File.Delete(pdfPath)
         End Sub
 
     End Class

@@ -1,0 +1,111 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Belsara
+Imports Belsara.DocumentObjects
+Imports Belsara.ProgramTests.DocumentTests
+Imports Xunit
+
+Namespace MainWindowTests
+
+    <Collection("Program")>
+    Public Class MainWindowTests
+
+        Private Shared Function CallMember(ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
+            Dim m As MethodInfo = target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
+            Try
+                Return m.Invoke(target, args)
+            Catch ex As TargetInvocationException
+                Throw ex.InnerException
+            End Try
+        End Function
+
+        Private Shared Function GetField(ByVal target As Object, ByVal name As String) As Object
+            Return target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(target)
+        End Function
+
+        Private Shared Function SystemTabTexts(ByVal window As Belsara.MainWindow) As List(Of String)
+            Dim texts As New List(Of String)
+            For Each page As C1.Win.C1Command.C1DockingTabPage In window.systemC1DockingTab.TabPages
+                texts.Add(page.Text)
+            Next
+            Return texts
+        End Function
+
+        ''' <summary>
+        ''' Main → Root.Run with a document on the command line: the main window opens that
+        ''' document and shows its systems.
+        ''' </summary>
+        <Fact>
+        Public Sub StartOpensTheDocumentGivenOnTheCommandLine()
+            Dim host As ProgramHost = ProgramHost.Instance
+            Dim doc As Document = host.NewDocument()
+            doc.TubingSystems.ItemAt(0).Text = "SystemA"
+            Dim filePath As String = Path.Combine(Path.GetTempPath(), "Belsara.ProgramTests", Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
+            Directory.CreateDirectory(Path.GetDirectoryName(filePath))
+            Assert.True(CBool(CallMember(doc, "SaveDocument", filePath, True)))
+
+            Dim shownTabs As List(Of String) = Nothing
+            Dim shownPath As String = Nothing
+            Dim failure As Exception = Nothing
+            Dim program As New Thread(
+                Sub()
+                    Try
+                        Dim root As New Root(New String() {filePath})
+                        Dim poll As New System.Windows.Forms.Timer With {.Interval = 200}
+                        Dim waited As Integer = 0
+                        AddHandler poll.Tick,
+                            Sub()
+                                waited += 1
+                                If root.MainWindow Is Nothing Then Return
+                                If root.ActiveDocument Is Nothing AndAlso waited < 150 Then Return
+                                poll.Stop()
+                                If root.ActiveDocument IsNot Nothing Then
+                                    shownPath = root.ActiveDocument.FilePath
+                                    shownTabs = SystemTabTexts(root.MainWindow)
+                                End If
+                                root.MainWindow.Close()
+                            End Sub
+                        poll.Start()
+                        root.Run()
+                    Catch ex As Exception
+                        failure = ex
+                    End Try
+                End Sub)
+            program.SetApartmentState(ApartmentState.STA)
+            program.Start()
+            Assert.True(program.Join(TimeSpan.FromMinutes(2)), "the program did not end")
+            If failure IsNot Nothing Then Throw New Exception("the program failed", failure)
+
+            Assert.Equal(filePath, shownPath)
+            Assert.Equal(New String() {"SystemA"}, shownTabs.ToArray())
+        End Sub
+
+        ''' <summary>
+        ''' Edit ▸ System ▸ Copy: a second system with the copied settings, its own page, tab and
+        ''' unique name, made active.
+        ''' </summary>
+        <Fact>
+        Public Sub SystemCopyAddsAnActiveSystemWithItsTab()
+            Dim host As ProgramHost = ProgramHost.Instance
+            Dim doc As Document = host.NewDocument()
+            Dim source As TubingSystem = doc.TubingSystems.ItemAt(0)
+            source.CanvasBlockCount = 12
+
+            CallMember(host.MainWindow, "editSystemCopyMenuItem_Click", Nothing, EventArgs.Empty)
+
+            Assert.Equal(2, doc.TubingSystems.Count)
+            Dim copy As TubingSystem = doc.TubingSystems.ItemAt(1)
+            Assert.NotEqual(source.Text, copy.Text)
+            Assert.Equal(12, copy.CanvasBlockCount)
+            Assert.NotNull(copy.SdoPage)
+            Assert.NotSame(source.SdoPage, copy.SdoPage)
+            Assert.Same(copy, doc.ActiveSystem)
+            Assert.Same(copy, GetField(host.MainWindow, "_activeSystem"))
+            Assert.Equal(New String() {source.Text, copy.Text}, SystemTabTexts(host.MainWindow).ToArray())
+        End Sub
+
+    End Class
+
+End Namespace
