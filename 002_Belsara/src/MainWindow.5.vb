@@ -209,6 +209,13 @@ Partial Friend Class MainWindow
         For i As Integer = systemC1DockingTab.TabPages.Count - 1 To 0 Step -1
             systemC1DockingTab.TabPages.Remove(systemC1DockingTab.TabPages(i))
         Next
+        ' Pages of a closed document are dropped.
+        For i As Integer = _sdoWrapper.Pages.Count - 1 To 0 Step -1
+            Dim page As SdoPage = _sdoWrapper.Pages.ItemAt(i)
+            If doc Is Nothing OrElse Not TypeOf page.Tag Is TubingSystem OrElse doc.TubingSystems.IndexOf(CType(page.Tag, TubingSystem)) < 0 Then
+                _sdoWrapper.Pages.Remove(page)
+            End If
+        Next
         If doc Is Nothing Then Exit Sub
 
         If newDocument AndAlso doc.TubingSystems.Count = 0 Then

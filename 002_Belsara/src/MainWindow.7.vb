@@ -676,6 +676,8 @@ Partial Class MainWindow
     ''' </summary>
     Private Sub toolAutoTubingMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toolAutoTubingMenuItem.Click, toolAutoTubingToolButton.Click
         If _activeSystem Is Nothing OrElse _activeSystem.IsReadOnly Then Exit Sub
+        ' Every automatic routing starts from the placed outdoor units.
+        If _activeSystem.OutdoorUnits.Count = 0 Then Exit Sub
         MenuClickPreRoutine()
         Me.Cursor = Cursors.WaitCursor
         Select Case _sdoWrapper.InputMode

@@ -290,7 +290,9 @@ Partial Friend Class SPGDSSdoWrapper
     Public Overrides Function AddSdoPage(ByVal ts As Belsara.DocumentObjects.TubingSystem, ByVal container As Control, Optional ByVal initializeCancel As Boolean = False) As Belsara.DrawingObjects.SdoPage
         ' The page is keyed by ts.Key, and Tag keeps the TubingSystem, so handlers can get the
         ' system back from a page.
-        Dim page As Belsara.DrawingObjects.SdoPage = _sdo.Pages.Add(ts.Key, ts.Text)
+        ' While another document is being replaced its page may still hold the key; the new page
+        ' then takes the next free key.
+        Dim page As Belsara.DrawingObjects.SdoPage = If(_sdo.Pages.Contains(ts.Key), _sdo.Pages.Add(ts.Text), _sdo.Pages.Add(ts.Key, ts.Text))
         page.Tag = ts
         page.OwnerContainer = container
         '自動図面描画     /13/07/08 追加

@@ -57,6 +57,11 @@ Namespace DialogObjects
         '**********************************************************************************
         Protected Overrides Sub InitializeSdoPageBackGround(ByVal page As SdoPage)
 
+            ' The comment preview draws its outlines and labels on layers of its own.
+            For Each key As LayerConstants.LayerKeys In [Enum].GetValues(GetType(LayerConstants.LayerKeys))
+                If page.Layers.Contains(key) = False Then page.Layers.Add(key, key.ToString)
+            Next
+
             ' Set width and height according to the block
             Dim width As Double = 200 * BlockCount
             ' Each block is 200 units square, so BlockCount 10 gives a 2000 x 2000 page.

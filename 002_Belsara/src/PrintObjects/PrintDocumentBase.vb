@@ -33,6 +33,9 @@ Namespace PrintObjects
         ''' <summary>出力モード</summary>
         Protected _outputMode As OutputModes
 
+        ''' <summary>PDFに描画するページ画像の解像度(dpi)</summary>
+        Private Const _pdfResolution As Integer = 150
+
         ''' <summary>表題等に使うフォント</summary>
         Protected _titleFont As Font
 
@@ -462,7 +465,7 @@ Namespace PrintObjects
             '印刷か印刷プレビューの場合
             If Me._outputMode <> OutputModes.PDF Then
                 ' PrintPageEventHandler is reached in every mode. In PDF mode it draws into a
-                ' metafile instead of onto the page.
+                ' page image instead of onto the page.
                 Me.PrintPageEventHandler(sender, e)
 
                 '出力モードがPDFの場合
@@ -471,29 +474,32 @@ Namespace PrintObjects
                 ' Without a PdfDocument nothing is drawn and HasMorePages keeps its default of
                 ' False, so the run ends after this page.
                 If Not Me._pdfDocument Is Nothing Then
+                    ' Mono leaves PageBounds portrait for a landscape page (MarginBounds is landscape).
+                    Dim pageBounds As Rectangle = e.PageBounds
+                    If e.PageSettings.Landscape AndAlso pageBounds.Width < pageBounds.Height Then
+                        pageBounds = New Rectangle(pageBounds.Y, pageBounds.X, pageBounds.Height, pageBounds.Width)
+                    End If
                     '1インチ単位の描画領域矩形を作成する
                     Dim drawRect As New RectangleF( _
-                                                                        e.PageBounds.X / 100.0F, _
-                                                                        e.PageBounds.Y / 100.0F, _
-                                                                        e.PageBounds.Width / 100.0F, _
-                                                                        e.PageBounds.Height / 100.0F)
-                    '描画対象Graphicsオブジェクトのハンドルを取得する
-                    Dim hdc As IntPtr = e.Graphics.GetHdc()
-                    'HDCにバインドしたMetafileを作成する
-                    Dim mf As New Metafile(hdc, drawRect, MetafileFrameUnit.Inch)
-                    'HDCを解放する
-                    'Releaseのタイミングについては何回か実験したが、上でMetaFileを作成する際には開放しておかないとエラーになる場合がある
-                    'この処理は印刷処理内における内部処理なのでエラーが起きると困る。よって上でHDCを開放することにする。
-                    e.Graphics.ReleaseHdc(hdc)
+                                                                        pageBounds.X / 100.0F, _
+                                                                        pageBounds.Y / 100.0F, _
+                                                                        pageBounds.Width / 100.0F, _
+                                                                        pageBounds.Height / 100.0F)
+                    ' The page is drawn onto a bitmap of _pdfResolution dots per inch: a Metafile
+                    ' made from the print Graphics' HDC records nothing under Mono's libgdiplus.
+                    Dim mf As New Bitmap(CInt(drawRect.Width * _pdfResolution), CInt(drawRect.Height * _pdfResolution))
+                    mf.SetResolution(_pdfResolution, _pdfResolution)
 
-                    'Metafileをバインドした描画対象Graphicsオブジェクトを作成する
+                    '描画対象Graphicsオブジェクトを作成する(印刷と同じ1/100インチ単位)
                     Dim g As Graphics = Graphics.FromImage(mf)
+                    g.Clear(Color.White)
+                    g.PageUnit = GraphicsUnit.Display
 
                     '新しい描画対象Graphicsを使用した印刷イベント用引数を作成する
                     'なお、新しいオブジェクトには印刷範囲(PageBounds)印刷可能範囲(MarginBounds)印刷設定(PageSettings)が必要
-                    Dim subArgs As New System.Drawing.Printing.PrintPageEventArgs(g, e.MarginBounds, e.PageBounds, e.PageSettings)
+                    Dim subArgs As New System.Drawing.Printing.PrintPageEventArgs(g, e.MarginBounds, pageBounds, e.PageSettings)
 
-                    'メソッドの再呼び出しを行い、その結果をMetafile上の直接描画する
+                    'メソッドの再呼び出しを行い、その結果をビットマップ上に直接描画する
                     Me.PrintPageEventHandler(sender, subArgs)
 
                     ' The print loop reads only e, so the page flags the handler set on subArgs
@@ -501,10 +507,10 @@ Namespace PrintObjects
                     e.HasMorePages = subArgs.HasMorePages
                     e.Cancel = subArgs.Cancel
 
-                    'Metafile_Graphicsは使用済みなので開放しておく
+                    'ビットマップのGraphicsは使用済みなので開放しておく
                     g.Dispose()
 
-                    ' g was disposed above so the metafile recording is complete before it is
+                    ' g was disposed above so the drawing is complete before the page image is
                     ' drawn into the PDF. mf is disposed only after DrawImage has used it.
                     With Me._pdfDocument
                         'PDFに対し新ページと、ページサイズ(1インチあたり72ピクセルのため変換)を与える
@@ -514,10 +520,10 @@ Namespace PrintObjects
                         ' in, which is 841.68 × 595.44 points.
                         .PageSize = New SizeF(drawRect.Width * 72.0!, drawRect.Height * 72.0!)
 
-                        'PDFにMetafileを描画する
+                        'PDFにビットマップを描画する
                         Me._pdfDocument.DrawImage(mf, _pdfDocument.PageRectangle)
 
-                        'Metafileは使用済みなので開放しておく
+                        'ビットマップは使用済みなので開放しておく
                         mf.Dispose()
 
                     End With

@@ -1,17 +1,150 @@
+Imports System.IO
 Imports Belsara.DocumentObjects
+Imports Belsara.FixedDataObjects
+Imports Talvato.SpgGlobalModule
 Imports Xunit
 
 Namespace DocumentTests
 
+    ''' <summary>
+    ''' The document model's jobs through Document and TubingSystem as the program joins them:
+    ''' File ▸ New, systems copied, the edit pipeline (connections, branches, sizing, checks),
+    ''' automatic tubing, actual capacity, save and open.
+    ''' </summary>
     <Collection("Program")>
     Public Class DocumentTests
 
+        Private ReadOnly _host As ProgramHost = ProgramHost.Instance
+
         <Fact>
-        Public Sub NewDocumentHoldsOneSystemWithItsPage()
-            Dim host As ProgramHost = ProgramHost.Instance
-            Dim doc As Document = host.NewDocument()
+        Public Sub NewDocumentStartsWithOneSystemAndCopiesASystemWithItsUnits()
+            Dim doc As Document = _host.NewDocument()
             Assert.Equal(1, doc.TubingSystems.Count)
-            Assert.NotNull(doc.TubingSystems.ItemAt(0).SdoPage)
+            Dim ts As TubingSystem = doc.TubingSystems.ItemAt(0)
+            Assert.NotNull(ts.SdoPage)
+            ' Defaults come from the master data's [Default Value] table.
+            Assert.Equal(CDbl(FixedDatas.DefaultValues(DefaultValueKeys.外気夏季_DB)), ts.Temperature.DB.Summer)
+
+            _host.BuildSampleSystem(ts)
+            _host.AfterEdit()
+            _host.CallMainWindow("editSystemCopyMenuItem_Click", Nothing, EventArgs.Empty)
+
+            Assert.Equal(2, doc.TubingSystems.Count)
+            Dim copy As TubingSystem = doc.TubingSystems.ItemAt(1)
+            Assert.NotEqual(ts.Text, copy.Text)
+            Assert.Equal(1, copy.OutdoorUnits.Count)
+            Assert.Equal(2, copy.IndoorUnits.Count)
+            Assert.Equal(ts.Tubes.Count, copy.Tubes.Count)
+            Assert.Same(ts.OutdoorUnits.ItemAt(0).Master, copy.OutdoorUnits.ItemAt(0).Master)
+        End Sub
+
+        <Fact>
+        Public Sub EditPipelineConnectsSizesAndChecksTheSystem()
+            Dim doc As Document = _host.NewDocument()
+            Dim ts As TubingSystem = doc.TubingSystems.ItemAt(0)
+            Dim errorListChanged As Integer = 0
+            Dim resultChanged As Integer = 0
+            AddHandler ts.ErrorListChanged, Sub() errorListChanged += 1
+            AddHandler ts.ResultChanged, Sub() resultChanged += 1
+
+            _host.BuildSampleSystem(ts)
+            _host.AfterEdit()
+
+            ' The three tube ends meeting at (300, 500) make a branch; every tube is connected at
+            ' both ends and has a size from the master tables.
+            Assert.Equal(1, ts.Branches.Count)
+            For Each t As Tube In ts.Tubes
+                Assert.Equal(1, t.InItems.Count)
+                Assert.Equal(1, t.OutItems.Count)
+                Assert.NotNull(t.Master)
+            Next
+            Assert.True(ts.MainTube.IsConnectOutdoorUnit)
+
+            ' 2 x 5.6 kW against 28 kW is 40 %, below the unit's minimum of 50 %.
+            Assert.Equal(40.0, ts(CoolHeatKeys.冷房))
+            Dim keys As New List(Of ErrorListTypeKeys)
+            For Each e As ErrorListItem In ts.ErrorLists
+                keys.Add(e.ErrorTypeKey)
+            Next
+            Assert.Contains(ErrorListTypeKeys.室内外容量比, keys)
+            Assert.DoesNotContain(ErrorListTypeKeys.冷媒配管接続, keys)
+            Assert.True(errorListChanged > 0)
+            Assert.True(resultChanged > 0)
+        End Sub
+
+        <Fact>
+        Public Sub AutomaticTubingConnectsEveryIndoorUnit()
+            Dim doc As Document = _host.NewDocument()
+            Dim ts As TubingSystem = doc.TubingSystems.ItemAt(0)
+            ' E形 エスパシオ allows a triple: one outdoor and four indoor units make a double twin.
+            _host.AddOutdoorUnit(ts, 32, 500, 700)
+            For i As Integer = 0 To 3
+                _host.AddIndoorUnit(ts, 3, 100 + i * 200, 300)
+            Next
+
+            ts.AutoTubing()
+            _host.AfterEdit()
+
+            Assert.Equal(3, ts.Branches.Count)
+            For Each iu As IndoorUnit In ts.IndoorUnits
+                Assert.Equal(1, iu.InItems.Count)
+                Assert.IsType(Of Tube)(iu.InItems(0))
+            Next
+            Assert.Equal(1, ts.OutdoorUnits.ItemAt(0).OutItems.Count)
+        End Sub
+
+        <Fact>
+        Public Sub ActualCapacityComesFromThePACCalculation()
+            Dim doc As Document = _host.NewDocument()
+            Dim ts As TubingSystem = doc.TubingSystems.ItemAt(0)
+            _host.BuildSampleSystem(ts)
+            _host.AfterEdit()
+
+            Dim calc As CalculationActualCapacity = ts.Calculation(CalculatingExceptionMode.None, EnergyTypes.All, Nothing)
+
+            Dim total As OutdoorUnitCalcResult = calc.TotalOutdoorUnitResult
+            For Each ch As CoolHeatKeys In New CoolHeatKeys() {CoolHeatKeys.冷房, CoolHeatKeys.暖房}
+                Assert.Equal(ts.OutdoorUnits.ItemAt(0).GetCapacity(ch), total.RatedCapacity(ch))
+                ' At a 40 % load the outdoor unit meets the load: the capacity ratio of the PAC
+                ' calculation equals the load, so the corrected capacity is the indoor total.
+                Assert.True(total.CapaEstimationByTemp(ch) > 0)
+                Assert.Equal(Math.Round(total.RatedCapacity(ch) * total.CapaEstimationByTemp(ch) / 100D, 2), total.EstimationCapa_kw(ch))
+                Dim sum As Decimal = 0D
+                For Each iu As IndoorUnit In ts.IndoorUnits
+                    sum += calc.IndoorUnitCalcResult(iu.Key).TempNouryoku3(ch)
+                Next
+                Assert.Equal(total.EstimationCapa_kw(ch), sum)
+            Next
+            Assert.True(calc.OutdoorUnitCalcResults.ContainsKey(ts.OutdoorUnits.ItemAt(0).Key))
+        End Sub
+
+        <Fact>
+        Public Sub SavedDocumentOpensToTheSameSystems()
+            Dim doc As Document = _host.NewSampleDocument()
+            Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "Belsara.ProgramTests." & Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
+            Try
+                doc.FilePath = path
+                Assert.True(doc.Save())
+                Dim names As New List(Of String)
+                Dim counts As New List(Of String)
+                For Each ts As TubingSystem In doc.TubingSystems
+                    names.Add(ts.Text)
+                    counts.Add(ts.OutdoorUnits.Count & "/" & ts.IndoorUnits.Count & "/" & ts.Tubes.Count & "/" & ts.Branches.Count)
+                Next
+
+                Dim opened As Document = _host.OpenDocument(path)
+
+                Assert.NotSame(doc, opened)
+                Assert.Equal(names.Count, opened.TubingSystems.Count)
+                For i As Integer = 0 To names.Count - 1
+                    Dim ts As TubingSystem = opened.TubingSystems.ItemAt(i)
+                    Assert.Equal(names(i), ts.Text)
+                    Assert.Equal(counts(i), ts.OutdoorUnits.Count & "/" & ts.IndoorUnits.Count & "/" & ts.Tubes.Count & "/" & ts.Branches.Count)
+                    Assert.Equal("PA-P280UX", ts.OutdoorUnits.ItemAt(0).Master.ModelName)
+                Next
+            Finally
+                If File.Exists(path) Then File.Delete(path)
+            End Try
         End Sub
 
     End Class

@@ -65,6 +65,8 @@ Namespace MainWindowTests
                                     shownPath = root.ActiveDocument.FilePath
                                     shownTabs = SystemTabTexts(root.MainWindow)
                                 End If
+                                ' No save prompt on the way out.
+                                root.Documents.ActiveItem = Nothing
                                 root.MainWindow.Close()
                             End Sub
                         poll.Start()
@@ -74,8 +76,15 @@ Namespace MainWindowTests
                     End Try
                 End Sub)
             program.SetApartmentState(ApartmentState.STA)
+            program.IsBackground = True
             program.Start()
-            Assert.True(program.Join(TimeSpan.FromMinutes(2)), "the program did not end")
+            ' The host's window lives on this thread, so its messages are pumped while waiting.
+            Dim deadline As DateTime = DateTime.Now.AddMinutes(1)
+            While program.IsAlive AndAlso DateTime.Now < deadline
+                Application.DoEvents()
+                Thread.Sleep(20)
+            End While
+            Assert.False(program.IsAlive, "the program did not end")
             If failure IsNot Nothing Then Throw New Exception("the program failed", failure)
 
             Assert.Equal(filePath, shownPath)

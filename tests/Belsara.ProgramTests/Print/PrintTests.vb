@@ -123,9 +123,75 @@ Namespace PrintTests
                 Assert.True(reports >= 11)
                 Using pdf As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(pdfPath, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
                     Assert.Equal(reports, pdf.PageCount)
+                    ' Every report is landscape, and the PDF page takes the printed page's size.
+                    Assert.True(pdf.Pages(0).Width.Point > pdf.Pages(0).Height.Point)
                 End Using
             End Using
             File.Delete(pdfPath)
+        End Sub
+
+        ''' <summary>
+        ''' The system diagram measures each table block before drawing it and moves a block that
+        ''' would run past the bottom to the next page, where it is drawn even if it is taller than
+        ''' the page; a second run starts again from the first block; blocks whose section is switched
+        ''' off in the options (Option_Dialog) are left out.
+        ''' </summary>
+        <Fact>
+        Public Sub SystemDiagramBreaksPagesBetweenBlocksAndFollowsTheSectionOptions()
+            Dim host As ProgramHost = ProgramHost.Instance
+            Dim doc As Document = TwoSystemDocument()
+            Dim item As SystemDiaglamPrintItem = doc.SystemDiagramPrintItems.Add
+            item.Text = "short page"
+            For Each ts As TubingSystem In doc.TubingSystems
+                For Each mode As InputModeTypes In New InputModeTypes() {InputModeTypes.冷媒配管, InputModeTypes.操作配線, InputModeTypes.電源配線}
+                    item.Details.Add(New PrintItemDetail(ts, mode, New SdoPoint(0, 0)))
+                Next
+            Next
+            ' A strip of about 40 mm: not even the first table block fits under the title.
+            Dim shortPage As New Margins(10, 10, 10, 160)
+
+            Dim report As New PrintSystemDiagram(host, item)
+            report.Margins = shortPage
+            Dim pages As Integer = PreviewPages(report)
+            Assert.True(pages > 2, pages.ToString)
+            report.Reset()
+            Assert.Equal(pages, PreviewPages(report))
+
+            For key As SystemDiagramSectionKeys = SystemDiagramSectionKeys.First To SystemDiagramSectionKeys.Last
+                host.AppConfig.PrintSystemDiagramSection(key) = False
+            Next
+            Try
+                Dim sectionsOff As New PrintSystemDiagram(host, item)
+                sectionsOff.Margins = shortPage
+                Assert.True(PreviewPages(sectionsOff) < pages)
+            Finally
+                For key As SystemDiagramSectionKeys = SystemDiagramSectionKeys.First To SystemDiagramSectionKeys.Last
+                    host.AppConfig.PrintSystemDiagramSection(key) = True
+                Next
+                doc.SystemDiagramPrintItems.Remove(item)
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' The error list moves an error that does not fit whole to the next page and goes on from
+        ''' there; with no error it prints the one "error not found." page.
+        ''' </summary>
+        <Fact>
+        Public Sub ErrorListRunsOverAsManyPagesAsItsErrorsNeed()
+            Dim doc As Document = TwoSystemDocument()
+            Dim errors As ErrorListItems = doc.TubingSystems.ItemAt(1).ErrorLists
+            Try
+                For i As Integer = 1 To 150
+                    errors.Add(ErrorListTypeKeys.室外機接続台数, "error " & i.ToString & vbCrLf & "second line")
+                Next
+                Assert.True(PreviewPages(New PrintErrorList(ProgramHost.Instance)) >= 3)
+            Finally
+                errors.Clear()
+            End Try
+            For Each ts As TubingSystem In doc.TubingSystems
+                ts.ErrorLists.Clear()
+            Next
+            Assert.Equal(1, PreviewPages(New PrintErrorList(ProgramHost.Instance)))
         End Sub
 
     End Class
