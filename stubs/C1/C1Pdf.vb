@@ -1,7 +1,8 @@
 ' Stand-in for the ComponentOne PDF document (C1.C1Pdf), which no registry serves. Written from
 ' the program's own calls: pages of a given size in points, images drawn on them, saved as a
-' PDF file. The file itself is written by PDFsharp; each image (a recorded Metafile included) is
-' first rendered to a bitmap at ImageResolution dots per inch, since PDFsharp takes no metafiles.
+' PDF file. The file itself is written by PDFsharp; a bitmap is kept as it is, any other image
+' (a Metafile) is first rendered to a bitmap at ImageResolution dots per inch, since PDFsharp
+' takes no metafiles.
 
 Namespace C1.C1Pdf
 
@@ -84,6 +85,10 @@ Namespace C1.C1Pdf
 
         ''' <summary>Draws an image into a rectangle (in points) of the current page.</summary>
         Public Sub DrawImage(img As Image, rc As RectangleF)
+            If TypeOf img Is Bitmap Then
+                CurrentPage.Images.Add(New KeyValuePair(Of Bitmap, RectangleF)(New Bitmap(img), rc))
+                Return
+            End If
             Dim w As Integer = Math.Max(1, CInt(rc.Width / 72.0F * ImageResolution))
             Dim h As Integer = Math.Max(1, CInt(rc.Height / 72.0F * ImageResolution))
             Dim bmp As New Bitmap(w, h, PixelFormat.Format24bppRgb)

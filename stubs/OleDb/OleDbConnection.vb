@@ -1,10 +1,8 @@
 ' Stand-in for System.Data.OleDb (Mono's is not implemented and the Jet provider is Windows
 ' only), compiled into the program so that its own OleDb calls bind to these classes. The
 ' program's SQL runs as it stands on SQLite through Mono.Data.Sqlite. The database is the file
-' the connection string's Data Source names (backslashes read as folder separators); when that
-' file is missing and a SQL script of the same name plus ".sql" lies beside it, the script is
-' run once into an in-memory database that every connection to that name shares. Values come
-' back typed by the declared column types described in stubs/README.md. (Under a test host,
+' the connection string's Data Source names (backslashes read as folder separators), an SQLite
+' file (the build makes the program's two from their SQL scripts). Values come back typed by the declared column types described in stubs/README.md. (Under a test host,
 ' a Data Source below the start folder is also looked for below the application base folder.)
 
 Namespace Global.System.Data.OleDb
@@ -12,7 +10,6 @@ Namespace Global.System.Data.OleDb
     Public Class OleDbConnection
         Implements IDisposable
 
-        Private Shared ReadOnly _scriptDatabases As New Dictionary(Of String, Mono.Data.Sqlite.SqliteConnection)(StringComparer.Ordinal)
         Private _sqlite As Mono.Data.Sqlite.SqliteConnection
         Private _state As ConnectionState = ConnectionState.Closed
 
@@ -50,8 +47,6 @@ Namespace Global.System.Data.OleDb
             If IO.File.Exists(path) Then
                 _sqlite = New Mono.Data.Sqlite.SqliteConnection("Data Source=" & path & ";Read Only=True;FailIfMissing=True")
                 _sqlite.Open()
-            ElseIf IO.File.Exists(path & ".sql") Then
-                _sqlite = ScriptDatabase(path & ".sql")
             Else
                 Throw New OleDbException("Could not find file '" & path & "'.")
             End If
@@ -59,36 +54,19 @@ Namespace Global.System.Data.OleDb
         End Sub
 
         ''' <summary>
-        ''' The Data Source, or, when neither it nor its script exists and it lies under the
+        ''' The Data Source, or, when it does not exist and it lies under the
         ''' program's start folder, the same place under the application's base folder (the two
         ''' differ only when a test host runs the program's code).
         ''' </summary>
         Private Shared Function Locate(path As String) As String
-            If IO.File.Exists(path) OrElse IO.File.Exists(path & ".sql") Then Return path
+            If IO.File.Exists(path) Then Return path
             Dim startup As String = Windows.Forms.Application.StartupPath.TrimEnd(IO.Path.DirectorySeparatorChar)
             If Not path.StartsWith(startup & IO.Path.DirectorySeparatorChar, StringComparison.Ordinal) Then Return path
             Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, path.Substring(startup.Length + 1))
         End Function
 
-        ''' <summary>The shared in-memory database built from a SQL script.</summary>
-        Private Shared Function ScriptDatabase(scriptPath As String) As Mono.Data.Sqlite.SqliteConnection
-            Dim full As String = IO.Path.GetFullPath(scriptPath)
-            SyncLock _scriptDatabases
-                Dim db As Mono.Data.Sqlite.SqliteConnection = Nothing
-                If Not _scriptDatabases.TryGetValue(full, db) Then
-                    db = New Mono.Data.Sqlite.SqliteConnection("Data Source=:memory:")
-                    db.Open()
-                    Using cmd As New Mono.Data.Sqlite.SqliteCommand(IO.File.ReadAllText(full, Text.Encoding.UTF8), db)
-                        cmd.ExecuteNonQuery()
-                    End Using
-                    _scriptDatabases.Add(full, db)
-                End If
-                Return db
-            End SyncLock
-        End Function
-
         Public Sub Close()
-            If _sqlite IsNot Nothing AndAlso Not _scriptDatabases.ContainsValue(_sqlite) Then _sqlite.Dispose()
+            If _sqlite IsNot Nothing Then _sqlite.Dispose()
             _sqlite = Nothing
             _state = ConnectionState.Closed
         End Sub
@@ -103,28 +81,25 @@ Namespace Global.System.Data.OleDb
             Dim names As New List(Of String)
             Dim types As New List(Of Type)
             Dim rows As New List(Of Object())
-            ' A database built from a script is one connection shared by every OleDbConnection.
-            SyncLock _sqlite
-                Try
-                    Using cmd As New Mono.Data.Sqlite.SqliteCommand(sql, _sqlite)
-                        Using rd As Mono.Data.Sqlite.SqliteDataReader = cmd.ExecuteReader()
+            Try
+                Using cmd As New Mono.Data.Sqlite.SqliteCommand(sql, _sqlite)
+                    Using rd As Mono.Data.Sqlite.SqliteDataReader = cmd.ExecuteReader()
+                        For i As Integer = 0 To rd.FieldCount - 1
+                            names.Add(rd.GetName(i))
+                            types.Add(AccessType(rd.GetDataTypeName(i)))
+                        Next
+                        While rd.Read()
+                            Dim values(rd.FieldCount - 1) As Object
                             For i As Integer = 0 To rd.FieldCount - 1
-                                names.Add(rd.GetName(i))
-                                types.Add(AccessType(rd.GetDataTypeName(i)))
+                                values(i) = ToAccessValue(rd, i, types(i))
                             Next
-                            While rd.Read()
-                                Dim values(rd.FieldCount - 1) As Object
-                                For i As Integer = 0 To rd.FieldCount - 1
-                                    values(i) = ToAccessValue(rd, i, types(i))
-                                Next
-                                rows.Add(values)
-                            End While
-                        End Using
+                            rows.Add(values)
+                        End While
                     End Using
-                Catch ex As Mono.Data.Sqlite.SqliteException
-                    Throw New OleDbException(ex.Message, ex)
-                End Try
-            End SyncLock
+                End Using
+            Catch ex As Mono.Data.Sqlite.SqliteException
+                Throw New OleDbException(ex.Message, ex)
+            End Try
             Return New OleDbDataReader(names, types, rows)
         End Function
 

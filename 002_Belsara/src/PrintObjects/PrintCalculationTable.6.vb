@@ -165,7 +165,7 @@ Namespace PrintObjects
 
                             If resultOutput And cool_heat = CoolHeatKeys.冷房 Then
 
-                                value = calc.SystemCalcResult(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
+                                value = calc.SystemCalcResult.EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
 
                             End If
                         Case BColKeys.配管相当長_補正係数

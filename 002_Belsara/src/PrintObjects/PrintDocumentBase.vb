@@ -493,7 +493,8 @@ Namespace PrintObjects
                     '描画対象Graphicsオブジェクトを作成する(印刷と同じ1/100インチ単位)
                     Dim g As Graphics = Graphics.FromImage(mf)
                     g.Clear(Color.White)
-                    g.PageUnit = GraphicsUnit.Display
+                    g.PageUnit = GraphicsUnit.Inch
+                    g.PageScale = 0.01F
 
                     '新しい描画対象Graphicsを使用した印刷イベント用引数を作成する
                     'なお、新しいオブジェクトには印刷範囲(PageBounds)印刷可能範囲(MarginBounds)印刷設定(PageSettings)が必要

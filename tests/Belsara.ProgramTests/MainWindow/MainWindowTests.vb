@@ -21,10 +21,6 @@ Namespace MainWindowTests
             End Try
         End Function
 
-        Private Shared Function GetField(ByVal target As Object, ByVal name As String) As Object
-            Return target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(target)
-        End Function
-
         Private Shared Function SystemTabTexts(ByVal window As Belsara.MainWindow) As List(Of String)
             Dim texts As New List(Of String)
             For Each page As C1.Win.C1Command.C1DockingTabPage In window.systemC1DockingTab.TabPages
@@ -111,7 +107,7 @@ Namespace MainWindowTests
             Assert.NotNull(copy.SdoPage)
             Assert.NotSame(source.SdoPage, copy.SdoPage)
             Assert.Same(copy, doc.ActiveSystem)
-            Assert.Same(copy, GetField(host.MainWindow, "_activeSystem"))
+            Assert.Same(copy, host.MainWindow.SdoWrapper.ActiveSystem)
             Assert.Equal(New String() {source.Text, copy.Text}, SystemTabTexts(host.MainWindow).ToArray())
         End Sub
 

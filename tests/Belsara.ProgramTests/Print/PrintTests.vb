@@ -66,7 +66,11 @@ Namespace PrintTests
             For Each ts As TubingSystem In doc.TubingSystems
                 item.Details.Add(New PrintItemDetail(ts, InputModeTypes.冷媒配管, New SdoPoint(0, 0)))
             Next
-            Assert.Equal(1, PreviewPages(New PrintSystemDiagram(ProgramHost.Instance, item)))
+            Try
+                Assert.Equal(1, PreviewPages(New PrintSystemDiagram(ProgramHost.Instance, item)))
+            Finally
+                doc.SystemDiagramPrintItems.Remove(item)
+            End Try
         End Sub
 
         <Fact>
@@ -106,7 +110,8 @@ Namespace PrintTests
         ''' </summary>
         <Fact>
         Public Sub PdfButtonWritesThePagesOfEveryCheckedReport()
-            TwoSystemDocument()
+            ' With no saved print item the dialog makes one for each diagram kind of each system.
+            TwoSystemDocument().SystemDiagramPrintItems.Clear()
             Dim pdfPath As String = Path.Combine(Path.GetTempPath(), "Belsara.ProgramTests." & Guid.NewGuid().ToString("N") & ".pdf")
             Using dialog As New DialogObjects.printDialog(ProgramHost.Instance)
                 dialog.Show()
@@ -124,7 +129,7 @@ Namespace PrintTests
                 Using pdf As PdfSharp.Pdf.PdfDocument = PdfSharp.Pdf.IO.PdfReader.Open(pdfPath, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
                     Assert.Equal(reports, pdf.PageCount)
                     ' Every report is landscape, and the PDF page takes the printed page's size.
-                    Assert.True(pdf.Pages(0).Width.Point > pdf.Pages(0).Height.Point)
+                    Assert.True(pdf.Pages(0).MediaBox.Width > pdf.Pages(0).MediaBox.Height)
                 End Using
             End Using
             File.Delete(pdfPath)
@@ -147,8 +152,9 @@ Namespace PrintTests
                     item.Details.Add(New PrintItemDetail(ts, mode, New SdoPoint(0, 0)))
                 Next
             Next
-            ' A strip of about 40 mm: not even the first table block fits under the title.
-            Dim shortPage As New Margins(10, 10, 10, 160)
+            ' 80 mm on every side leaves a strip of about 50 mm: not even the first table block fits
+            ' under the title.
+            Dim shortPage As New Margins(80, 80, 80, 80)
 
             Dim report As New PrintSystemDiagram(host, item)
             report.Margins = shortPage

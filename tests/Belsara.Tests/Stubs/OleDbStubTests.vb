@@ -27,14 +27,19 @@ Namespace Stubs
             Return "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _dir.Replace("/", "\") & "\" & fileName & ";"
         End Function
 
-        <Fact>
-        Public Sub SelectWithWhereAndOrderByReadsAccessTypesAndNull()
-            Using db As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & IO.Path.Combine(_dir, "master(jp).mdb"))
+        ''' <summary>Writes the schema and rows into an SQLite file in the test folder.</summary>
+        Private Sub CreateDatabase(fileName As String)
+            Using db As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & IO.Path.Combine(_dir, fileName))
                 db.Open()
                 Using cmd As New Mono.Data.Sqlite.SqliteCommand(Schema, db)
                     cmd.ExecuteNonQuery()
                 End Using
             End Using
+        End Sub
+
+        <Fact>
+        Public Sub SelectWithWhereAndOrderByReadsAccessTypesAndNull()
+            CreateDatabase("master(jp).mdb")
 
             Dim cn As New System.Data.OleDb.OleDbConnection(ConnectionString("master(jp).mdb"))
             cn.Open()
@@ -57,8 +62,8 @@ Namespace Stubs
         End Sub
 
         <Fact>
-        Public Sub AdapterFillsTypedTableFromScriptBesideMissingFile()
-            IO.File.WriteAllText(IO.Path.Combine(_dir, "text.mdb.sql"), Schema)
+        Public Sub AdapterFillsTypedTableAndMissingFileFails()
+            CreateDatabase("text.mdb")
             Dim cn As New System.Data.OleDb.OleDbConnection(ConnectionString("text.mdb"))
             Dim ds As New DataSet
 

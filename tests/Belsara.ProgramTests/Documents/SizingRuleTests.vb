@@ -1,0 +1,85 @@
+Imports Belsara.DocumentObjects
+Imports Belsara.FixedDataObjects
+Imports Talvato.SpgGlobalModule
+Imports Xunit
+
+Namespace DocumentTests
+
+    ''' <summary>
+    ''' The rules the edit pipeline applies to a system: tube sizes from the master tables, the
+    ''' main-tube size-up over 50 m and the indoor/outdoor capacity-ratio check.
+    ''' </summary>
+    <Collection("Program")>
+    Public Class SizingRuleTests
+
+        Private ReadOnly _host As ProgramHost = ProgramHost.Instance
+
+        Private Function SampleSystem(ByVal outdoorKey As Integer) As TubingSystem
+            Dim ts As TubingSystem = _host.NewDocument().TubingSystems.ItemAt(0)
+            _host.AddOutdoorUnit(ts, outdoorKey, 300, 700)
+            _host.AddIndoorUnit(ts, 5, 300, 300)
+            _host.AddIndoorUnit(ts, 5, 500, 300)
+            _host.AddTube(ts, 300, 700, 300, 500)
+            _host.AddTube(ts, 300, 500, 300, 300)
+            _host.AddTube(ts, 300, 500, 500, 500, 500, 300)
+            _host.AfterEdit()
+            Return ts
+        End Function
+
+        <Theory>
+        <InlineData(1, 22.22, 9.52)>
+        <InlineData(3, 28.58, 12.7)>
+        Public Sub MainTubeSizeFollowsTheOutdoorCapacity(ByVal outdoorKey As Integer, ByVal gas As Double, ByVal liquid As Double)
+            Dim ts As TubingSystem = SampleSystem(outdoorKey)
+            Assert.Equal(CDec(gas), CDec(ts.MainTube.Master.GasPipeSize))
+            Assert.Equal(CDec(liquid), CDec(ts.MainTube.Master.LiquidPipeSize))
+            ' The tubes to the indoor units are sized by the indoor units, not the outdoor unit.
+            Assert.NotSame(ts.MainTube.Master, ts.Tubes.ItemAt(1).Master)
+        End Sub
+
+        <Theory>
+        <InlineData(60.0, True)>
+        <InlineData(50.0, False)>
+        Public Sub MainTubeOver50mIsSizedUpBehindAReducer(ByVal mainLength As Double, ByVal sizedUp As Boolean)
+            Dim ts As TubingSystem = SampleSystem(1)
+            Dim normalSize As FixedTube = ts.MainTube.Master
+            ts.MainTube.Length = mainLength
+            ts.Tubes.ItemAt(1).Length = 5
+            ts.Tubes.ItemAt(2).Length = 5
+
+            ' As on opening a file: the size-up runs without its message box.
+            ts.RefreshAllAutoSizeUp(True)
+
+            Assert.Equal(sizedUp, ts.MainTube.SizeUpped)
+            Assert.Equal(sizedUp, ts.MainTube.SizeUpedByMain50)
+            Assert.Equal(If(sizedUp, 1, 0), ts.Reducers.Count)
+            If sizedUp Then
+                Assert.NotSame(normalSize, ts.MainTube.Master)
+                Assert.True(ts.MainTube.Master.GasPipeSize > normalSize.GasPipeSize)
+            Else
+                Assert.Same(normalSize, ts.MainTube.Master)
+            End If
+        End Sub
+
+        <Theory>
+        <InlineData(5, 2, True)>
+        <InlineData(5, 4, False)>
+        <InlineData(8, 4, True)>
+        Public Sub CapacityRatioOutsideTheOutdoorUnitsLimitsIsAnError(ByVal indoorKey As Integer, ByVal count As Integer, ByVal isError As Boolean)
+            Dim ts As TubingSystem = _host.NewDocument().TubingSystems.ItemAt(0)
+            _host.AddOutdoorUnit(ts, 1, 300, 700)
+            For i As Integer = 0 To count - 1
+                _host.AddIndoorUnit(ts, indoorKey, 100 + 200 * i, 300)
+            Next
+            _host.AfterEdit()
+
+            Dim found As Boolean = False
+            For Each e As ErrorListItem In ts.ErrorLists
+                If e.ErrorTypeKey = ErrorListTypeKeys.室内外容量比 Then found = True
+            Next
+            Assert.Equal(isError, found)
+        End Sub
+
+    End Class
+
+End Namespace
