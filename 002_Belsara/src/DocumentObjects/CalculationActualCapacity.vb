@@ -276,6 +276,7 @@ Namespace DocumentObjects
         ''' </summary>
         Private Sub CalculateGHP(ByVal division As FixedOutdoorUnitDivision, ByVal byLength As Dictionary(Of Integer, Decimal()))
             Dim ghp As New CalculationGHP()
+            Dim master As FixedOutdoorUnit = _outdoorUnitCalcResults.Values.First().OutdoorUnit.Master
             Dim outside As Temperature = _ts.Temperature
             Dim inside As Temperature = GetIndoorTemperature()
             For ch As CoolHeatKeys = CoolHeatKeys.冷房 To CoolHeatKeys.暖房
@@ -288,11 +289,11 @@ Namespace DocumentObjects
                 p.OUT_TEMP = If(cool, outside.DB.Summer, WetBulb(outside.DB.Winter, outside.WB.Winter, outside.RH.Winter))
                 p.IN_TEMP = If(cool, inside.WB.Summer, inside.DB.Winter)
                 p.UNTEN_MODE = If(cool, CalcUntenModeEnum.gcum冷房, CalcUntenModeEnum.gcum暖房)
-                p.CalcPatternKey = division.GHPTempCalcPatternID
-                p.GHPIndoorCoefPattern = (division.GHPTempCalcPatternID = CalcPatternKeys.能力計算DLL)
+                p.CalcPatternKey = master.GHPTempCalcPatternID
+                p.GHPIndoorCoefPattern = (master.GHPTempCalcPatternID = CalcPatternKeys.能力計算DLL)
                 p.PIPE_LEN_H = _systemCalcResult.Elevation
                 p.PIPE_LEN_L = _systemCalcResult.EquivLength(ch)
-                p.PipeCalcPatternID = GetPipeCalcPattern(cool, _systemCalcResult.EquivLength(ch))
+                p.PipeCalcPatternID = GetPipeCalcPattern(master, ch, _systemCalcResult.EquivLength(ch))
                 ghp.SetParameter(p)
                 ghp.Reset()
                 ghp.CalcMain()
@@ -301,19 +302,16 @@ Namespace DocumentObjects
                 For Each kv As KeyValuePair(Of Integer, IndoorUnitCalcResult) In _indoorUnitCalcResults
                     p.PIPE_LEN_H = kv.Value.Elevation
                     p.PIPE_LEN_L = kv.Value.EquivLength(ch)
-                    p.PipeCalcPatternID = GetPipeCalcPattern(cool, kv.Value.EquivLength(ch))
+                    p.PipeCalcPatternID = GetPipeCalcPattern(master, ch, kv.Value.EquivLength(ch))
                     ghp.SetParameter(p)
                     byLength(kv.Key)(ch) = CDec(ghp.Calc_3() * 100)
                 Next
             Next
         End Sub
 
-        Private Shared Function GetPipeCalcPattern(ByVal cool As Boolean, ByVal equivLength As Double) As Integer
-            If cool Then
-                Return If(equivLength > 90, PipeCalcPatternEnum.gclcpKM冷房90m超, PipeCalcPatternEnum.gclcpKM冷房90m以下)
-            Else
-                Return If(equivLength > 90, PipeCalcPatternEnum.gclcpKM暖房90m超, PipeCalcPatternEnum.gclcpKM暖房90m以下)
-            End If
+        ''' <summary>相当長補正のパターン：室外機の冷暖別、相当長90m超/以下のパターン。</summary>
+        Private Shared Function GetPipeCalcPattern(ByVal master As FixedOutdoorUnit, ByVal ch As CoolHeatKeys, ByVal equivLength As Double) As Integer
+            Return If(equivLength > 90, master.GHP_PipeCalcPatternID_Over90(ch), master.GHP_PipeCalcPatternID_Under90(ch))
         End Function
 
         Private Sub SetFactors(ByVal ch As CoolHeatKeys, ByVal byTemp As Decimal, ByVal byLength As Decimal, ByVal byModel As Decimal)

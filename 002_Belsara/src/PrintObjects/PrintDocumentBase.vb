@@ -487,14 +487,16 @@ Namespace PrintObjects
                                                                         pageBounds.Height / 100.0F)
                     ' The page is drawn onto a bitmap of _pdfResolution dots per inch: a Metafile
                     ' made from the print Graphics' HDC records nothing under Mono's libgdiplus.
+                    ' At 100 dots per inch a pixel is the 1/100 inch of the print Graphics, and the
+                    ' transform scales it up to the bitmap's dots.
                     Dim mf As New Bitmap(CInt(drawRect.Width * _pdfResolution), CInt(drawRect.Height * _pdfResolution))
-                    mf.SetResolution(_pdfResolution, _pdfResolution)
+                    mf.SetResolution(100, 100)
 
                     '描画対象Graphicsオブジェクトを作成する(印刷と同じ1/100インチ単位)
                     Dim g As Graphics = Graphics.FromImage(mf)
                     g.Clear(Color.White)
-                    g.PageUnit = GraphicsUnit.Inch
-                    g.PageScale = 0.01F
+                    g.PageUnit = GraphicsUnit.Pixel
+                    g.ScaleTransform(_pdfResolution / 100.0F, _pdfResolution / 100.0F)
 
                     '新しい描画対象Graphicsを使用した印刷イベント用引数を作成する
                     'なお、新しいオブジェクトには印刷範囲(PageBounds)印刷可能範囲(MarginBounds)印刷設定(PageSettings)が必要
