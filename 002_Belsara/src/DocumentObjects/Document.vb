@@ -785,6 +785,7 @@ Friend Class Document
             End Try
             If lastException Is Nothing AndAlso cancelAddHistry = False Then
                 Me.FilePath = filePath
+                _saved = True
                 _fileReadOnly = False
                 'パスヒストリーを追加
                 Me.OwnerCollection.AddFileAccessHistry(filePath)

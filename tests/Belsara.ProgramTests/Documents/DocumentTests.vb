@@ -125,6 +125,7 @@ Namespace DocumentTests
             Try
                 doc.FilePath = path
                 Assert.True(doc.Save())
+                Assert.True(doc.Saved)
                 Dim names As New List(Of String)
                 Dim counts As New List(Of String)
                 For Each ts As TubingSystem In doc.TubingSystems
