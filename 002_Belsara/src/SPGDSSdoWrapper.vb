@@ -313,6 +313,23 @@ Partial Friend Class SPGDSSdoWrapper
         Dim shape As Belsara.DrawingObjects.SdoImageShape = shapes.AddImage(pin, _root.ImageManager.GetImage(imageKey), layer)
         shape.PinType = Belsara.DrawingObjects.SdoShapePinTypes.CenterMiddle
         RefreshImageShapeImage(shape, imageKey)
+        If type = ObjectTypeKeys.トリプル Then
+            ' TripleFunctionPointKeys: the inlet (0) mid-side where the key points, the outlets
+            ' (1 to 3) along the opposite side, in ascending X or Y.
+            Dim w As Double = shape.Width / 2, h As Double = shape.Height / 2
+            Dim ends As Double(,)
+            Select Case imageKey
+                Case "triple_top" : ends = {{0, h}, {-w, -h}, {0, -h}, {w, -h}}
+                Case "triple_bottom" : ends = {{0, -h}, {-w, h}, {0, h}, {w, h}}
+                Case "triple_right" : ends = {{w, 0}, {-w, -h}, {-w, 0}, {-w, h}}
+                Case Else : ends = {{-w, 0}, {w, -h}, {w, 0}, {w, h}}
+            End Select
+            shape.FunctionPoints.Clear()
+            For i As Integer = 0 To 3
+                shape.FunctionPoints.Add(Belsara.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, shape.Pin.X + ends(i, 0), shape.Pin.Y + ends(i, 1), 0, False, "")
+            Next
+            shape.Refresh()
+        End If
         Return shape
     End Function
 
@@ -330,8 +347,17 @@ Partial Friend Class SPGDSSdoWrapper
     ''' 入力モードに応じたポリラインを追加する
     ''' </summary>
     Public Function SpgAddSdoPolylineShape(ByVal shapes As Belsara.DrawingObjects.SdoShapes, ByVal mode As InputModeTypes, ByVal type As Integer) As Belsara.DrawingObjects.SdoPolylineShape
-        Dim shape As Belsara.DrawingObjects.SdoPolylineShape = shapes.AddPolyline()
+        Dim shape As Belsara.DrawingObjects.SdoPolylineShape = shapes.AddRightAnglePolylineShape()
         InitializeSpgSdoPolylineShape(shape, mode, type)
+        ' Like a drawn line (ShapeAdding), the line gets the tube or wire of its input mode.
+        Select Case If(mode = InputModeTypes.None, _inputMode, mode)
+            Case InputModeTypes.冷媒配管
+                AddTubeByShape(shape)
+            Case InputModeTypes.操作配線
+                AddControlWireByShape(shape)
+            Case InputModeTypes.電源配線
+                AddPowerSupplyWireByShape(shape)
+        End Select
         Return shape
     End Function
 

@@ -94,6 +94,48 @@ Namespace DocumentTests
         End Sub
 
         <Fact>
+        Public Sub BasicAutomaticTubingTeesEveryIndoorUnitOffOneRow()
+            Dim doc As Document = _host.NewDocument()
+            Dim ts As TubingSystem = doc.TubingSystems.ItemAt(0)
+            ' PA-P280UX allows no triple: four indoor units in a row take the basic pattern, whose
+            ' row is split where each unit's drop ends on it.
+            _host.AddOutdoorUnit(ts, 1, 300, 700)
+            For i As Integer = 0 To 3
+                _host.AddIndoorUnit(ts, 5, 300 + i * 200, 300)
+            Next
+
+            ts.AutoTubing()
+            _host.AfterEdit()
+
+            Assert.Equal(3, ts.Branches.Count)
+            For Each iu As IndoorUnit In ts.IndoorUnits
+                Assert.Equal(1, iu.InItems.Count)
+                Assert.IsType(Of Tube)(iu.InItems(0))
+            Next
+        End Sub
+
+        <Fact>
+        Public Sub TripleAutomaticTubingFeedsThreeIndoorUnitsFromOneTriple()
+            Dim doc As Document = _host.NewDocument()
+            Dim ts As TubingSystem = doc.TubingSystems.ItemAt(0)
+            ' E形 エスパシオ with three indoor units takes the triple pattern.
+            _host.AddOutdoorUnit(ts, 32, 500, 700)
+            For i As Integer = 0 To 2
+                _host.AddIndoorUnit(ts, 3, 300 + i * 200, 300)
+            Next
+
+            ts.AutoTubing()
+            _host.AfterEdit()
+
+            Assert.Equal(1, ts.TripleBranches.Count)
+            Assert.Equal(3, ts.TripleBranches.ItemAt(0).OutItems.Count)
+            For Each iu As IndoorUnit In ts.IndoorUnits
+                Assert.Equal(1, iu.InItems.Count)
+                Assert.IsType(Of Tube)(iu.InItems(0))
+            Next
+        End Sub
+
+        <Fact>
         Public Sub ActualCapacityComesFromThePACCalculation()
             Dim doc As Document = _host.NewDocument()
             Dim ts As TubingSystem = doc.TubingSystems.ItemAt(0)
