@@ -476,31 +476,21 @@ Namespace C1.Win.C1FlexGrid
         End Property
     End Class
 
-    Public Class RowCollection
+    ''' <summary>What the row and the column collections share: fixed count, default size, items.</summary>
+    Public MustInherit Class RowColCollection(Of T)
         Implements IEnumerable
 
-        Private ReadOnly _grid As C1FlexGrid
-        Private ReadOnly _list As New List(Of Row)
+        Protected ReadOnly _grid As C1FlexGrid
+        Protected ReadOnly _list As New List(Of T)
         Private _fixed As Integer = 1
-        Private _defaultSize As Integer = 18
+        Private _defaultSize As Integer
 
-        Friend Sub New(grid As C1FlexGrid)
+        Friend Sub New(grid As C1FlexGrid, defaultSize As Integer)
             _grid = grid
+            _defaultSize = defaultSize
         End Sub
 
-        Public Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-            Set(value As Integer)
-                If value < 0 Then value = 0
-                While _list.Count < value
-                    _list.Add(New Row(_grid))
-                End While
-                If _list.Count > value Then _list.RemoveRange(value, _list.Count - value)
-                _grid.LayoutChanged()
-            End Set
-        End Property
+        Public MustOverride Property Count As Integer
 
         Public Property Fixed As Integer
             Get
@@ -523,7 +513,7 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
-        Default Public ReadOnly Property Item(index As Integer) As Row
+        Default Public ReadOnly Property Item(index As Integer) As T
             Get
                 Return _list(index)
             End Get
@@ -534,19 +524,36 @@ Namespace C1.Win.C1FlexGrid
         End Function
     End Class
 
-    Public Class ColumnCollection
-        Implements IEnumerable
-
-        Private ReadOnly _grid As C1FlexGrid
-        Private ReadOnly _list As New List(Of Column)
-        Private _fixed As Integer = 1
-        Private _defaultSize As Integer = 64
+    Public Class RowCollection
+        Inherits RowColCollection(Of Row)
 
         Friend Sub New(grid As C1FlexGrid)
-            _grid = grid
+            MyBase.New(grid, 18)
         End Sub
 
-        Public Property Count As Integer
+        Public Overrides Property Count As Integer
+            Get
+                Return _list.Count
+            End Get
+            Set(value As Integer)
+                If value < 0 Then value = 0
+                While _list.Count < value
+                    _list.Add(New Row(_grid))
+                End While
+                If _list.Count > value Then _list.RemoveRange(value, _list.Count - value)
+                _grid.LayoutChanged()
+            End Set
+        End Property
+    End Class
+
+    Public Class ColumnCollection
+        Inherits RowColCollection(Of Column)
+
+        Friend Sub New(grid As C1FlexGrid)
+            MyBase.New(grid, 64)
+        End Sub
+
+        Public Overrides Property Count As Integer
             Get
                 Return _list.Count
             End Get
@@ -565,37 +572,6 @@ Namespace C1.Win.C1FlexGrid
                 _grid.LayoutChanged()
             End Set
         End Property
-
-        Public Property Fixed As Integer
-            Get
-                Return _fixed
-            End Get
-            Set(value As Integer)
-                _fixed = value
-                If Count < value Then Count = value
-                _grid.LayoutChanged()
-            End Set
-        End Property
-
-        Public Property DefaultSize As Integer
-            Get
-                Return _defaultSize
-            End Get
-            Set(value As Integer)
-                _defaultSize = value
-                _grid.LayoutChanged()
-            End Set
-        End Property
-
-        Default Public ReadOnly Property Item(index As Integer) As Column
-            Get
-                Return _list(index)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
-        End Function
     End Class
 
     ''' <summary>A block of cells of a grid, from (r1, c1) to (r2, c2).</summary>
