@@ -431,7 +431,7 @@ Friend Class printDialog
         Dim defaultFileName As String
         defaultFileName = IO.Path.GetFileNameWithoutExtension(Me._document.GetSaveAsDefaultFilePath) & ".pdf"
 
-        fileDialog.InitialDirectory = IO.Path.GetDirectoryName(defaultFileName)
+        fileDialog.InitialDirectory = IO.Path.GetDirectoryName(Me._document.GetSaveAsDefaultFilePath)
         fileDialog.FileName = IO.Path.GetFileName(defaultFileName)
         fileDialog.DefaultExt = ".pdf"
         fileDialog.Filter = "PDF File (*.pdf)|*.pdf"

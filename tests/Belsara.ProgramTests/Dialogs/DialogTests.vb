@@ -67,6 +67,8 @@ Namespace DialogTests
         Public Sub DxfExportWritesTheSystemsEntities()
             Dim folder As String = NewFolder()
             Dim doc As Document = NewDocumentWithUnits()
+            ' The unit labels (model, room name, drawing number) are made by the information refresh.
+            doc.ActiveSystem.RefreshInformationLayer()
             Using dialog As New DXFExportDialog(_host)
                 Dim tree As TreeView = DirectCast(Control(dialog, "exportItemTreeView"), TreeView)
                 tree.Nodes(0).Nodes(0).Checked = True
@@ -80,12 +82,16 @@ Namespace DialogTests
             Dim dxf As New DirectDXFStream
             dxf.LoadFile(files(0))
             Dim lines As Integer = 0
+            Dim texts As New List(Of String)
             For index As Integer = 0 To dxf.Items.Count - 1
                 dxf.Items.SelectedIndex = index
                 If dxf.Items.Name = "LINE" Then lines += 1
+                If dxf.Items.Name = "TEXT" Then texts.Add(dxf.Items.GetValueData(1))
             Next
             ' Each unit's placeholder is replaced by the four lines of its part file.
             Assert.True(lines >= 8, "LINE entities: " & lines)
+            Dim model As String = doc.ActiveSystem.OutdoorUnits.ItemAt(0).Master.ModelName
+            Assert.True(texts.Exists(Function(t) t.Contains(model)), model & " not in the TEXT entities: " & String.Join("|", texts))
         End Sub
 
         <Fact>

@@ -58,16 +58,29 @@ Namespace PrintTests
             Assert.Equal(1, PreviewPages(New PrintEquipmentList(ProgramHost.Instance)))
         End Sub
 
+        ''' <summary>
+        ''' The diagram of the sample systems (PA-P280UX with two PL-P56K) prints on one page and
+        ''' draws the units' model labels.
+        ''' </summary>
         <Fact>
         Public Sub SystemDiagramPrintsItsPage()
-            Dim doc As Document = TwoSystemDocument()
+            Dim doc As Document = ProgramHost.Instance.NewSampleDocument()
             Dim item As SystemDiaglamPrintItem = doc.SystemDiagramPrintItems.Add
             item.Text = "all"
             For Each ts As TubingSystem In doc.TubingSystems
                 item.Details.Add(New PrintItemDetail(ts, InputModeTypes.冷媒配管, New SdoPoint(0, 0)))
             Next
             Try
-                Assert.Equal(1, PreviewPages(New PrintSystemDiagram(ProgramHost.Instance, item)))
+                Dim report As New PrintSystemDiagram(ProgramHost.Instance, item)
+                Assert.Equal(1, PreviewPages(report))
+                Dim printed As PrintingSdoWrapper = DirectCast(GetType(PrintSystemDiagram).GetField("_sdoWrapper", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(report), PrintingSdoWrapper)
+                Dim texts As New List(Of String)
+                For Each page As SdoPage In printed.Pages
+                    For Each shape As SdoShape In page.Shapes
+                        If TypeOf shape Is SdoTextShape AndAlso page.Layers(shape.LayerKey).Visible Then texts.Add(CType(shape, SdoTextShape).Text)
+                    Next
+                Next
+                Assert.True(texts.Exists(Function(t) t.Contains("P56K")), "P56K not among the drawn texts: " & String.Join("|", texts))
             Finally
                 doc.SystemDiagramPrintItems.Remove(item)
             End Try
