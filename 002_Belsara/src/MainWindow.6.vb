@@ -316,7 +316,9 @@ Partial Friend Class MainWindow
 			Case InputModeTypes.電源配線
 				_sdoActivePage.ActiveLayerKey = 4
 		End Select
-		_sdoActivePage.ActionMode = SdoActionModes.折線
+		' Units placed since the view was chosen get their connection points for the line's ends.
+		If _activeSystem IsNot Nothing Then _activeSystem.RefreshUnitFunctionPoints(_sdoWrapper.InputMode)
+		_sdoActivePage.ActionMode = SdoActionModes.直角ポリライン
 	End Sub
 
 	''' <summary>

@@ -745,6 +745,11 @@ Partial Friend Class SPGDSSdoWrapper
                 ' A new text shape is added only on OK, and only when no shape was passed in;
                 ' it starts empty and gets its content from the dialog.
                 shape = _sdoActivePage.Shapes.AddText(pt.X, pt.Y, "", 106)
+                ' Like a text added on the page (ShapeAdding), it becomes a comment of the system.
+                Dim freeText As Comment = _activeSystem.Comments.Add
+                freeText.Status = CommentStatusKeys.Normal
+                freeText.Shape = shape
+                shape.Tag = freeText
             End If
             frm.RefrectionData(shape)
             result = True

@@ -389,6 +389,7 @@ Partial Friend Class SPGDSSdoWrapper
                                             _sdoActivePage.ScreenGraphics.GetWorldPoint(e.Location), _
                                             ReservedLayerKeys.FreeText, _
                                             SdoShapeTypes.テキスト, Nothing)
+                        EditFreeText(_sdoActivePage.ScreenGraphics.GetWorldPoint(e.Location), targetShape)
                     Case Windows.Forms.MouseButtons.Right
                         SdoWrapperActionMode = SdoWrapperActionModeKeys.Normal
                 End Select

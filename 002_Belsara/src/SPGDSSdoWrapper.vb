@@ -329,6 +329,18 @@ Partial Friend Class SPGDSSdoWrapper
                 shape.FunctionPoints.Add(Belsara.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, shape.Pin.X + ends(i, 0), shape.Pin.Y + ends(i, 1), 0, False, "")
             Next
             shape.Refresh()
+        ElseIf type = ObjectTypeKeys.ヘッダー Then
+            ' HeaderJointFunctionPointKeys: the inlets (0, 1) mid-left and mid-top, the outlets (2
+            ' on) along the bottom, 20 apart in ascending X: four for a single header, eight for
+            ' a double.
+            Dim outlets As Integer = If(imageKey = "header_double", 8, 4)
+            shape.FunctionPoints.Clear()
+            shape.FunctionPoints.Add(Belsara.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, shape.Pin.X - shape.Width / 2, shape.Pin.Y, 0, False, "")
+            shape.FunctionPoints.Add(Belsara.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, shape.Pin.X, shape.Pin.Y + shape.Height / 2, 0, False, "")
+            For i As Integer = 0 To outlets - 1
+                shape.FunctionPoints.Add(Belsara.DrawingObjects.SdoFunctionPointTypes.ConnectPoint, shape.Pin.X + (2 * i - outlets + 1) * 10, shape.Pin.Y - shape.Height / 2, 0, False, "")
+            Next
+            shape.Refresh()
         End If
         Return shape
     End Function
