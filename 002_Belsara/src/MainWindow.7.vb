@@ -686,6 +686,10 @@ Partial Class MainWindow
             Case InputModeTypes.操作配線
                 _activeSystem.AutoControlWiring()
             Case InputModeTypes.電源配線
+                ' An E形 system is wired by the type chosen here; Cancel keeps the current one.
+                If _activeSystem.OutdoorUnitDivision.GroupKey = OutdoorUnitGroupKeys.PAC_E形エスパシオ Then
+                    _activeSystem.SelectPowerWiringTypeKey()
+                End If
                 _activeSystem.AutoPowerSupplyWiring()
         End Select
         _sdoWrapper.SetRefreshFlg_All(True)

@@ -503,9 +503,10 @@ Partial Friend Class tubingDetailDialog
         Call RefreshGraphics()
     End Sub
 
-    Private Sub tubingDetailDialog_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub tubingDetailDialog_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.Shown
         ' Draws only on the first activation after _firstActivate is set, not on every return to
-        ' the dialog.
+        ' the dialog. Shown stands in where no window manager activates the dialog (Mono under
+        ' Xvfb).
         If _firstActivate Then
             _firstActivate = False
             RefreshGraphics()
