@@ -147,6 +147,7 @@ Namespace DocumentObjects
                     If ch = CoolHeatKeys.暖房 Then kw = kw * .CapaEstimationByFrostDefrost(ch) / 100D
                     kw = Math.Round(kw, 2)
                     .TempCapacity(ch) = Math.Round(.RatedCapacity(ch) * .CapaEstimationByTemp(ch) / 100D, 2)
+                    .TempCapacity2(ch) = .TempCapacity(ch)
                     .EstimationCapa_kw(ch) = kw
                     .EstimationCapa_kcal(ch) = Math.Round(kw * KcalPerKw, 0)
                     .ActualCapacity_kw(ch) = kw
@@ -160,6 +161,7 @@ Namespace DocumentObjects
                     CopyFactors(_totalOutdoorUnitResult, our, ch)
                     Dim share As Decimal = If(_totalOutdoorUnitResult.RatedCapacity(ch) > 0, our.RatedCapacity(ch) / _totalOutdoorUnitResult.RatedCapacity(ch), 0D)
                     our.TempCapacity(ch) = Math.Round(our.RatedCapacity(ch) * our.CapaEstimationByTemp(ch) / 100D, 2)
+                    our.TempCapacity2(ch) = our.TempCapacity(ch)
                     our.EstimationCapa_kw(ch) = Math.Round(_totalOutdoorUnitResult.EstimationCapa_kw(ch) * share, 2)
                     our.EstimationCapa_kcal(ch) = Math.Round(our.EstimationCapa_kw(ch) * KcalPerKw, 0)
                     our.ActualCapacity_kw(ch) = our.EstimationCapa_kw(ch)

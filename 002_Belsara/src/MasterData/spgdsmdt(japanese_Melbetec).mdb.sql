@@ -351,6 +351,8 @@ INSERT INTO [Tubing Size] ([Key], [Order], [Mark], [TubeType], [GasPipeSize], [L
 INSERT INTO [Tubing Size] ([Key], [Order], [Mark], [TubeType], [GasPipeSize], [LiquidPipeSize], [DischargePipeSize], [SizeUpCoef], [AddCharge1], [AddCharge2], [AddCharge3], [AddCharge4], [AddCharge5], [SizeUpID1], [SizeUpID2], [SizeUpID3], [SizeUpID4], [SizeUpID5], [SizeUpID6]) VALUES (10, 10, 'J', 1, 38.1, 19.05, 0, 1, 0.27, 0.27, 0.27, 0.27, 0.27, 11, 11, 11, 11, 11, 11);
 INSERT INTO [Tubing Size] ([Key], [Order], [Mark], [TubeType], [GasPipeSize], [LiquidPipeSize], [DischargePipeSize], [SizeUpCoef], [AddCharge1], [AddCharge2], [AddCharge3], [AddCharge4], [AddCharge5], [SizeUpID1], [SizeUpID2], [SizeUpID3], [SizeUpID4], [SizeUpID5], [SizeUpID6]) VALUES (11, 11, 'K', 1, 41.28, 19.05, 0, 1, 0.27, 0.27, 0.27, 0.27, 0.27, 0, 0, 0, 0, 0, 0);
 
+-- SetBranchSize (TubingSystem.28) takes the first row of the division's group whose Capacity and
+-- MaxGasPipeSize hold the branch; InOut 0 fits branches on either side.
 CREATE TABLE [Branch] (
   [Key] LONG NOT NULL DEFAULT 0,
   [ModelName] TEXT NOT NULL DEFAULT '',
@@ -368,12 +370,12 @@ CREATE TABLE [Branch] (
   [MaxGasPipeSize] DOUBLE,
   [GenerationNumber] LONG NOT NULL DEFAULT 0
 );
-INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (1, 'CMY-Y102S-G2', 1, 1, '分岐管', 1, 1, 20.0, 0, 0, 19.05, 1);
-INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (2, 'CMY-Y102L-G2', 1, 2, '分岐管', 1, 1, 35.0, 20.0, 0, 28.58, 1);
-INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (3, 'CMY-Y202-G2', 1, 3, '分岐管', 1, 1, 75.0, 35.0, 0, 41.28, 1);
-INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (11, 'GBK-20', 2, 1, '分岐管', 2, 1, 28.0, 0, 0, 22.22, 1);
-INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (12, 'GBK-60', 2, 2, '分岐管', 2, 1, 75.0, 28.0, 0, 41.28, 1);
-INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (21, 'MSDD-50TR-E', 3, 1, 'ツイン分岐管', 1, 1, 16.0, 0, 0, 15.88, 1);
+INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (1, 'CMY-Y102S-G2', 1, 1, '分岐管', 1, 0, 20.0, 20.0, 0, 19.05, 1);
+INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (2, 'CMY-Y102L-G2', 1, 2, '分岐管', 1, 0, 35.0, 35.0, 0, 28.58, 1);
+INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (3, 'CMY-Y202-G2', 1, 3, '分岐管', 1, 0, 75.0, 75.0, 0, 41.28, 1);
+INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (11, 'GBK-20', 2, 1, '分岐管', 2, 0, 28.0, 28.0, 0, 22.22, 1);
+INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (12, 'GBK-60', 2, 2, '分岐管', 2, 0, 75.0, 75.0, 0, 41.28, 1);
+INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (21, 'MSDD-50TR-E', 3, 1, 'ツイン分岐管', 1, 0, 16.0, 16.0, 0, 15.88, 1);
 INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [TripleFlg], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (22, 'MSDT-111R-E', 3, 2, 'トリプル分岐管', 1, 1, 1, 16.0, 0, 0, 15.88, 1);
 
 CREATE TABLE [Header Joint] (
@@ -1133,6 +1135,9 @@ CREATE TABLE [GHP_Up_Down] (
 INSERT INTO [GHP_Up_Down] ([PatternKey], [Order], [Value]) VALUES (1, 1, -50.0);
 INSERT INTO [GHP_Up_Down] ([PatternKey], [Order], [Value]) VALUES (1, 2, 50.0);
 
+-- CalculationGHP.GetTable reads UnitSize as the rated capacity in W (OUT_CAP_TRUE) times ten, cooling
+-- or heating by OperateMode; axis positions from 1; Value1..2 (MediumValue1..2 for cooling with the
+-- indoor coefficient pattern) along the indoor temperature axis.
 CREATE TABLE [GHP_Temp_Coef] (
   [PatternKey] LONG NOT NULL DEFAULT 0,
   [UnitSize] LONG NOT NULL DEFAULT 0,
@@ -1146,22 +1151,22 @@ CREATE TABLE [GHP_Temp_Coef] (
   [MediumValue2] DOUBLE NOT NULL DEFAULT 0,
   [MediumValue3] DOUBLE NOT NULL DEFAULT 0
 );
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 450, 1, 1, 1, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 450, 1, 1, 2, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 450, 1, 2, 1, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 450, 1, 2, 2, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 450, 2, 1, 1, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 450, 2, 1, 2, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 450, 2, 2, 1, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 450, 2, 2, 2, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 560, 1, 1, 1, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 560, 1, 1, 2, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 560, 1, 2, 1, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 560, 1, 2, 2, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 560, 2, 1, 1, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 560, 2, 1, 2, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 560, 2, 2, 1, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
-INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 560, 2, 2, 2, 1.0, 1.0, 1.0, 1.0, 1.0, 1.0);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 450000, 1, 1, 1, 0.95, 1.10, 1.10, 0.95, 1.10, 1.10);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 450000, 1, 1, 2, 0.80, 0.95, 0.95, 0.80, 0.95, 0.95);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 450000, 1, 2, 1, 1.05, 1.20, 1.20, 1.05, 1.20, 1.20);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 450000, 1, 2, 2, 0.90, 1.05, 1.05, 0.90, 1.05, 1.05);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 500000, 2, 1, 1, 0.65, 0.60, 0.60, 0.65, 0.60, 0.60);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 500000, 2, 1, 2, 1.05, 1.00, 1.00, 1.05, 1.00, 1.00);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 500000, 2, 2, 1, 0.75, 0.70, 0.70, 0.75, 0.70, 0.70);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 500000, 2, 2, 2, 1.15, 1.10, 1.10, 1.15, 1.10, 1.10);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 560000, 1, 1, 1, 0.95, 1.10, 1.10, 0.95, 1.10, 1.10);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 560000, 1, 1, 2, 0.80, 0.95, 0.95, 0.80, 0.95, 0.95);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 560000, 1, 2, 1, 1.05, 1.20, 1.20, 1.05, 1.20, 1.20);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 560000, 1, 2, 2, 0.90, 1.05, 1.05, 0.90, 1.05, 1.05);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 630000, 2, 1, 1, 0.65, 0.60, 0.60, 0.65, 0.60, 0.60);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 630000, 2, 1, 2, 1.05, 1.00, 1.00, 1.05, 1.00, 1.00);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 630000, 2, 2, 1, 0.75, 0.70, 0.70, 0.75, 0.70, 0.70);
+INSERT INTO [GHP_Temp_Coef] ([PatternKey], [UnitSize], [OperateMode], [CapacityRatio], [OutdoorTemp], [Value1], [Value2], [Value3], [MediumValue1], [MediumValue2], [MediumValue3]) VALUES (1, 630000, 2, 2, 2, 1.15, 1.10, 1.10, 1.15, 1.10, 1.10);
 
 CREATE TABLE [GHP_Length_Coef] (
   [PatternKey] LONG NOT NULL DEFAULT 0,

@@ -86,11 +86,42 @@ Namespace DocumentTests
             _host.AfterEdit()
 
             Assert.Equal(3, ts.Branches.Count)
+            For Each br As Branch In ts.Branches
+                Assert.NotNull(br.Master)
+            Next
             For Each iu As IndoorUnit In ts.IndoorUnits
                 Assert.Equal(1, iu.InItems.Count)
                 Assert.IsType(Of Tube)(iu.InItems(0))
             Next
             Assert.Equal(1, ts.OutdoorUnits.ItemAt(0).OutItems.Count)
+        End Sub
+
+        <Fact>
+        Public Sub AutoTubingMenuGivesEachBranchItsModelInTheJointList()
+            ' Tool ▸ Auto tubing on an electric (PA-P280UX) and a gas (GH-P450T1) system, each with
+            ' two 5.6 kW and one 4.5 kW indoor units: two branches, each sized from the master's
+            ' branch rows and counted on the Information panel's joint list.
+            For Each units As Integer() In New Integer()() {New Integer() {1, 5, 4}, New Integer() {21, 14, 13}}
+                Dim doc As Document = _host.NewDocument()
+                Dim ts As TubingSystem = doc.TubingSystems.ItemAt(0)
+                _host.AddOutdoorUnit(ts, units(0), 300, 700)
+                _host.AddIndoorUnit(ts, units(1), 100, 300)
+                _host.AddIndoorUnit(ts, units(1), 300, 300)
+                _host.AddIndoorUnit(ts, units(2), 500, 300)
+
+                _host.CallMainWindow("toolAutoTubingMenuItem_Click", Nothing, EventArgs.Empty)
+
+                Assert.Equal(2, ts.Branches.Count)
+                Dim counted As Integer = 0
+                For Each item As Windows.Forms.ListViewItem In _host.MainWindow.jointListView.Items
+                    counted += CInt(item.SubItems(1).Text)
+                Next
+                For Each br As Branch In ts.Branches
+                    Assert.NotNull(br.Master)
+                    Assert.Contains(_host.MainWindow.jointListView.Items.Cast(Of Windows.Forms.ListViewItem), Function(item) item.Text.EndsWith(" " & br.Master.ModelName))
+                Next
+                Assert.Equal(2, counted)
+            Next
         End Sub
 
         <Fact>
@@ -158,6 +189,36 @@ Namespace DocumentTests
                 Assert.Equal(total.EstimationCapa_kw(ch), sum)
             Next
             Assert.True(calc.OutdoorUnitCalcResults.ContainsKey(ts.OutdoorUnits.ItemAt(0).Key))
+        End Sub
+
+        <Fact>
+        Public Sub GasActualCapacityFollowsTheOutdoorTemperature()
+            Dim doc As Document = _host.NewDocument()
+            Dim ts As TubingSystem = doc.TubingSystems.ItemAt(0)
+            ' GH-P450T1 with two PK-P56K and a PK-P45K, tubed automatically.
+            _host.AddOutdoorUnit(ts, 21, 300, 700)
+            _host.AddIndoorUnit(ts, 14, 100, 300)
+            _host.AddIndoorUnit(ts, 14, 300, 300)
+            _host.AddIndoorUnit(ts, 13, 500, 300)
+            ts.AutoTubing()
+            _host.AfterEdit()
+
+            Dim before As CalculationActualCapacity = ts.Calculation(CalculatingExceptionMode.None, EnergyTypes.All, Nothing)
+            ' Outdoor air 5 degrees cooler in summer and in winter.
+            ts.Temperature.DB.Summer -= 5
+            ts.Temperature.WB.Winter -= 5
+            Dim after As CalculationActualCapacity = ts.Calculation(CalculatingExceptionMode.None, EnergyTypes.All, Nothing)
+
+            ' The outdoor unit's corrected capacity as the table of actual capacity shows it.
+            Dim ouKey As Integer = ts.OutdoorUnits.ItemAt(0).Key
+            For Each ch As CoolHeatKeys In New CoolHeatKeys() {CoolHeatKeys.冷房, CoolHeatKeys.暖房}
+                Assert.True(before.TotalOutdoorUnitResult.ActualCapacity_kw(ch) > 0)
+                Assert.True(before.OutdoorUnitCalcResult(ouKey).TempCapacity2(ch) > 0)
+                Assert.NotEqual(before.OutdoorUnitCalcResult(ouKey).TempCapacity2(ch), after.OutdoorUnitCalcResult(ouKey).TempCapacity2(ch))
+                For Each iu As IndoorUnit In ts.IndoorUnits
+                    Assert.True(before.IndoorUnitCalcResult(iu.Key).ActualCapacity_kw(ch) > 0)
+                Next
+            Next
         End Sub
 
         <Fact>
