@@ -221,6 +221,8 @@ Partial Friend Class MainWindow
         If newDocument AndAlso doc.TubingSystems.Count = 0 Then
             doc.TubingSystems.Add(doc.TubingSystems.GetUniqueText(_root.TextManager.GetText(27200)))
         End If
+        ' Systems added, copied or removed are numbered again, so unlinked ones carry 0 as on load.
+        doc.RefreshLinkSystemNumbers()
 
         For Each ts As TubingSystem In doc.TubingSystems
             If ts.SdoPage Is Nothing Then
