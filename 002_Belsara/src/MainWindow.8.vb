@@ -615,6 +615,18 @@ Partial Friend Class MainWindow
     End Sub
 
     ''' <summary>
+    ''' ホームページ（テキスト URL）を既定のブラウザで開きます。開けない場合はその理由を表示します。
+    ''' </summary>
+    Private Sub helpHomePageMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles helpHomePageMenuItem.Click
+        MenuClickPreRoutine()
+        Try
+            Call System.Diagnostics.Process.Start(_root.TextManager.GetText(TextResourceKeys.URL))
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' エラーリストのダブルクリック：エラーの系統を表示し、関連する図形を選択します。
     ''' </summary>
     Private Sub errorListView_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles errorListView.MouseDoubleClick

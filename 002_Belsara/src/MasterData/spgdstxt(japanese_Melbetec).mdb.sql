@@ -863,6 +863,7 @@ INSERT INTO [Text] ([ID], [Text]) VALUES (56002, 'ページ');
 INSERT INTO [Text] ([ID], [Text]) VALUES (56003, '形');
 INSERT INTO [Text] ([ID], [Text]) VALUES (56008, '%');
 INSERT INTO [Text] ([ID], [Text]) VALUES (56009, '℃');
+INSERT INTO [Text] ([ID], [Text]) VALUES (56014, 'http://localhost/');
 INSERT INTO [Text] ([ID], [Text]) VALUES (56016, '冷房');
 INSERT INTO [Text] ([ID], [Text]) VALUES (56018, '〃');
 INSERT INTO [Text] ([ID], [Text]) VALUES (56020, '暖房');
