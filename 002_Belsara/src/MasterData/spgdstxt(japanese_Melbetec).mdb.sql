@@ -1001,7 +1001,7 @@ INSERT INTO [Text] ([ID], [Text]) VALUES (71621, 'Export &Item');
 INSERT INTO [Text] ([ID], [Text]) VALUES (71900, 'Conversion &Rate:');
 INSERT INTO [Text] ([ID], [Text]) VALUES (72300, '室内外能力比');
 INSERT INTO [Text] ([ID], [Text]) VALUES (72301, '相当長');
-INSERT INTO [Text] ([ID], [Text]) VALUES (72302, '実能力計算結果確認 計算DLL 302');
+INSERT INTO [Text] ([ID], [Text]) VALUES (72302, '係数 $$1');
 INSERT INTO [Text] ([ID], [Text]) VALUES (72303, '室内機定格能力合計');
 INSERT INTO [Text] ([ID], [Text]) VALUES (72304, '室外機補正能力合計');
 INSERT INTO [Text] ([ID], [Text]) VALUES (72305, '室内機補正能力合計');
