@@ -490,7 +490,7 @@ INSERT INTO [Text] ([ID], [Text]) VALUES (27428, '室内機が室外機・氷蓄
 INSERT INTO [Text] ([ID], [Text]) VALUES (27430, '自動配管できません。機器の配置を確認してください。');
 INSERT INTO [Text] ([ID], [Text]) VALUES (27432, '「はい」で印刷を続け、「いいえ」で中止します。');
 INSERT INTO [Text] ([ID], [Text]) VALUES (27433, 'この機器は系統の室外機と組み合わせて使用できません。');
-INSERT INTO [Text] ([ID], [Text]) VALUES (27460, '分岐・ヘッダー');
+INSERT INTO [Text] ([ID], [Text]) VALUES (27460, '分岐・部材');
 INSERT INTO [Text] ([ID], [Text]) VALUES (27464, '三分岐');
 INSERT INTO [Text] ([ID], [Text]) VALUES (27465, '三分岐（左入）');
 INSERT INTO [Text] ([ID], [Text]) VALUES (27466, '三分岐（上入）');
