@@ -549,12 +549,12 @@ INSERT INTO [Text] ([ID], [Text]) VALUES (37401, '接続容量に合う電磁弁
 INSERT INTO [Text] ([ID], [Text]) VALUES (37403, '電磁弁は冷媒配管の上に配置してください。');
 INSERT INTO [Text] ([ID], [Text]) VALUES (42400, 'レデューサーは冷媒配管の上に配置してください。');
 INSERT INTO [Text] ([ID], [Text]) VALUES (50100, '表紙');
-INSERT INTO [Text] ([ID], [Text]) VALUES (50101, '表紙 1 $$1');
+INSERT INTO [Text] ([ID], [Text]) VALUES (50101, '$$1 御中');
 INSERT INTO [Text] ([ID], [Text]) VALUES (50102, '図面の目録');
 INSERT INTO [Text] ([ID], [Text]) VALUES (50103, '件名 $$1');
-INSERT INTO [Text] ([ID], [Text]) VALUES (50104, '表紙 4');
-INSERT INTO [Text] ([ID], [Text]) VALUES (50105, '表紙 5');
-INSERT INTO [Text] ([ID], [Text]) VALUES (50106, '表紙 6 $$1');
+INSERT INTO [Text] ([ID], [Text]) VALUES (50104, '・');
+INSERT INTO [Text] ([ID], [Text]) VALUES (50105, '');
+INSERT INTO [Text] ([ID], [Text]) VALUES (50106, '$$1年$$2月$$3日');
 INSERT INTO [Text] ([ID], [Text]) VALUES (50200, '機器一覧表');
 INSERT INTO [Text] ([ID], [Text]) VALUES (50201, '機器一覧表 1');
 INSERT INTO [Text] ([ID], [Text]) VALUES (50202, '機器一覧表 2');
