@@ -1026,7 +1026,7 @@ INSERT INTO [Text] ([ID], [Text]) VALUES (72355, '実能力計算結果確認 �
 INSERT INTO [Text] ([ID], [Text]) VALUES (72364, '実能力計算結果確認 計算DLL 364');
 INSERT INTO [Text] ([ID], [Text]) VALUES (72380, '実能力計算結果確認 計算DLL 380');
 INSERT INTO [Text] ([ID], [Text]) VALUES (72381, '定格能力');
-INSERT INTO [Text] ([ID], [Text]) VALUES (72383, '実能力計算結果確認 計算DLL 383');
+INSERT INTO [Text] ([ID], [Text]) VALUES (72383, '(m)');
 INSERT INTO [Text] ([ID], [Text]) VALUES (80000, 'Text Property');
 INSERT INTO [Text] ([ID], [Text]) VALUES (80020, 'OK');
 INSERT INTO [Text] ([ID], [Text]) VALUES (80021, 'Cancel');
