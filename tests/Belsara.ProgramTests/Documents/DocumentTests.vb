@@ -229,9 +229,11 @@ Namespace DocumentTests
                 doc.FilePath = path
                 Assert.True(doc.Save())
                 Assert.True(doc.Saved)
+                ' Neither system is linked, so neither carries a link number.
                 Dim names As New List(Of String)
                 Dim counts As New List(Of String)
                 For Each ts As TubingSystem In doc.TubingSystems
+                    Assert.Equal(0, ts.LinkSystemNumber)
                     names.Add(ts.Text)
                     counts.Add(ts.OutdoorUnits.Count & "/" & ts.IndoorUnits.Count & "/" & ts.Tubes.Count & "/" & ts.Branches.Count)
                 Next
@@ -239,6 +241,7 @@ Namespace DocumentTests
                 Dim opened As Document = _host.OpenDocument(path)
 
                 Assert.NotSame(doc, opened)
+                Assert.True(opened.Saved)
                 Assert.Equal(names.Count, opened.TubingSystems.Count)
                 For i As Integer = 0 To names.Count - 1
                     Dim ts As TubingSystem = opened.TubingSystems.ItemAt(i)

@@ -112,6 +112,7 @@ Namespace DocumentTests
         Public Function AddIndoorUnit(ByVal ts As TubingSystem, ByVal masterKey As Integer, ByVal x As Double, ByVal y As Double) As IndoorUnit
             Dim master As FixedIndoorUnit = FixedDatas.IndoorUnits(masterKey)
             Dim unit As IndoorUnit = ts.IndoorUnits.Add
+            unit.Order = ts.IndoorUnits.Count
             unit.Master = master
             unit.MasterDivision = master.Division
             Dim shape As SdoImageShape = MainWindow.SdoWrapper.SpgAddSdoImageShape(ts.SdoPage.Shapes, New SdoPoint(x, y), master.ImageKey, ObjectTypeKeys.室内機, ReservedLayerKeys.Unit)
