@@ -86,6 +86,34 @@ Namespace PrintTests
             End Try
         End Sub
 
+        ''' <summary>
+        ''' The power wiring diagram, after automatic power wiring, prints its wire-width table on one
+        ''' page for a gas system (GH-P450T1 fed by a switch: the unit's own widths), an E形 system
+        ''' wired 3-wire (PA-P140E: its [Wire Capacity] row) and one wired 2-wire (PA-P80E: the outdoor
+        ''' and indoor units' own widths).
+        ''' </summary>
+        <Fact>
+        Public Sub PowerWiringDiagramPrintsTheWireWidthTable()
+            Dim host As ProgramHost = ProgramHost.Instance
+            For Each units As Integer() In New Integer()() {
+                    New Integer() {21, 14, PowerSupplyWiringTypeKeys.None},
+                    New Integer() {32, 5, PowerSupplyWiringTypeKeys.電源配線3線式},
+                    New Integer() {31, 5, PowerSupplyWiringTypeKeys.電源配線2線式}}
+                Dim doc As Document = host.NewDocument()
+                Dim ts As TubingSystem = doc.ActiveSystem
+                host.AddOutdoorUnit(ts, units(0), 300, 700)
+                host.AddIndoorUnit(ts, units(1), 300, 300)
+                ts.PowerSupplyWiringType = CType(units(2), PowerSupplyWiringTypeKeys)
+                ts.AutoPowerSupplyWiring()
+                host.AfterEdit()
+                Assert.True(ts.PowerSwitches.Count > 0)
+
+                Dim item As SystemDiaglamPrintItem = doc.SystemDiagramPrintItems.Add
+                item.Details.Add(New PrintItemDetail(ts, InputModeTypes.電源配線, New SdoPoint(0, 0)))
+                Assert.Equal(1, PreviewPages(New PrintSystemDiagram(host, item)))
+            Next
+        End Sub
+
         <Fact>
         Public Sub TotalTablePrintsItsPage()
             TwoSystemDocument()
