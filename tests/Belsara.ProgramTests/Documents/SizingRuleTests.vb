@@ -62,12 +62,16 @@ Namespace DocumentTests
         End Sub
 
         <Theory>
-        <InlineData(5, 2, True)>
-        <InlineData(5, 4, False)>
-        <InlineData(8, 4, True)>
-        Public Sub CapacityRatioOutsideTheOutdoorUnitsLimitsIsAnError(ByVal indoorKey As Integer, ByVal count As Integer, ByVal isError As Boolean)
+        <InlineData(1, 5, 2, True)>
+        <InlineData(1, 5, 4, False)>
+        <InlineData(1, 8, 4, True)>
+        <InlineData(21, 14, 5, False)>
+        <InlineData(21, 14, 11, True)>
+        Public Sub CapacityRatioOutsideTheOutdoorUnitsLimitsIsAnError(ByVal outdoorKey As Integer, ByVal indoorKey As Integer, ByVal count As Integer, ByVal isError As Boolean)
+            ' PA-P280UX takes its limits from MinCapacityRatio and MaxCapacityRatio; GH-P450T1
+            ' (GHP T1 multi) takes its maximum from T1MaxRatioSystem1 for PK-P56K units.
             Dim ts As TubingSystem = _host.NewDocument().TubingSystems.ItemAt(0)
-            _host.AddOutdoorUnit(ts, 1, 300, 700)
+            _host.AddOutdoorUnit(ts, outdoorKey, 300, 700)
             For i As Integer = 0 To count - 1
                 _host.AddIndoorUnit(ts, indoorKey, 100 + 200 * i, 300)
             Next
