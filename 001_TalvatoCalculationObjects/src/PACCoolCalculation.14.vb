@@ -181,7 +181,7 @@ Partial Public Class PACCoolCalculation
 
             .CompressionRatio = (.HighPressure + 0.1D) / (.LowPressure + 0.1D)
             If currentCap <> 100 OrElse Not isDefaultTemp Then
-                If Not isDb35 OrElse currentInsideTempWB <> defaultOutsideTempDB Then
+                If Not isDb35 OrElse currentInsideTempWB <> defaultistTempWB Then
                     .HighPressureSaturationTemperature = Formula_HighPressureSaturationTemperature(.HighPressure)
                 End If
             End If
