@@ -378,7 +378,7 @@ Partial Public Class PACCoolCalculation
 
                     _result.InputRatio = _inputRatio
                     _result.CapacityRatio = _capacityRatio
-                    _result.CompCOP = _COP
+                    _result.COP = _COP
                     _result.ReviceInputRatio = _inputRatio
 
                     returnValue = True
@@ -489,7 +489,7 @@ Partial Public Class PACCoolCalculation
             maxRPM = 0.0@
             ' When a unit's air volume is 0, the configured cooling RPM is used instead.
             If maxVolumeWindQuantity(outdoorUnitIndex) <> 0 Then
-                maxRPM = ((3 + 0.8763005780346820809248554913@) * maxVolumeWindQuantity(outdoorUnitIndex)) / outdoorUnit.HeatFanCount + 14 + 0.6110019646365422396856581532@
+                maxRPM = ((3 + 0.8763005780346820809248554913@) * maxVolumeWindQuantity(outdoorUnitIndex)) / outdoorUnit.CoolFanCount + 14 + 0.6110019646365422396856581532@
             Else
                 maxRPM = outdoorUnit.CoolFanRPM
             End If
