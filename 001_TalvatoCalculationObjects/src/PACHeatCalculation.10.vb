@@ -277,8 +277,8 @@ Partial Public Class PACHeatCalculation
                         If _resultBase3.CapacityRatio < saveCapacityRatioMaxHz Then
                             .OutsideInput_Collect1 = _resultBase3.OutsideInput
                         Else
-                            If .CompCOP + .FanInput <> 0 Then
-                                .OutsideInput_Collect1 = (saveCapacityRatioMaxHz * _parent.WholeOutdoorUnits.HeatRatedCapacity / .CompCOP) + .FanInput
+                            If .CompCOP + 1D <> 0 Then
+                                .OutsideInput_Collect1 = (saveCapacityRatioMaxHz * _parent.WholeOutdoorUnits.HeatRatedCapacity / (.CompCOP + 1D)) + .FanInput
                             End If
                         End If
                     End If
