@@ -114,7 +114,7 @@ Partial Public Class PACHeatCalculation
 
             ' 元々は仮室内機が複数台ある時の能力比算出値補正、という内容なのだけれど、条件が何だかおかしい
             If .CapacityRatioRatedHz * _toRatedCapacitySurplusEnergy < _preCapacityRatioQi Then
-                .CapacityRatioMaxHz = .CapacityRatioRatedHz * _parent.WholeOutdoorUnits.ToRatedCapacitySurplusEnergy
+                .CapacityRatioMaxHz = .CapacityRatioRatedHz * _toRatedCapacitySurplusEnergy
             Else
                 .CapacityRatioMaxHz = _preCapacityRatioQi
             End If
