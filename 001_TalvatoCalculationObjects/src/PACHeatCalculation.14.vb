@@ -44,7 +44,7 @@ Partial Public Class PACHeatCalculation
                 ' If the specific volume is zero, OutsideMassQuantity keeps its previous value.
                 .OutsideMassQuantity = .OutsideVolumeWindQuantity / .AirRatioCapacity
             End If
-            debugConsole("室外風量(kg/min)" & vbTab & .OutsideVolumeWindQuantity
+            debugConsole("室外風量(kg/min)" & vbTab & .OutsideMassQuantity
                                  )
 
             ' ΔE(エバ)
