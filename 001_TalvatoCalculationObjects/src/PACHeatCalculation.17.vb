@@ -425,7 +425,7 @@ Partial Public Class PACHeatCalculation
 
             Dim workCapacityRatioRatedHz As Decimal = Decimal.Zero
 
-            If .SaveLowPressureSaturationEnthalpy < Me._resultBase2.SaveLowPressureSaturationEnthalpy Then
+            If .SaveLowPressureSaturationEnthalpy < Me._resultBase1.LowPressureSaturationEnthalpy Then
                 workCapacityRatioRatedHz = Me.Capa_calc_miniVRF(.OutsideTemperatureEnthalpy, .SaveLowPressureSaturationEnthalpy, .SigmaDeltaE, Me._resultBase1.RefrigerantRatioCapacity) * Me._preCapacityRatioQi
 
             Else
