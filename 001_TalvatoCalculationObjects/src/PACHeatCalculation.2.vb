@@ -85,9 +85,9 @@ Partial Public Class PACHeatCalculation
                 Select Case Me._parent.CalculationMode
                     Case PACCalculation.PACCalculationModeKeys.MiniVRF,
                          PACCalculation.PACCalculationModeKeys.Ren6N3way
-                        ' MiniVRF and Ren6N3way pass the wet-bulb temperature here, while
-                        ' NorF2way passes the outdoor enthalpy. Both use the same function.
-                        wk_CapacityRatioTest = Capa_calc_miniVRF(_defaultOutsideTemperature.HeatWB, .SaveLowPressureSaturationEnthalpy, .SigmaDeltaE, _resultBase1.RefrigerantRatioCapacity)
+                        ' MiniVRF and Ren6N3way pass the outdoor enthalpy here, as
+                        ' NorF2way does. Both use the same function.
+                        wk_CapacityRatioTest = Capa_calc_miniVRF(.OutsideTemperatureEnthalpy, .SaveLowPressureSaturationEnthalpy, .SigmaDeltaE, _resultBase1.RefrigerantRatioCapacity)
                     Case PACCalculation.PACCalculationModeKeys.NorF2way
                         wk_CapacityRatioTest = Capa_calc_miniVRF(.OutsideTemperatureEnthalpy, .SaveLowPressureSaturationEnthalpy, .SigmaDeltaE, _resultBase1.RefrigerantRatioCapacity)
                     Case Else
@@ -335,8 +335,7 @@ Partial Public Class PACHeatCalculation
                     Case PACCalculation.PACCalculationModeKeys.MiniVRF,
                          PACCalculation.PACCalculationModeKeys.Ren6N3way,
                          PACCalculation.PACCalculationModeKeys.NorF2way
-                        ' Here all three modes pass the enthalpy at the outdoor wet-bulb,
-                        ' unlike stage 6.
+                        ' Here all three modes pass the enthalpy at the outdoor wet-bulb.
                         wk_CapacityRatioTest = Capa_calc_miniVRF(wk_SaveLowPressureSaturationEnthalpy, .SaveLowPressureSaturationEnthalpy, .SigmaDeltaE, wk_TmpTi)
                     Case Else
                         wk_CapacityRatioTest = Capa_calc(.SaveLowPressureSaturationEnthalpy, wk_LowPressureSaturationEnthalpyTest, wk_TmpTi)
