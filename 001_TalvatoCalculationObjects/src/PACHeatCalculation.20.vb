@@ -268,7 +268,7 @@ Partial Public Class PACHeatCalculation
 
             Dim capacityRatioQiHz As Decimal = 0
 
-            If .SaveLowPressureSaturationEnthalpy < _resultBase2.SaveLowPressureSaturationEnthalpy Then
+            If .SaveLowPressureSaturationEnthalpy < _resultBase1.LowPressureSaturationEnthalpy Then
                 ' 外気温の条件で能力を計算
                 capacityRatioQiHz = Capa_calc_miniVRF(.OutsideTemperatureEnthalpy, .SaveLowPressureSaturationEnthalpy, .SigmaDeltaE, _resultBase1.RefrigerantRatioCapacity) * _preCapacityRatioQi
             Else
