@@ -66,7 +66,7 @@ Partial Public Class PACHeatCalculation
             .LowPressureSaturationTemperature = Formula_LowPressureSaturationTemperature(.LowPressure)
             .LowPressureSaturationEnthalpy = Formula_LowPressureSaturationEnthalpy(.LowPressureSaturationTemperature)
             capacityRatio = 0
-            If .SaveLowPressureSaturationEnthalpy < _resultBase2.SaveLowPressureSaturationEnthalpy Then
+            If .SaveLowPressureSaturationEnthalpy < _resultBase1.LowPressureSaturationEnthalpy Then
                 capacityRatio = Capa_calc_miniVRF(.OutsideTemperatureEnthalpy, .SaveLowPressureSaturationEnthalpy, .SigmaDeltaE, _resultBase1.RefrigerantRatioCapacity) * _preCapacityRatioQi
             Else
                 capacityRatio = _preCapacityRatioQi
