@@ -260,7 +260,7 @@ Partial Public Class PACHeatCalculation
 
         Dim tempCapacityRatioMaxHz As Decimal = 0D
         tempCapacityRatioMaxHz = 0D
-        If Me._resultBase2.SaveLowPressureSaturationEnthalpy < Me._resultBase2.SaveLowPressureSaturationEnthalpy Then '(B-123)=(B-117) < (B-122)
+        If Me._resultBase2.SaveLowPressureSaturationEnthalpy < Me._resultBase1.LowPressureSaturationEnthalpy Then '(B-123)=(B-117) < ST
             tempCapacityRatioMaxHz = Capa_calc_miniVRF(Me._resultBase2.OutsideTemperatureEnthalpy,
                                                      Me._resultBase2.SaveLowPressureSaturationEnthalpy,
                                                      Me._resultBase2.SigmaDeltaE,
