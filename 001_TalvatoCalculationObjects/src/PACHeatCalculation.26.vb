@@ -236,7 +236,7 @@ Partial Public Class PACHeatCalculation
             '②新しい容量制限曲線に基づく容量の計算
             Dim forCapacity As Decimal = 0      'C114で計算
             ''１０Hr定格点計算
-            If ((.SaveLowPressureSaturationEnthalpy) < (_resultBase2.SaveLowPressureSaturationEnthalpy)) Then  'ロジック合わせ
+            If ((.SaveLowPressureSaturationEnthalpy) < (_resultBase1.LowPressureSaturationEnthalpy)) Then  'ロジック合わせ
                 forCapacity = Capa_calc_miniVRF(.OutsideTemperatureEnthalpy, .SaveLowPressureSaturationEnthalpy, .SigmaDeltaE, _resultBase1.RefrigerantRatioCapacity) * _preCapacityRatioQi
             Else
                 forCapacity = _preCapacityRatioQi
