@@ -427,7 +427,7 @@ Partial Public Class PACHeatCalculation
             '能力比(Max)用２
             '=IF(AY46<(Cj46+CK46)*0.5,$Cu$77*Ci46,1)
             Dim tempCRMax As Decimal = 0
-            If .SaveLowPressureSaturationEnthalpy < _resultBase2.SaveLowPressureSaturationEnthalpy Then
+            If .SaveLowPressureSaturationEnthalpy < _resultBase1.LowPressureSaturationEnthalpy Then
                 tempCRMax = Capa_calc_miniVRF(.OutsideTemperatureEnthalpy,
                                               .SaveLowPressureSaturationEnthalpy,
                                               .SigmaDeltaE,
