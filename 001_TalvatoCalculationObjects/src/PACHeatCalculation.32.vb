@@ -250,6 +250,7 @@ Partial Public Class PACHeatCalculation
             count += 1
             If count > 25000 Then
                 _Comp_Ratio = 0
+                dif = InputTGT
             End If
         End While
         capacityRatio = _KW_dif
