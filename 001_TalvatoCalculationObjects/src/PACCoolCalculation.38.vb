@@ -284,10 +284,9 @@ Partial Public Class PACCoolCalculation
                 ' horsePower is Decimal, so these Case values must match exactly. 12 To 16 is
                 ' inclusive and also takes non-integers such as 13.5. Any other rating gives
                 ' 0, the same result as a stopped fan.
+                If fanRPM = 0 Then Return 0
                 Select Case horsePower
                     Case 6, 8, 10
-                        ' No zero-speed check applies in this arm, so fanRPM 0 gives -10.54 ×
-                        ' fanCount.
                         ans = ((0.268721836571163 * fanRPM) - 10.5400988773275) * fanCount
 
                     Case 12 To 16
@@ -400,9 +399,8 @@ Partial Public Class PACCoolCalculation
                     End Select
                 End If
             Case PACCalculation.PACCalculationModeKeys.Ux6vrf
-                ' These quadratics are computed in Double through ^. There is no zero-speed
-                ' check, so fanRPM 0 gives the constant term times fanCount, for example -1.93
-                ' per fan at 8 or 10.
+                ' These quadratics are computed in Double through ^.
+                If fanRPM = 0 Then Return 0
                 Select Case horsePower
                     Case 8, 10
                         ans = ((4.04829210257334E-05 * (fanRPM ^ 2)) + (0.207392070262747 * fanRPM) - 1.93469137710441) * fanCount
@@ -422,6 +420,7 @@ Partial Public Class PACCoolCalculation
                 End If
 
             Case PACCalculation.PACCalculationModeKeys.Uxp6vrf
+                If fanRPM = 0 Then Return 0
                 Select Case horsePower
                     Case 8, 10, 12
                         ans = ((3.23999367499099E-05 * (fanRPM ^ 2)) + (0.250778030877402 * fanRPM) - 2.6992400662706) * fanCount

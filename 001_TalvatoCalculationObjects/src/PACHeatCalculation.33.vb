@@ -144,6 +144,7 @@ Partial Public Class PACHeatCalculation
                 PACCalculation.PACCalculationModeKeys.KanF2way
                 ' horsePower is Decimal, so a listed size like 6 matches only the exact value.
                 ' Fractional sizes fall through to 0.
+                If fanRPM = 0D Then Return 0D
                 Select Case horsePower
                     Case 6, 8, 10 '標準ファン
                         Return (0.268721836571163 * fanRPM - 10.5400988773275) * fanCount
@@ -155,6 +156,7 @@ Partial Public Class PACHeatCalculation
                 End Select
             Case PACCalculation.PACCalculationModeKeys.Oce7b2way, PACCalculation.PACCalculationModeKeys.Oce7capa2way, PACCalculation.PACCalculationModeKeys.Eu7b2way, PACCalculation.PACCalculationModeKeys.Eu7capa2way,
                  PACCalculation.PACCalculationModeKeys.Eu7b3way, PACCalculation.PACCalculationModeKeys.Eu7capa3way
+                If fanRPM = 0D Then Return 0D
                 Return (0.295099349634061D * fanRPM - 7.91714964537576D) * fanCount
             Case PACCalculation.PACCalculationModeKeys.Mini2fanb
                 If fanRPM = 0D Then Return 0D
@@ -215,6 +217,7 @@ Partial Public Class PACHeatCalculation
             Case PACCalculation.PACCalculationModeKeys.Ux6vrf
                 ' The quadratic term is computed as Double. At 1000 rpm, sizes 8 and 10 give about
                 ' 40.48 + 207.39 - 1.93 = 245.94 per fan.
+                If fanRPM = 0D Then Return 0D
                 Select Case horsePower
                     '    Y = 0.000040483X^2 + 0.207392070×X - 1.93469137710441
                     Case 8, 10
@@ -239,6 +242,7 @@ Partial Public Class PACHeatCalculation
                 Return (0.2391D * fanRPM - 5.6871D) * fanCount
                 '2013/1/11 Uxp6 追加
             Case PACCalculation.PACCalculationModeKeys.Uxp6vrf
+                If fanRPM = 0D Then Return 0D
                 Select Case horsePower
                     'Y = 0.0000323999367499099X^2 + 0.250778030877402×X - 2.6992400662706
                     Case 8, 10, 12
