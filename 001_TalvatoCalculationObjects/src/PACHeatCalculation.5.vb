@@ -531,7 +531,7 @@ Partial Public Class PACHeatCalculation
         Call CalculationNowCapacityST()
 
         ' When the temperatures match here, the part-load ST figures in _resultBase3 are returned.
-        If _parent.OutsideTemperature.HeatWB = _defaultOutsideTemperature.HeatDB AndAlso
+        If _parent.OutsideTemperature.HeatWB = _defaultOutsideTemperature.HeatWB AndAlso
            _parent.InsideTemperature.HeatDB = _defaultInsideTemperature.HeatDB Then
             _inputRatio = _resultBase3.InputRatio
             _capacityRatio = _resultBase3.CapacityRatio
