@@ -438,11 +438,11 @@ Partial Public Class PACHeatCalculation
                     Dim tempCapacityRatioForInput As Decimal = _preCapacityRatioQi * _forCalcCapacityRatio
                     If .CapacityRatio < 1 AndAlso .CapacityRatio < tempCapacityRatioForInput Then
                         If 1 < tempCapacityRatioForInput Then
-                            .OutsideInput_Collect1 = 1
-                        ElseIf .CompCOP + .FanInput <> 0 Then
+                            .OutsideInput_Collect1 = _resultBase1.OutsideInput
+                        ElseIf .CompCOP + 1 <> 0 Then
                             ' Division applies before the addition, so this is (ratio × rated
-                            ' capacity) / CompCOP, then plus FanInput.
-                            .OutsideInput_Collect1 = (tempCapacityRatioForInput * _parent.WholeOutdoorUnits.HeatRatedCapacity) / .CompCOP + .FanInput
+                            ' capacity) / (CompCOP + 1), then plus FanInput.
+                            .OutsideInput_Collect1 = (tempCapacityRatioForInput * _parent.WholeOutdoorUnits.HeatRatedCapacity) / (.CompCOP + 1) + .FanInput
                         End If
                     End If
                 End If
