@@ -194,7 +194,7 @@ Namespace BaseCollections
 		End Function
 		Public Overridable Overloads Sub SetIndex(ByVal item As TItem, ByVal index As Integer)
 			If Me.IndexOf(item) = index Then Exit Sub
-			If index > Me.Count Then Exit Sub
+			If index >= Me.Count Then Exit Sub
 			' The target index counts after the item is taken out: moving A to 2 in [A,B,C,D]
 			' gives [B,C,A,D]. Changed fires once, from Insert.
 			keyItems.Remove(item.Key)
@@ -216,9 +216,10 @@ Namespace BaseCollections
 			End If
 		End Sub
 		Public Overridable Overloads Sub MovePositionBefore(ByVal item As TItem, ByVal afterItem As TItem)
-			Dim index As Integer = Me.Count
+			Dim index As Integer = Me.Count - 1
 			If afterItem IsNot Nothing Then
 				index = Me.IndexOf(afterItem)
+				If Me.IndexOf(item) < index Then index -= 1
 			End If
 			Me.SetIndex(item, index)
 		End Sub
