@@ -22,8 +22,8 @@ Namespace DialogObjects
                 ' Four fixed header rows plus a cooling row and a heating row for each outdoor and
                 ' indoor unit. For example, 2 outdoor and 5 indoor units give 4 + (2 + 5) * 2 = 18
                 ' rows.
-                .Rows.Count = 4 + (ts.OutdoorUnits.Count + ts.IndoorUnits.Count) * 2
-                If ts.SetOutdoorUnit IsNot Nothing Then
+                .Rows.Count = 4 + If(ts Is Nothing, 1, ts.OutdoorUnits.Count + ts.IndoorUnits.Count) * 2
+                If ts IsNot Nothing AndAlso ts.SetOutdoorUnit IsNot Nothing Then
                     ' The set outdoor unit gets its own pair of rows ahead of the real outdoor
                     ' units, so 18 becomes 20 in the example above.
                     .Rows.Count += 2
@@ -50,7 +50,7 @@ Namespace DialogObjects
                             Case Else
                                 _item = .GetCellRange(4, header)
                                 _item.Data = ""
-                                _item2.StyleNew.BackColor = Color.LightCyan
+                                _item.StyleNew.BackColor = Color.LightCyan
                                 borderColor()
 
                                 _item2 = .GetCellRange(5, header)
