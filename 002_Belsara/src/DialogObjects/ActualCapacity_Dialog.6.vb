@@ -191,7 +191,7 @@ Partial Friend Class actualCapacity_Dialog
                             borderColor()
                             _item.Data = ""
                             _item2 = .GetCellRange(4, i)
-                            _item2.StyleNew.BackColor = Color.Yellow
+                            _item2.StyleNew.BackColor = Color.LightYellow
                             ' The heating cell keeps a light-gray border colour but has no border
                             ' direction.
                             _item2.StyleNew.Border.Color = Color.LightGray

@@ -52,7 +52,7 @@ Partial Class actualCapacity_Dialog
                             borderColor()
                             _item.Data = ""
                             _item2 = .GetCellRange(4, i)
-                            _item2.StyleNew.BackColor = Color.Yellow
+                            _item2.StyleNew.BackColor = Color.LightYellow
                             _item2.StyleNew.Border.Color = Color.LightGray
                             _item2.StyleNew.Border.Direction = C1.Win.C1FlexGrid.BorderDirEnum.All
                             _item2.Data = ""
