@@ -399,7 +399,7 @@ Namespace DialogObjects
 
 		Private Sub AutoAddressing(Optional ByVal startRow As Integer = 0)
 			Dim w_Index As Integer = 0
-			Dim w_Ctrl As Integer = 1
+			Dim w_Ctrl As Integer = If(Me._zoneRangeKey = ZoneRangeKeys.Zone5to8, 5, 1)
 			Dim w_Grpn As Integer = 0
 			Dim w_Addr As Integer = 0
 
@@ -425,9 +425,9 @@ Namespace DialogObjects
 				For i As Integer = If(startRow = 0, .Rows.Fixed, startRow) To .Rows.Count - 1
 					w_Index += 1
 					' A multi controller keeps its own zone and numbers groups 1 to 16 from
-					' startRow, then stops after 16 rows. Other controllers fill zones 1 to 4 with
-					' 16 groups each, so at most 64 rows are set and later rows are left as they
-					' were.
+					' startRow, then stops after 16 rows. Other controllers fill four zones (1 to 4,
+					' or 5 to 8 when that range is set) with 16 groups each, so at most 64 rows are
+					' set and later rows are left as they were.
 					If Me._controllerType = ObjectTypeKeys.マルチコントローラ Then
 						w_Ctrl = Me._mc.ZoneNumber
 						w_Grpn += 1
@@ -526,7 +526,11 @@ Namespace DialogObjects
 				End If
 
 				'集中制御アドレスの計算
-				.Item(row, 8) = ((((w_Quotient - 1) * 16) + w_Reminder)).ToString
+				If w_Quotient > 0 Then
+					.Item(row, 8) = ((((w_Quotient - 1) * 16) + w_Reminder)).ToString
+				Else
+					.Item(row, 8) = Nothing
+				End If
 
 			End With
 
