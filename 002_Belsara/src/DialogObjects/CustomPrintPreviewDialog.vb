@@ -110,6 +110,7 @@ Friend Class CustomPrintPreviewDialog
     Private Sub On_PrintDocumentPageRefresh(ByVal pageCount As Integer)
 		RemoveHandler pageToolStripComboBox.SelectedIndexChanged, AddressOf pageToolStripComboBox_SelectedIndexChanged
 		ToolStrip1.Items.Remove(pageToolStripComboBox)
+		pageToolStripComboBox.Dispose()
 		pageToolStripComboBox = Nothing
 		pageToolStripComboBox = New ToolStripComboBox
 		pageToolStripComboBox.Width = 75
