@@ -120,6 +120,7 @@ Partial Friend Class DXFExportDialog
         Dim ret As Boolean = False
         Dim scaleValue As Double = 1
         Dim sdo As PrintObjects.PrintingSdoWrapper = Nothing
+        Dim usedNames As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
         ' If the template is missing, the export stops before any page is built or file is
         ' written.
@@ -275,9 +276,14 @@ Partial Friend Class DXFExportDialog
                             pageDxf = New DirectDXFforPage(newPage)
                             ' If the folder text is empty, Path.Combine returns just the file
                             ' name, which is a relative path.
-                            Dim exportfile As String = System.IO.Path.Combine(Me.exportFolderTextBox.Text, Me.GetExportFileName(ts, mode))
+                            Dim exportName As String = Me.GetExportFileName(ts, mode)
+                            If usedNames.Contains(exportName) Then exportName = Utilitys.TextTools.GetValidateFileName(System.IO.Path.GetFileNameWithoutExtension(exportName) + "-" + ts.Key.ToString + ".dxf")
+                            usedNames.Add(exportName)
+                            Dim exportfile As String = System.IO.Path.Combine(Me.exportFolderTextBox.Text, exportName)
                             pageDxf.Append(dxfStream, exportfile)
                             dxfStream.SaveFile(exportfile)
+                            dxfStream.Dispose()
+                            dxfStream = Nothing
                         End If
                     Next
                 End If
