@@ -69,14 +69,16 @@ Friend Class IndoorUnitProperty
         Me.InitializeEcoNaviSensorComboBox()
 
         Dim tmpindoorUnit As New IndoorUnit
+        Dim firstFound As Boolean = False
 
         For i As Integer = 0 To shapeSelection.Count - 1
             Dim shape As SdoShape = shapeSelection(i)
             ' Shapes whose Tag is not an IndoorUnit are skipped. Every other unit is compared with
-            ' the one at index 0 of the selection.
+            ' the first IndoorUnit found in the selection.
             If shape.Tag IsNot Nothing AndAlso TypeOf (shape.Tag) Is IndoorUnit Then
                 Dim indoorTmp As IndoorUnit = CType(shape.Tag, IndoorUnit)
-                If i = 0 Then
+                If Not firstFound Then
+                    firstFound = True
                     ' The dialog reads and shows tmpindoorUnit. The selected shapes change only in
                     ' ReflectionInputData(selection).
                     tmpindoorUnit.Import(indoorTmp, False)
@@ -160,6 +162,15 @@ Friend Class IndoorUnitProperty
         Me.InitializeForm()
 
         ' テキストマネージャからテキストを取得し設定
+        AddHandler Me.orderTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        AddHandler Me.dbSummerTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        AddHandler Me.wbSummerTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        AddHandler Me.rhSummerTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        AddHandler Me.dbWinterTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        AddHandler Me.wbWinterTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        AddHandler Me.rhWinterTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        AddHandler Me.elevationTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+
         ownerRoot.TextManager.InitializeWindow(Me)
 
         Me.Location = Me._root.AppConfig.GetFormLocation(Me)
@@ -287,7 +298,7 @@ Friend Class IndoorUnitProperty
                                          CType(Me.wbWinterTextBox.Text, Double), _
                                          CType(Me.rhSummerTextBox.Text, Double), _
                                          CType(Me.rhWinterTextBox.Text, Double))
-        iu.Elevation = CType(Me.elevationTextBox.Text, Double)
+        iu.Elevation = ConvertValue.ToDouble(Me.elevationTextBox.Text)
         iu.RemoteControllerKey = CType(Me.remoteControllerComboBox.SelectedItem, RemoteControllerItem).Key
 
         If Me._econaviComboBox.SelectedItem IsNot Nothing Then
@@ -661,7 +672,9 @@ Friend Class IndoorUnitProperty
         End If
         ' Runs the Validating handler of the active control, so a temperature still being edited
         ' is checked and its partner value recalculated first.
-        Me.Validate()
+        If Not Me.Validate() Then
+            Return
+        End If
         If Me.ErrorCheck() = False Then
             Return
         End If
@@ -745,24 +758,35 @@ Friend Class IndoorUnitProperty
         Dim maxVal As Double = 0.0
         Dim tmpval As Double = ConvertValue.ToDouble(CType(sender, TextBox).Text)
         Dim senderTextBox As TextBox = CType(sender, TextBox)
+        Dim various As Boolean = False
         If sender Is Me.dbSummerTextBox Then
             minVal = minTemp.DB.Summer
             maxVal = maxTemp.DB.Summer
+            various = Me._sDBVarious
         ElseIf sender Is Me.dbWinterTextBox Then
             minVal = minTemp.DB.Winter
             maxVal = maxTemp.DB.Winter
+            various = Me._wDBVarious
         ElseIf sender Is Me.wbSummerTextBox Then
             minVal = minTemp.WB.Summer
             maxVal = maxTemp.WB.Summer
+            various = Me._sWBVarious
         ElseIf sender Is Me.wbWinterTextBox Then
             minVal = minTemp.WB.Winter
             maxVal = maxTemp.WB.Winter
+            various = Me._wWBVarious
         ElseIf sender Is Me.rhSummerTextBox Then
             minVal = minTemp.RH.Summer
             maxVal = maxTemp.RH.Summer
+            various = Me._sRHVarious
         ElseIf sender Is Me.rhWinterTextBox Then
             minVal = minTemp.RH.Winter
             maxVal = maxTemp.RH.Winter
+            various = Me._wRHVarious
+        End If
+
+        If various AndAlso senderTextBox.Text.Length = 0 Then
+            Return
         End If
 
         If tmpval < minVal Or tmpval > maxVal Then
@@ -787,36 +811,41 @@ Friend Class IndoorUnitProperty
         wb = 0.0
         bSummer = False
         bRH = False
+        Dim blank As Boolean = False
         '夏冬を取得
         If sender Is Me.dbSummerTextBox Or sender Is Me.wbSummerTextBox Or sender Is Me.rhSummerTextBox Then
             db = Localize.GetTemperature(ConvertValue.ToDouble(Me.dbSummerTextBox.Text))
             wb = Localize.GetTemperature(ConvertValue.ToDouble(Me.wbSummerTextBox.Text))
             rh = ConvertValue.ToDouble(Me.rhSummerTextBox.Text)
             bSummer = True
+            blank = Me.dbSummerTextBox.Text.Length = 0 Or Me.wbSummerTextBox.Text.Length = 0 Or Me.rhSummerTextBox.Text.Length = 0
         Else
             db = Localize.GetTemperature(ConvertValue.ToDouble(Me.dbWinterTextBox.Text))
             wb = Localize.GetTemperature(ConvertValue.ToDouble(Me.wbWinterTextBox.Text))
             rh = ConvertValue.ToDouble(Me.rhWinterTextBox.Text)
+            blank = Me.dbWinterTextBox.Text.Length = 0 Or Me.wbWinterTextBox.Text.Length = 0 Or Me.rhWinterTextBox.Text.Length = 0
         End If
-        'RHの場合
-        If sender Is Me.rhSummerTextBox Or sender Is Me.rhWinterTextBox Then
-            bRH = True
-            wb = temp.GetWB(db, wb, rh)
-        Else
-            rh = temp.GetRH(db, wb)
-        End If
-
-        If bSummer Then
-            If bRH Then
-                Me.wbSummerTextBox.Text = wb.ToString(Talvato.SpgGlobalModule.ConvertFormat("0.0"))
+        If Not blank Then
+            'RHの場合
+            If sender Is Me.rhSummerTextBox Or sender Is Me.rhWinterTextBox Then
+                bRH = True
+                wb = temp.GetWB(db, wb, rh)
             Else
-                Me.rhSummerTextBox.Text = rh.ToString("0")
+                rh = temp.GetRH(db, wb)
             End If
-        Else
-            If bRH Then
-                Me.wbWinterTextBox.Text = wb.ToString(Talvato.SpgGlobalModule.ConvertFormat("0.0"))
+
+            If bSummer Then
+                If bRH Then
+                    Me.wbSummerTextBox.Text = wb.ToString(Talvato.SpgGlobalModule.ConvertFormat("0.0"))
+                Else
+                    Me.rhSummerTextBox.Text = rh.ToString("0")
+                End If
             Else
-                Me.rhWinterTextBox.Text = rh.ToString("0")
+                If bRH Then
+                    Me.wbWinterTextBox.Text = wb.ToString(Talvato.SpgGlobalModule.ConvertFormat("0.0"))
+                Else
+                    Me.rhWinterTextBox.Text = rh.ToString("0")
+                End If
             End If
         End If
         ' RH is shown as a whole number and DB and WB with one decimal.
