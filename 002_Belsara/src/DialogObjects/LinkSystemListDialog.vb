@@ -213,14 +213,19 @@ Friend Class LinkSystemListDialog
     ''' <remarks></remarks>
     Private Sub outdoorUnitAddressSettingsButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles outdoorUnitAddressSettingsButton.Click
         ' The link number comes from column 0 of the selected link row.
-        Dim linkSystemNumber As Integer = CInt(Me.linkFlexGrid.Item(Me.linkFlexGrid.Row, 0))
-        Dim dialog As New OutdoorUnitAddressSettings(_root, linkSystemNumber)
+        Dim selectedRow As Integer = Me.linkFlexGrid.Row
+        If selectedRow < Me.linkFlexGrid.Rows.Fixed OrElse selectedRow >= Me.linkFlexGrid.Rows.Count Then Exit Sub
+        Dim cellValue As Object = Me.linkFlexGrid.Item(selectedRow, 0)
+        If cellValue Is Nothing OrElse cellValue.ToString() = "" Then Exit Sub
+        Dim linkSystemNumber As Integer = CInt(cellValue)
+        Using dialog As New OutdoorUnitAddressSettings(_root, linkSystemNumber)
         Dim rslt As DialogResult = dialog.ShowDialog(Me)
         If rslt = Windows.Forms.DialogResult.OK Then
             'チェックが有効だったため処理を行う
         Else
             '処理を行わない
         End If
+        End Using
     End Sub
 #End Region
 
