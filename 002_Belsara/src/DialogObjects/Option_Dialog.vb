@@ -312,7 +312,8 @@ Friend Class Option_Dialog
         ' The button is disabled when nothing is selected; this guard also covers a direct call.
         If colorListView.SelectedItems.Count = 0 Then Return
         Dim aColorKey As colorKeys
-        With New ColorDialog
+        Using aColorDialog As New ColorDialog
+        With aColorDialog
             aColorKey = CType(colorListView.SelectedItems(0).Tag, colorKeys)
             ' The dialog starts at the current colour. A new colour goes only into _colors until
             ' OK.
@@ -323,6 +324,7 @@ Friend Class Option_Dialog
                 RefreshListViewImage()
             End If
         End With
+        End Using
     End Sub
 
     '完了時
@@ -339,7 +341,8 @@ Friend Class Option_Dialog
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub BrowseButton_Click(sender As System.Object, e As System.EventArgs) Handles textOutputFolderBrowseButton.Click, projectDataFolderBrowseButton.Click, dxfOutputFolderBrowseButton.Click
-        With New FolderBrowserDialog
+        Using aFolderDialog As New FolderBrowserDialog
+        With aFolderDialog
             Dim aButton As System.Windows.Forms.TextBox = Nothing
             If sender Is projectDataFolderBrowseButton Then
                 aButton = Me.projectDataFolderTextBox
@@ -357,6 +360,7 @@ Friend Class Option_Dialog
                 aButton.Text = .SelectedPath
             End If
         End With
+        End Using
     End Sub
 
     Private Sub colorListView_DoubleClick(sender As Object, e As System.EventArgs) Handles colorListView.DoubleClick
@@ -377,6 +381,7 @@ Friend Class Option_Dialog
         Dim aResult As System.Windows.Forms.DialogResult = aDialog.ShowDialog(Me)
         If aResult = DialogResult.OK Then
         End If
+        aDialog.Dispose()
     End Sub
 
     ''' <summary>
