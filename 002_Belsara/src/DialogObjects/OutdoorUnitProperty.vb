@@ -53,12 +53,14 @@ Friend Class OutdoorUnitProperty
         Me.InitializeDivisionCombobox()
 
         Dim temp As New OutdoorUnit
+        Dim baselineSet As Boolean = False
         For i As Integer = 0 To sdoShapeSelection.Count - 1
             Dim sdoShape As SdoShape = sdoShapeSelection.Item(i)
             If TypeOf sdoShape.Tag Is OutdoorUnit Then
                 Dim ou As OutdoorUnit = DirectCast(sdoShape.Tag, OutdoorUnit)
-                If i = 0 Then
+                If Not baselineSet Then
                     temp.Import(ou, False)
+                    baselineSet = True
                 Else
                     ' Master and MasterDivision are compared by reference; the remaining fields
                     ' are compared by value.
@@ -244,8 +246,8 @@ Friend Class OutdoorUnitProperty
         End If
 
         ou.DrawingNumber = Me.drawingNumberTextBox.Text
-        ' CDbl raises InvalidCastException on empty or non-numeric text.
-        ou.WaterFlow = CDbl(Me.waterFlowTextBox.Text)
+        ' Converted the same way as in the multi-unit form.
+        ou.WaterFlow = Utilitys.ConvertValue.ToDouble(Me.waterFlowTextBox.Text)
         ou.Ballvalve = Me.ballvalveCheckBox.Checked
         ou.RelayBoard = Me.relayBoardCheckBox.Checked
     End Sub
@@ -267,6 +269,7 @@ Friend Class OutdoorUnitProperty
                 If _modelNameVarious = False Or outdoorUnitComboBox.SelectedItem IsNot Nothing Then
                     ou.Master = DirectCast(Me.outdoorUnitComboBox.SelectedItem, FixedOutdoorUnit)
                 End If
+                If ou.Master IsNot Nothing Then ou.MasterDivision = ou.Master.Division
 
                 If _drawingVarious = False Or drawingNumberTextBox.Text.Length > 0 Then
                     ou.DrawingNumber = Me.drawingNumberTextBox.Text
