@@ -248,7 +248,7 @@ Friend Class TextImportDialog
             ElseIf (existsRH) Then
                 newWB = calcTemp.GetWB(newDB, newWB, newRH)
             Else
-                newRH = calcTemp.GetRH(newDB, newRH)
+                newRH = calcTemp.GetRH(newDB, newWB)
             End If
         End If
 
@@ -314,8 +314,8 @@ Friend Class TextImportDialog
                 While (lineText <> Nothing)
                     Dim valueList As String() = Split(lineText, ",")
 
-                    ' Rows with fewer than 17 fields are skipped.
-                    If (valueList.Length >= TextImportDialog.SystemIndexes.水量) Then
+                    ' Rows with fewer than 18 fields are skipped.
+                    If (valueList.Length > TextImportDialog.SystemIndexes.水量) Then
                         ' Takes characters 1 and 2 of the system number, so "X03" gives 3. A field
                         ' shorter than 3 characters throws, and the catch reports the whole file
                         ' as failed.
@@ -388,9 +388,10 @@ Friend Class TextImportDialog
             MessageBox.Show(errStr, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
         Else
 
+            Dim reader As StreamReader = Nothing
             Try
 
-                Dim reader As New StreamReader(filePath, Encoding.Default)
+                reader = New StreamReader(filePath, Encoding.Default)
 
                 '次の行を読み込む
                 Dim lineText As String
@@ -413,8 +414,8 @@ Friend Class TextImportDialog
                 While (lineText <> Nothing)
                     Dim valueList As String() = Split(lineText, ",")
 
-                    ' Rows with fewer than 5 fields are skipped.
-                    If (valueList.Length >= TextImportDialog.OutdoorUnitIndexes.水量) Then
+                    ' Rows with fewer than 6 fields are skipped.
+                    If (valueList.Length > TextImportDialog.OutdoorUnitIndexes.水量) Then
                         Dim tubingSystemIndex As Integer = ConvertValue.ToInt(valueList(TextImportDialog.OutdoorUnitIndexes.系統番号).Substring(1, 2))
 
                         If (1 <= tubingSystemIndex AndAlso tubingSystemIndex <= importTubingSystems.Count) Then
@@ -468,6 +469,7 @@ Friend Class TextImportDialog
                 ret = True
 
             Catch ex As Exception
+                If (reader IsNot Nothing) Then reader.Close()
                 errStr = _root.TextManager.GetText(TextResourceKeys.インポート, TestResourceOffsetKeys.Message, 2)
                 MessageBox.Show(errStr, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
@@ -533,8 +535,8 @@ Friend Class TextImportDialog
                 While (lineText <> Nothing)
                     Dim valueList As String() = Split(lineText, ",")
 
-                    ' Rows with fewer than 15 fields are skipped.
-                    If (valueList.Length >= TextImportDialog.IndoorUnitIndexes.高低差) Then
+                    ' Rows with fewer than 16 fields are skipped.
+                    If (valueList.Length > TextImportDialog.IndoorUnitIndexes.高低差) Then
                         Dim tubingSystemIndex As Integer = ConvertValue.ToInt(valueList(TextImportDialog.IndoorUnitIndexes.系統番号).Substring(1, 2))
 
                         If (1 <= tubingSystemIndex AndAlso tubingSystemIndex <= importTubingSystems.Count) Then
@@ -728,6 +730,7 @@ Friend Class TextImportDialog
         ' The folder changes only when the user confirms the dialog.
         If (browserDialog.ShowDialog() = Windows.Forms.DialogResult.OK) Then
             Me.importLocationTextBox.Text = browserDialog.SelectedPath
+            Me.SetEnableState()
         End If
 
         'リソースを解放する
