@@ -85,6 +85,7 @@ Friend Class TextProperty
         Dim heightWk As Double = 0.0
         Dim fontStyleWk As FontStyle = FontStyle.Regular '//初期はRegular
         Dim layerKeyWk As Integer = -1 '//初期は「未選択」
+        Dim layerKeyTaken As Boolean = False
         Dim reservedLayerKey As ReservedLayerKeys = ReservedLayerKeys.None
         Dim isEnabledText As Boolean = True
         Dim statusWk As Belsara.DocumentObjects.CommentStatusKeys = CommentStatusKeys.Normal
@@ -191,10 +192,11 @@ Friend Class TextProperty
                 End If
                 'レイヤーの比較
                 If _schematicDiagramTypeVarious = False Then
-                    ' -1 means both "not taken yet" and IndexOfKey's "not found".
+                    ' -1 is IndexOfKey's "not found"; layerKeyTaken records whether a layer was taken yet.
                     Dim index As Integer = _schematicDiagramTypeList.IndexOfKey(txtShape.LayerKey)
-                    If layerKeyWk = -1 Then
+                    If Not layerKeyTaken Then
                         layerKeyWk = index
+                        layerKeyTaken = True
                     Else
                         If index <> layerKeyWk Then
                             _schematicDiagramTypeVarious = True
@@ -220,24 +222,29 @@ Friend Class TextProperty
             End Select
         End If
 
-        If _colorVarious = False Then
+        If _colorVarious = False AndAlso colorWk <> Color.Empty Then
             colorSamplePictureBox.BackColor = colorWk
             fontNameLabel.ForeColor = colorWk
+        Else
+            _colorVarious = True
         End If
 
         ' The height is only set when all shapes agree. Setting Value raises ValueChanged, which
         ' clears _heightVarious, so setting it for a mixed selection would apply one height to all
         ' shapes.
-        If _heightVarious = False Then
+        If _heightVarious = False AndAlso heightWk <> 0.0 Then
             ' NumericUpDown throws if the value is outside its Minimum and Maximum. No range is
             ' set in the designer, so the defaults apply.
             textHeightNumericUpDown.Value = New Decimal(heightWk)
+        Else
+            _heightVarious = True
         End If
 
-        If _fontVarious = False Then
+        If _fontVarious = False AndAlso Not fontWk Is Nothing Then
             fontNameLabel.Font = fontWk
             fontNameLabel.Text = fontWk.Name
         Else
+            _fontVarious = True
             fontNameLabel.Text = ""
         End If
 
