@@ -475,7 +475,7 @@ Namespace DialogObjects
 								_item.Data = ""
 
 								_item2 = .GetCellRange(4, CInt(row))
-								_item2.StyleNew.BackColor = Color.Yellow
+								_item2.StyleNew.BackColor = Color.LightYellow
 								' The second row gets its border set directly, while the first row
 								' goes through borderColor.
 								_item2.StyleNew.Border.Color = Color.LightGray
@@ -539,7 +539,7 @@ Namespace DialogObjects
 
 									condition = (If(row = CoolHeatKeys.冷房, ts.Temperature.DB.Summer, ts.Temperature.DB.Winter)).ToString(ConvertFormat("0.0"))
 									condition = condition & _root.TextManager.GetText(TextResourceKeys.度) & " "
-									condition += (If(row = CoolHeatKeys.冷房, ts.Temperature.RH.Summer, ts.Temperature.RH.Winter)).ToString
+									condition += (If(row = CoolHeatKeys.冷房, ts.Temperature.RH.Summer, ts.Temperature.RH.Winter)).ToString(ConvertFormat("0"))
 									condition += _root.TextManager.GetText(TextResourceKeys.Percent)
 
 									If row = CoolHeatKeys.冷房 Then
