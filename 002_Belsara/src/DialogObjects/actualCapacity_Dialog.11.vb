@@ -65,6 +65,7 @@ Namespace DialogObjects
                                     ' 罫線の色を変える
                                     borderColor()
                                 End With
+                                .MergedRanges.Add(_item)
 
                             Case Else
                                 _item = .GetCellRange(4, col)
@@ -373,12 +374,6 @@ Namespace DialogObjects
                         For col As EActualCapacityHeaderColumns = EActualCapacityHeaderColumns.番号_図番 To EActualCapacityHeaderColumns.実能力
                             Select Case col
                                 Case EActualCapacityHeaderColumns.番号_図番, EActualCapacityHeaderColumns.室名_品番, EActualCapacityHeaderColumns.室内外接続容量比, EActualCapacityHeaderColumns.仮定冷房能力, EActualCapacityHeaderColumns.配管相当長による補正_高低差, EActualCapacityHeaderColumns.配管相当長による補正_相当長
-                                    With _item
-                                        ' ヘッダーの背景色の設定
-                                        .StyleNew.BackColor = Color.White
-                                        ' 罫線の色を変える
-                                        borderColor()
-                                    End With
                                     If col = EActualCapacityHeaderColumns.室内外接続容量比 Then
                                         If _count = 1 Then
                                             ' Only the first indoor unit creates this range. The
@@ -392,6 +387,12 @@ Namespace DialogObjects
                                         '1つの行の内容を、室内機台数に関係なく結合
                                         _item = .GetCellRange(rowIndex, col, rowIndex + 1, col)
                                     End If
+                                    With _item
+                                        ' ヘッダーの背景色の設定
+                                        .StyleNew.BackColor = Color.White
+                                        ' 罫線の色を変える
+                                        borderColor()
+                                    End With
                                     Select Case col
                                         Case EActualCapacityHeaderColumns.番号_図番
                                             ' The displayed number is one-based, so an indoor unit
