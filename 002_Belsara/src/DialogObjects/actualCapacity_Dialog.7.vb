@@ -21,7 +21,7 @@ Namespace DialogObjects
                 ' Four header rows, two rows (cooling then heating) per outdoor and indoor unit,
                 ' and a two-row total. For example, 1 outdoor and 3 indoor units give 4 + (1 + 3)
                 ' * 2 + 2 = 14 rows.
-                .Rows.Count = 4 + (ts.OutdoorUnits.Count + ts.IndoorUnits.Count) * 2 + 2               '行数
+                .Rows.Count = 4 + If(ts Is Nothing, 0, ts.OutdoorUnits.Count + ts.IndoorUnits.Count) * 2 + 2               '行数
                 ' The first three columns and the four header rows stay fixed while the grid
                 ' scrolls.
                 .Cols.Fixed = 3                                         '固定列数
@@ -31,7 +31,7 @@ Namespace DialogObjects
 
                 ' The calculation runs once here, and every result cell below reads from this one
                 ' CalcData.
-                Dim CalcData As CalculationActualCapacity = ts.Calculation(CalculatingExceptionMode.None, EnergyTypes.All, Nothing)
+                Dim CalcData As CalculationActualCapacity = If(ts Is Nothing, Nothing, ts.Calculation(CalculatingExceptionMode.None, EnergyTypes.All, Nothing))
 
                 If ts Is Nothing Then
                     ' With no tubing system, rows 4 and 5 become one empty placeholder pair.
@@ -330,10 +330,6 @@ Namespace DialogObjects
                                     CActualCapacityHeaderColumns.配管相当長による補正_高低差,
                                     CActualCapacityHeaderColumns.配管相当長による補正_相当長
 
-                                    '背景色設定
-                                    _item.StyleNew.BackColor = Color.White
-                                    borderColor()
-
                                     If i = CActualCapacityHeaderColumns.室内外接続容量比 Then
                                         If _count = 1 Then
                                             ' The connection ratio cell is merged once, for the
@@ -346,6 +342,10 @@ Namespace DialogObjects
                                     Else
                                         _item = .GetCellRange(SetOutdoorRow, i, SetOutdoorRow + 1, i)
                                     End If
+
+                                    '背景色設定
+                                    _item.StyleNew.BackColor = Color.White
+                                    borderColor()
 
                                     Select Case i
                                         Case CActualCapacityHeaderColumns.番号_図番
