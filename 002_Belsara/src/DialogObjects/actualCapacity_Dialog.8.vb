@@ -225,7 +225,7 @@ Partial Class actualCapacity_Dialog
                             ' Row 4 is the heating row. It gets a light grey horizontal border to
                             ' separate it from the cooling row above.
                             _item2 = .GetCellRange(4, i)
-                            _item2.StyleNew.BackColor = Color.Yellow
+                            _item2.StyleNew.BackColor = System.Drawing.Color.LightYellow
                             _item2.StyleNew.Border.Color = Color.LightGray
                             _item2.StyleNew.Border.Direction = BorderDirEnum.Horizontal
                             _item2.Data = ""
