@@ -16,7 +16,7 @@ Partial Class actualCapacity_Dialog
             ' Four header rows, plus two rows per unit, plus two more when a set outdoor unit
             ' exists. For example, 2 outdoor units, 3 indoor units and a set unit give 4 + 5*2 + 2
             ' = 16 rows.
-            .Rows.Count = 4 + (ts.OutdoorUnits.Count + ts.IndoorUnits.Count) * 2 + If(ts.SetOutdoorUnit Is Nothing, 0, 2)
+            .Rows.Count = If(ts Is Nothing, 4 + 2, 4 + (ts.OutdoorUnits.Count + ts.IndoorUnits.Count) * 2 + If(ts.SetOutdoorUnit Is Nothing, 0, 2))
             .Rows.Fixed = 4
             ' With Custom merging, only the ranges added to MergedRanges are merged, so each
             ' two-row cell below must be added there explicitly.
@@ -39,10 +39,11 @@ Partial Class actualCapacity_Dialog
                             _item.Data = ""
                             _item.StyleNew.BackColor = Color.White
                             borderColor()
+                            .MergedRanges.Add(_item)
                         Case Else
                             _item = .GetCellRange(4, column)
                             _item.Data = ""
-                            _item2.StyleNew.BackColor = Color.LightCyan
+                            _item.StyleNew.BackColor = Color.LightCyan
                             borderColor()
                             _item2 = .GetCellRange(5, column)
                             _item2.Data = ""
@@ -58,7 +59,16 @@ Partial Class actualCapacity_Dialog
                 ' A cancelled calculation still lists every unit with its number and name, but the
                 ' value cells are left empty.
                 Dim rowIndex As Integer = 4
+                Dim listedOutdoorUnits As New System.Collections.Generic.List(Of DocumentObjects.OutdoorUnit)
+                If ts.SetOutdoorUnit IsNot Nothing Then
+                    Dim setUnit As New DocumentObjects.OutdoorUnit
+                    setUnit.Master = ts.SetOutdoorUnit
+                    listedOutdoorUnits.Add(setUnit)
+                End If
                 For Each outdoorUnit As DocumentObjects.OutdoorUnit In ts.OutdoorUnits
+                    listedOutdoorUnits.Add(outdoorUnit)
+                Next
+                For Each outdoorUnit As DocumentObjects.OutdoorUnit In listedOutdoorUnits
                     For column As DActualCapacityHeaderColumns = DActualCapacityHeaderColumns.番号_図番 To 13
                         Select Case column
                             Case DActualCapacityHeaderColumns.室名_品番
