@@ -469,7 +469,7 @@ Partial Friend Class actualCapacity_Dialog
         root.TextManager.InitializeWindow(Me)
 
         Dim count = Me._root.ActiveDocument.TubingSystems.Count
-        If count = -1 Then
+        If count = 0 Then
             Me.SetAtypeHeader()
         End If
         For i As Integer = 0 To count - 1
