@@ -234,6 +234,7 @@ Friend Class printItemEditDialog
         Else
             _doc.SystemDiagramPrintItems.Remove(printItem)
         End If
+        dialog.Dispose()
     End Sub
 
     Private Sub removeItemToolStripButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles removeItemToolStripButton.Click
@@ -246,8 +247,14 @@ Friend Class printItemEditDialog
                     If _doc.SystemDiagramPrintItems.Contains(printItem.Key) Then
                         _doc.SystemDiagramPrintItems.Remove(printItem)
                     End If
+                    If printItem Is _activePrintItem Then
+                        _activePrintItem = Nothing
+                    End If
+                ElseIf TypeOf Me.printItemTreeView.SelectedNode.Tag Is PrintItemDetail AndAlso TypeOf Me.printItemTreeView.SelectedNode.Parent.Tag Is SystemDiaglamPrintItem Then
+                    DirectCast(Me.printItemTreeView.SelectedNode.Parent.Tag, SystemDiaglamPrintItem).Details.Remove(DirectCast(Me.printItemTreeView.SelectedNode.Tag, PrintItemDetail))
                 End If
                 Me.printItemTreeView.Nodes.Remove(Me.printItemTreeView.SelectedNode)
+                Me.OnPrintItemTreeView_NodeClick(Me.printItemTreeView.SelectedNode)
             End If
         End If
     End Sub
@@ -323,6 +330,7 @@ Friend Class printItemEditDialog
         ' System nodes (level 0) are ignored. Only the three input-mode children start a paste.
         If Not e.Node Is Nothing AndAlso Not e.Node.Level = 0 Then
             If e.Node.Level = 1 Then
+                Me.systemTreeView.SelectedNode = e.Node
                 Dim tubingSystem = DirectCast(e.Node.Parent.Tag, Belsara.DocumentObjects.TubingSystem)
                 ' These four layers appear in every mode. Each case then adds only the layers of
                 ' the clicked input mode.
@@ -499,11 +507,13 @@ Friend Class printItemEditDialog
                     ' runs to refresh the title and size box after a rename.
                     Dim old As Integer = printItem.BlockCount
                     dialog.ReflectionInputData(printItem)
+                    node.Text = printItem.Text
                     If Not printItem.BlockCount = old Then
                         Me.RefreshPage(printItem)
                     End If
                     Me.OnPrintItemTreeView_NodeClick(node)
                 End If
+                dialog.Dispose()
             End If
         End If
 
