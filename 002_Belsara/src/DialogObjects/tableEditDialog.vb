@@ -425,7 +425,7 @@ Namespace DialogObjects
                         Case OutdoorUnitCols.図番
                             '#(16550) 一覧編集画面の変更(2013/12/06)
                             Me._cellData = 32
-                            DirectCast(Me.systemC1FlexGrid.Cols(CInt(col)), C1.Win.C1FlexGrid.Column).DataType = GetType(String)
+                            DirectCast(.Cols(CInt(col)), C1.Win.C1FlexGrid.Column).DataType = GetType(String)
                             .Cols(CInt(col)).Width = 69
                         Case OutdoorUnitCols.品番
                             '#(16550) 一覧編集画面の変更(2013/12/06)
