@@ -150,8 +150,8 @@ Namespace DocumentObjects
             Me.HA = (0.24 + 0.441 * Me.XS) * (Me._db - Me._wb)
             Me.HB = 597.3 + 0.441 * (Me._db - Me._wb)
 
-            If (Me._wb < 0) Then
-                Me.HB = Me.HB + 79.7 + 0.5 * Me._wb
+            If (Me._wb - Me._absoluteZero < 0) Then
+                Me.HB = Me.HB + 79.7 + 0.5 * (Me._wb - Me._absoluteZero)
             End If
 
             If (Me.HB = 0) Then
