@@ -286,7 +286,11 @@ Friend Class Document
                                 Catch ex As Exception
                                 End Try
 
-                                LoadDocument(fileDataInfo.DataVersion, loadedDocument)
+                                Try
+                                    LoadDocument(fileDataInfo.DataVersion, loadedDocument)
+                                Catch
+                                    openError = OpenErrorType.FileTypeError
+                                End Try
                             Else
                                 openError = OpenErrorType.FileTypeError
                             End If
@@ -424,7 +428,7 @@ Friend Class Document
             result = SaveAs()
         Else
             If _fileReadOnly = False Then
-                If _filePath.EndsWith(OldFileExtension) Then
+                If _filePath.EndsWith(OldFileExtension, StringComparison.OrdinalIgnoreCase) Then
                     result = SaveAs()
                 Else
                     Me.BeginWaitCursor()
@@ -455,8 +459,8 @@ Friend Class Document
 
         ' Only the proposed name is switched to the new extension. The file chosen in the dialog
         ' is what gets written.
-        If saveAsDialog.FileName.EndsWith(OldFileExtension) Then
-            saveAsDialog.FileName = saveAsDialog.FileName.Replace(OldFileExtension, DefaultFileExtension)
+        If saveAsDialog.FileName.EndsWith(OldFileExtension, StringComparison.OrdinalIgnoreCase) Then
+            saveAsDialog.FileName = System.IO.Path.ChangeExtension(saveAsDialog.FileName, DefaultFileExtension)
         End If
 
         saveAsDialog.DefaultExt = DefaultFileExtension
