@@ -21,6 +21,7 @@ Namespace DocumentObjects
         End Sub
 
         Public Sub Dispose1() Implements System.IDisposable.Dispose
+            Dispose()
         End Sub
 #End Region
 
@@ -54,6 +55,9 @@ Namespace DocumentObjects
             _saved = item.Saved
             _subjectName = item.SubjectName
             _subjectNote = item.SubjectNote
+            _cycle = item.Cycle
+            _gasTypeName = item.GasTypeName
+            _blockCount = item.DefaultBlockCount
         End Sub
         '''<summary>Xml設定読み込み</summary>
         Public Overridable Sub LoadXml(ByVal parent As System.Xml.XmlElement)
