@@ -87,7 +87,9 @@ Namespace DocumentObjects
                     Exit For
                 End If
             Next
-            Clear()
+            If closeSuccess Then
+                Clear()
+            End If
             Return closeSuccess
         End Function
 #End Region
