@@ -95,9 +95,11 @@ Namespace DocumentObjects
         Public Overrides Sub AppendXml(ByVal parent As System.Xml.XmlElement)
             MyBase.AppendXml(parent)
 
-            ' TubingSystem must be set here. Its key is what LoadXml uses to link the gateway back
-            ' to its system.
-            Utilitys.XmlTools.AppendValue(parent, "TubingSystemKey", _tubingSystem.Key.ToString)
+            ' The TubingSystem key is what LoadXml uses to link the gateway back to its system.
+            ' It is written only when the tubing system is set.
+            If Not _tubingSystem Is Nothing Then
+                Utilitys.XmlTools.AppendValue(parent, "TubingSystemKey", _tubingSystem.Key.ToString)
+            End If
 
             If Not _shape Is Nothing Then
                 Dim child As System.Xml.XmlElement = Utilitys.XmlTools.AppendElement(parent, "Shape")
