@@ -104,16 +104,18 @@ Namespace DocumentObjects
             MyBase.LoadXml(parent)
             _roomName = Utilitys.XmlTools.GetValue(parent, "RoomName")
             _drawingNumber = Utilitys.XmlTools.GetValue(parent, "DrawingNo")
-            ' MasterKey must be present and numeric, or CInt throws. A key of 0, or one not in the
+            ' A missing or non-numeric MasterKey reads as 0. A key of 0, or one not in the
             ' fixed data, leaves the master unset.
-            Dim masterKey As Integer = CInt(Utilitys.XmlTools.GetValue(parent, "MasterKey"))
+            Dim masterKey As Integer = CInt(Val(Utilitys.XmlTools.GetValue(parent, "MasterKey")))
             If masterKey > 0 AndAlso Belsara.FixedDataObjects.FixedDatas.IceThermalStorageUnits.Contains(masterKey) Then
                 _master = Belsara.FixedDataObjects.FixedDatas.IceThermalStorageUnits(masterKey)
             End If
             _shape = _ownerCollection.TubingSystem.SdoPage.Shapes.Add(parent("Shape"))
-            ' The image key comes from the master, so the master must have resolved before this
-            ' line.
-            _shape.Image = _ownerCollection.Root.ImageManager.GetImage(_master.ImageKey)
+            ' The image key comes from the master, so the image is set only when the master
+            ' resolved.
+            If Not _master Is Nothing Then
+                _shape.Image = _ownerCollection.Root.ImageManager.GetImage(_master.ImageKey)
+            End If
             _shape.Tag = Me
         End Sub
 
