@@ -120,8 +120,10 @@ Namespace DocumentObjects
 
             MyBase.AppendXml(parent)
             XmlTools.AppendValue(parent, "Number", Me._number.ToString)
-            ' Requires TubingSystem to be set. LoadXml resolves this key back to the system.
-            XmlTools.AppendValue(parent, "TubingSystemKey", Me._tubingSystem.Key.ToString)
+            ' Written only when TubingSystem is set. LoadXml resolves this key back to the system.
+            If Me._tubingSystem IsNot Nothing Then
+                XmlTools.AppendValue(parent, "TubingSystemKey", Me._tubingSystem.Key.ToString)
+            End If
 
             If Me._shape IsNot Nothing Then
                 child = XmlTools.AppendElement(parent, "Shape")
