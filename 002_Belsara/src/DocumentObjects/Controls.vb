@@ -349,8 +349,10 @@ Namespace DocumentObjects
             MyBase.AppendXml(parent)
             Dim XmlElement As XmlElement = Nothing
             XmlTools.AppendValue(parent, "Number", _number.ToString)
-            ' TubingSystem must be set before saving.
-            XmlTools.AppendValue(parent, "TubingSystemKey", _tubingSystem.Key.ToString)
+            ' The key is written only when TubingSystem is set.
+            If _tubingSystem IsNot Nothing Then
+                XmlTools.AppendValue(parent, "TubingSystemKey", _tubingSystem.Key.ToString)
+            End If
 
             If _shape IsNot Nothing Then
                 XmlElement = XmlTools.AppendElement(parent, "Shape")

@@ -205,8 +205,10 @@ Namespace DocumentObjects
 			Utilitys.XmlTools.AppendValue(parent, "Number", Me._number.ToString)
 			Utilitys.XmlTools.AppendValue(parent, "ZoneNumber", Me._zoneNumber.ToString)
 			Utilitys.XmlTools.AppendValue(parent, "Type", CInt(Me._type).ToString)
-			' _tubingSystem must be set here, because its key is written unconditionally.
-			Utilitys.XmlTools.AppendValue(parent, "TubingSystemKey", Me._tubingSystem.Key.ToString)
+			' The tubing system key is written only when _tubingSystem is set.
+			If Me._tubingSystem IsNot Nothing Then
+				Utilitys.XmlTools.AppendValue(parent, "TubingSystemKey", Me._tubingSystem.Key.ToString)
+			End If
 			If Me._shape IsNot Nothing Then
 				xe = Utilitys.XmlTools.AppendElement(parent, "Shape")
 				Me._shape.AppendXml(xe)

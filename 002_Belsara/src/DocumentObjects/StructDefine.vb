@@ -710,8 +710,10 @@ Namespace DocumentObjects
       Dim npr As XmlElement = Nothing
 
       XmlTools.AppendValue(parent, "Number", _number.ToString)
-      ' This needs _tubingSystem to be set, which LoadXml does only for a known key.
-      XmlTools.AppendValue(parent, "TubingSystemKey", _tubingSystem.Key.ToString)
+      ' Written only when _tubingSystem is set, which LoadXml does only for a known key.
+      If _tubingSystem IsNot Nothing Then
+        XmlTools.AppendValue(parent, "TubingSystemKey", _tubingSystem.Key.ToString)
+      End If
 
       If _shape IsNot Nothing Then
         npr = XmlTools.AppendElement(parent, "Shape")
