@@ -332,7 +332,7 @@ Namespace DocumentObjects
 
             ' A key of 0, or one not in the fixed data, leaves Master and MasterDivision unset.
             ' The shape then gets the "exclamation" image.
-            Dim masterKey As Integer = CType(XmlTools.GetValue(parent, "MasterKey"), Integer)
+            Dim masterKey As Integer = ConvertValue.ToInt(XmlTools.GetValue(parent, "MasterKey"))
             If masterKey > 0 Then
                 If FixedDatas.IndoorUnits.Contains(masterKey) Then
                     Me._master = FixedDatas.IndoorUnits(masterKey)

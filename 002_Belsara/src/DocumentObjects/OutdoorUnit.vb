@@ -275,16 +275,20 @@ Namespace DocumentObjects
 			Me._relayBoard = XmlTools.GetValue(parent, "RelayBoard").ToBool
 			Me._outdoorUnitAddress = XmlTools.GetValue(parent, "OutdoorUnitAddress").ToInt
 			Me._systemAddress = XmlTools.GetValue(parent, "SystemAddress").ToInt
-			Dim mastkey As Integer = CInt(XmlTools.GetValue(parent, "MasterKey"))
+			Dim mastkey As Integer = XmlTools.GetValue(parent, "MasterKey").ToInt
 			' Master data and its division are looked up only for a positive key.
 			If mastkey > 0 Then
 				Me._master = FixedDatas.OutdoorUnits.Item(mastkey)
 				Me._masterDivision = Me._master.Division
 			End If
 			Me._shape = CType(Me._ownerCollection.TubingSystem.SdoPage.Shapes.Add(parent.Item("Shape")), SdoImageShape)
-			' The image comes from the master's ImageKey, so master data must be present when the
-			' shape is restored.
-			Me._shape.Image = Me._ownerCollection.Root.ImageManager.GetImage(Me._master.ImageKey)
+			' The image comes from the master's ImageKey; a unit without master data gets the
+			' "exclamation" image.
+			If Me._master IsNot Nothing Then
+				Me._shape.Image = Me._ownerCollection.Root.ImageManager.GetImage(Me._master.ImageKey)
+			Else
+				Me._shape.Image = Me._ownerCollection.Root.ImageManager.GetImage("exclamation")
+			End If
 			Me._shape.Tag = Me
 			Me.ResetImageShapeSize(Me._shape)
 		End Sub
