@@ -1046,9 +1046,9 @@ Namespace DocumentObjects
 		''' </summary>
 		''' <param name="item">コピー元のリデュ－サ</param>
 		Public Overloads Sub Import(ByVal item As Reducer, ByVal shapeImport As Boolean)
-			' In this class Import copies only the base data and the shape. Direction is not
-			' copied here.
+			' In this class Import copies the base data, the direction and the shape.
 			MyBase.Import(item)
+			_direction = item.Direction
 			If shapeImport Then
 				If _shape Is Nothing Then
 					_shape = _ownerCollection.TubingSystem.SdoPage.Shapes.AddImage(item.Shape.Pin, item.Shape.Image, item.Shape.LayerKey)
@@ -1356,7 +1356,7 @@ Namespace DocumentObjects
 			'親クラスのAppendXmlを呼び出す。
 			MyBase.AppendXml(parent)
 			'タイマー依存の配管システムを書き込み
-			Belsara.Utilitys.XmlTools.AppendValue(parent, "TubingSystemKey", _tubingSystem.Key.ToString)
+			If _tubingSystem IsNot Nothing Then Belsara.Utilitys.XmlTools.AppendValue(parent, "TubingSystemKey", _tubingSystem.Key.ToString)
 
 			'タイマーシェイプオブジェクトを書き込み
 			If _shape IsNot Nothing Then

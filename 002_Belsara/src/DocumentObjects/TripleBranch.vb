@@ -30,6 +30,7 @@ Namespace DocumentObjects
         Public Overloads Sub Import(ByVal item As TripleBranch, ByVal shapeImport As Boolean)
             MyBase.Import(item)
             _master = item.Master
+            _direction = item.Direction
             If shapeImport = True Then
                 ' The picture is created only on the first import; later imports reuse it and copy
                 ' the source's settings into it. Item.Shape must not be Nothing when shapeImport
