@@ -347,6 +347,9 @@ Friend Class Tube
         _rapValveConnected = item.RAPValveConnected
         _rapValvePosIndex = item.RAPValvePosIndex
         _rapValveMaster = item.RAPValveMaster
+        _eeeValveConnected = item.EEEValveConnected
+        _eeeValvePosIndex = item.EEEValvePosIndex
+        _eeeValveMaster = item.EEEValveMaster
         '追加 2013/02/25 新M41077_地中梁配管_分岐 S
         _cleanlessPipingKitConnected = item.CleanlessPipingKitConnected
         _cleanlessPipingKitPosIndex = item.CleanlessPipingKitPosIndex
