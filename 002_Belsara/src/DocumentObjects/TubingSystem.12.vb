@@ -351,11 +351,13 @@ Partial Friend Class TubingSystem
                                 ElseIf MatchCount = 4 Then
                                 End If
 
+                                If Result Then Exit For
+
                             Next
 
                             ' The scan of the page ends once either end of this tube caused a
-                            ' rewrite. The Count loop itself does not stop, so the tube's other
-                            ' end is still tested before this exit.
+                            ' rewrite. The Count loop stops at that end, so the tube's other
+                            ' end is not tested on the changed shapes.
                             If Result Then Exit For
 
                         End If
@@ -743,7 +745,7 @@ Partial Friend Class TubingSystem
                 controlWireGroup.Add(outIndoorUnit)
 
                 'セミセン対応のユニットが使われていたらセミセン対応フラグを立てる
-                If outIndoorUnit.MasterDivision.SemisenFlg Then
+                If outIndoorUnit.MasterDivision IsNot Nothing AndAlso outIndoorUnit.MasterDivision.SemisenFlg Then
                     ' One unit with this flag marks every unit gathered from the branch, even when
                     ' it is the only one.
                     semisenFlg = True
