@@ -156,7 +156,12 @@ Namespace DocumentObjects
             Next
 
             ' Leaving here keeps the links just cleared empty.
-            If OutdoorUnitDivision Is Nothing Then Exit Sub
+            If OutdoorUnitDivision Is Nothing Then
+                _sdoPage.Layers(1).Visible = bSpPointLayer
+                _sdoPage.Layers(13).Visible = bUnitLayer
+                _sdoPage.Layers(11).Visible = bAccessoryLayer
+                Exit Sub
+            End If
 
             ' This stays True unless the method reaches the reset near the end, so an exception
             ' thrown while linking leaves the tubing marked as in error.
@@ -1134,7 +1139,7 @@ Namespace DocumentObjects
                                             If index = 1 Then
                                                 com = csvShape.FunctionPoints.Item(0).Location
                                             ElseIf index = 0 Then
-                                                com = csvShape.FunctionPoints.Item(0).Location
+                                                com = csvShape.FunctionPoints.Item(1).Location
                                             End If
 
                                             Dim csvTubeShape As SdoShape
