@@ -167,7 +167,7 @@ Namespace DocumentObjects
             Next
 
             'PAC-B形氷蓄熱エコアイス別置の場合の配管サイズを調整する  2008/11/07
-            If Me.OutdoorUnitDivision.GroupKey = OutdoorUnitGroupKeys.PAC_B形氷蓄熱エコアイス別置 AndAlso Me._indoorUnits.Count = 4 Then
+            If Not Me.OutdoorUnitDivision Is Nothing AndAlso Me.OutdoorUnitDivision.GroupKey = OutdoorUnitGroupKeys.PAC_B形氷蓄熱エコアイス別置 AndAlso Me._indoorUnits.Count = 4 Then
 
                 '氷蓄熱ユニットを見つける  (最初に見つかった配管)
                 Dim masterIceThermalTube As Belsara.FixedDataObjects.FixedTube = Nothing
@@ -353,7 +353,7 @@ Namespace DocumentObjects
                             End If
                         End If
                     End If
-                Else
+                ElseIf Not br.Shape Is Nothing Then
                     If br.IsConnectOutdoorUnit Then
                         Me.SetTeesImage(br, True)
                     Else
