@@ -199,7 +199,7 @@ Namespace DocumentObjects
                                     End If
                                     '2006.12.05
                                     '氷蓄熱ユニットとの接続本数によっては親管とする
-                                    If _iceThermalStorageUnits.Count > 0 Then
+                                    If _iceThermalStorageUnits.Count > 0 AndAlso TypeOf tb.InItems.Item(0) Is Branch Then
                                         Dim tbinbrOut As Branch = tb.InItems.Item(0)
                                         If tbinbrOut.InItems.Count = 2 AndAlso _
                                            TypeOf tbinbrOut.InItems.Item(0) Is Tube AndAlso _
@@ -379,7 +379,7 @@ Namespace DocumentObjects
                     'このオブジェクトタイプはおそらく呼ばれない
                 Case ObjectTypeKeys.氷蓄熱ユニット
                     Dim its As IceThermalStorageUnit = startObj
-                    If its.OutItems.Count > 0 Then
+                    If its.InItems.Count > 0 Then
                         capa += GetTopConnectedOutdoorUnitsCapacity(its.InItems.Item(0))
                     End If
                 Case ObjectTypeKeys.室内機
