@@ -163,7 +163,7 @@ Namespace DocumentObjects
 
                     outdoorName.TextColor = System.Drawing.Color.Black
                     outdoorName.FillColor = SpgDrawingConfig.PaperColor
-                    outdoorName.LayerKey = ReservedLayerKeys.Information
+                    outdoorName.LayerKey = 108
                     outdoorName.Refresh()
 
                     ' Created only on the first refresh. Later refreshes rewrite just the text, so
@@ -580,7 +580,7 @@ Namespace DocumentObjects
                                                                       iu.Shape.RectRegion.X2, _
                                                                       iu.Shape.RectRegion.Y2, -1)
 
-                            cLine_Black.LayerKey = ReservedLayerKeys.WorkingArea
+                            cLine_Black.LayerKey = ReservedLayerKeys.Information
                             cLine_Black.LineStyle = Drawing.Drawing2D.DashStyle.Dash
                             cLine_Black.LineColor = System.Drawing.Color.Black
                             cLine_Black.Refresh()
