@@ -476,6 +476,7 @@ Namespace DocumentObjects
             If dlgResult = Windows.Forms.DialogResult.OK Then
                 _powerSupplyWiringTypeKey = powerWiringTypeDialog.PowerSupplyWiringTypeKey
             End If
+            powerWiringTypeDialog.Dispose()
         End Sub
 
 #End Region
