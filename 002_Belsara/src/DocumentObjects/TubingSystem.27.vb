@@ -249,6 +249,7 @@ Partial Class TubingSystem
             ' be in ascending current order to get the smallest adequate rating.
             If switchdata.MaxElectricCurrent >= currentofswitch Then Exit For
         Next
+        If i > FixedDatas.PowerSupplyBreakerCapacity.Count Then i = FixedDatas.PowerSupplyBreakerCapacity.Count
 
         '圧縮機容量から空調機ブレーカーアンペアを選択
         For sizeidx1 = 1 To FixedDatas.PowerSupplyBreakerCompressorCapacity.Count
@@ -311,6 +312,8 @@ Partial Class TubingSystem
                     Else
                         startObj = Nothing
                     End If
+                Else
+                    startObj = Nothing
                 End If
                 If startObj Is Nothing Then Return Nothing
             End While
