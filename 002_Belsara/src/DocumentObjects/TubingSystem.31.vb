@@ -218,7 +218,7 @@ Namespace DocumentObjects
                                         If tbLink2 Is Nothing Then
                                             '冷媒切り替えtee以降の冷媒回収管に対して小さい管径でもかまわないと思うので
                                             'ΔL40超でのサイズアップ対象から除外するという理屈は、MINERVAにはなかったよう━Σ(ﾟДﾟ;)
-                                            If tbLink.SizeUpedByMain50 Then
+                                            If tbLink IsNot Nothing AndAlso tbLink.SizeUpedByMain50 Then
                                                 tdata.length = tdata.length - (tb.Length + tbLink.Length)
                                                 removeReducer.Remove(tb)
                                                 sizeup_DeltaL -= tb.Length
