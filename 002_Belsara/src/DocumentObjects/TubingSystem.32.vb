@@ -141,7 +141,7 @@ Namespace DocumentObjects
                                                     Dim rd2 As Reducer = CType(rdTb.OutItems.Item(0), Reducer)
                                                     Dim rd2Tb As Tube = Me.GetReducerConnectTube(rd2, InOutKeys.下流)
                                                     If rd2Tb IsNot Nothing Then
-                                                        dic_Main50Sibling(tb).Add(rdTb)
+                                                        dic_Main50Sibling(tb).Add(rd2Tb)
                                                     End If
                                                 End If
                                             End If
@@ -172,6 +172,7 @@ Namespace DocumentObjects
                             ' side of the reducer to remove.
                             If kvp.Value.Count = 2 Then
                                 Me.RemoveReducer(kvp.Value.Item(0), kvp.Value.Item(1))
+                                Me.RemoveReducer(kvp.Key, kvp.Value.Item(0))
                             ElseIf kvp.Value.Count = 1 Then
                                 Me.RemoveReducer(kvp.Key, kvp.Value.Item(0))
                             End If
@@ -185,7 +186,7 @@ Namespace DocumentObjects
                         For Each tb As Tube In _tubes
                             If tb IsNot Me._mainTube AndAlso tb.BaseMaster IsNot Nothing AndAlso tb.BaseMaster Is Me._mainTube.BaseMaster AndAlso Not lstTb.Contains(tb) Then
 
-                                If Me.GetTubeConnectObject(tb, InOutKeys.下流) = ObjectTypeKeys.レデューサー Then
+                                If Me.GetTubeConnectObject(tb, InOutKeys.下流) = ObjectTypeKeys.レデューサー AndAlso Me.GetTubeConnectObject(tb, InOutKeys.上流) <> ObjectTypeKeys.レデューサー Then
                                     'レデューサーに接続している管を取得
                                     dic_Main50Sibling.Add(tb, New List(Of Tube))
                                     Dim rd As Reducer = CType(tb.OutItems.Item(0), Reducer)
@@ -211,6 +212,7 @@ Namespace DocumentObjects
                         For Each kvp As KeyValuePair(Of Tube, List(Of Tube)) In dic_Main50Sibling
                             If kvp.Value.Count = 2 Then
                                 Me.RemoveReducer(kvp.Value.Item(0), kvp.Value.Item(1))
+                                Me.RemoveReducer(kvp.Key, kvp.Value.Item(0))
                             ElseIf kvp.Value.Count = 1 Then
                                 Me.RemoveReducer(kvp.Key, kvp.Value.Item(0))
 
