@@ -340,7 +340,7 @@ Namespace DocumentObjects
                 edge1 = New Belsara.DrawingObjects.SdoPoint(vCalced.Item(kijyunVx))
                 ' Rounds the length down to a multiple of 10, e.g. 137.6 -> 138 \ 10 * 10 = 130.
                 ' The cut point then lies 65 from the segment start, not exactly at its middle.
-                gokei = (Math.Round(gokei) \ 10 * 10)
+                gokei = ((Math.Round(gokei) \ 10) * 10)
                 ' Segments are axis-aligned. Equal X means vertical, so the offset moves along Y
                 ' toward the segment end. Example: (100,200)->(100,50), length 150, cut at
                 ' (100,125).
@@ -487,6 +487,7 @@ Namespace DocumentObjects
                         ' Only indoor units fed by exactly two lines count. Set 1 is meant to hold
                         ' the line reaching the typical outdoor unit and set 2 the other one.
                         If iu.InItems.Count = 2 Then
+                            tmpOus.Clear()
                             Call GetTopConnectedTubesAndBranches(iu.InItems(0), Me._eq1600Tubes1, Me._eq1600branches1, tmpOus)
                             If tmpOus.Contains(Me.OutdoorUnits.Typical) Then
                                 Me._eq1600Ous1.AddRange(tmpOus)
