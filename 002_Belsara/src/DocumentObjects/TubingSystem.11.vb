@@ -280,7 +280,7 @@ Partial Friend Class TubingSystem
                 ' Units without a kit name leave their tubes' kit flags untouched. For the others,
                 ' the first outgoing tube is reset and then marked connected only when IsNaizo is
                 ' False.
-                If unit.Master.CleanlessPipingKit <> "" Then
+                If Not unit.Master Is Nothing AndAlso unit.Master.CleanlessPipingKit <> "" Then
                     Dim _outut As Tube = Nothing
                     If unit.OutItems.Count > 0 Then
                         _outut = CType(unit.OutItems(0), Tube)

@@ -587,7 +587,7 @@ Namespace DocumentObjects
 
             For Each outdr As OutdoorUnit In Me._outdoorUnits
                 ' An empty kit model name means the outdoor unit gets no kit.
-                If outdr.Master.CleanlessPipingKit <> "" Then
+                If Not outdr.Master Is Nothing AndAlso outdr.Master.CleanlessPipingKit <> "" Then
 
                     ' Only IsNaizo kits get a drawing image. Other kits are data only and are
                     ' given an explicit object type.

@@ -105,7 +105,7 @@ Namespace DocumentObjects
             Dim tableKey As Integer = If(OutdoorUnitDivision Is Nothing, 0, OutdoorUnitDivision.TubingTableKey)
             ' A positive table key on the typical outdoor unit's master overrides the division's
             ' key.
-            If OutdoorUnits.Typical.Master.TubingTableKey > 0 Then tableKey = OutdoorUnits.Typical.Master.TubingTableKey
+            If OutdoorUnits.Typical.Master IsNot Nothing AndAlso OutdoorUnits.Typical.Master.TubingTableKey > 0 Then tableKey = OutdoorUnits.Typical.Master.TubingTableKey
 
             If tb.Key = 9 Then Beep()
 

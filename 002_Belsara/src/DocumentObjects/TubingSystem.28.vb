@@ -29,8 +29,8 @@ Namespace DocumentObjects
         ''' <remarks></remarks>
         Public Function GetRefrigerantAmount(Optional ByVal lessInitialCharge As Boolean = False, _
             Optional ByVal sysNumber As Integer = 0) As Double
-            ' With no division, 0 is returned before OutdoorUnits.Typical is read.
-            If Me.OutdoorUnitDivision Is Nothing Then
+            ' With no division or no model, 0 is returned before OutdoorUnits.Typical.Master is read.
+            If Me.OutdoorUnitDivision Is Nothing OrElse Me.OutdoorUnits.Typical.Master Is Nothing Then
                 Return 0
             End If
 
@@ -45,7 +45,7 @@ Namespace DocumentObjects
             If Not lessInitialCharge Then
                 ' 初期充填量
                 For Each tgtOU As OutdoorUnit In _outdoorUnits
-                    sngInitialCharge += tgtOU.Master.InitialCharge
+                    If Not tgtOU.Master Is Nothing Then sngInitialCharge += tgtOU.Master.InitialCharge
                 Next
             End If
 
@@ -177,7 +177,7 @@ Namespace DocumentObjects
                             Continue For
                         End If
 
-                        sngInitialCharge += tgtOU.Master.InitialCharge
+                        If Not tgtOU.Master Is Nothing Then sngInitialCharge += tgtOU.Master.InitialCharge
                     Next
                 End If
 

@@ -736,7 +736,7 @@ Partial Friend Class TubingSystem
                                     Dim p1 As SdoPoint = shape1.Vertexes.Item(i)
                                     Dim p2 As SdoPoint = shape1.Vertexes.Item(i + 1)
                                     For Each tube2 As Tube In _tubes
-                                        If tube2 IsNot tube Then
+                                        If tube2 IsNot tube AndAlso tube2.Shape IsNot Nothing Then
                                             Dim shape2 As SdoRightAnglePolylineShape = tube2.Shape
                                             For j As Integer = 0 To shape2.Vertexes.Count - 2
                                                 Dim p3 As SdoPoint = shape2.Vertexes.Item(j)
@@ -1359,7 +1359,7 @@ CommonCheck:
                 End If
             Next
             If maultiFloor = False Then
-                If Me.OutdoorUnits.Typical.Master.SingleInstallationLargeIndoorUnit Then
+                If Me.OutdoorUnits.Typical.Master IsNot Nothing AndAlso Me.OutdoorUnits.Typical.Master.SingleInstallationLargeIndoorUnit Then
                     Dim totalAirConditionerCount As Integer = 0
                     For Each indoorUnit As IndoorUnit In _indoorUnits
                         If indoorUnit.GetCapacity(CoolHeatKeys.冷房) >= 22.4 Then

@@ -236,13 +236,13 @@ Namespace DocumentObjects
         ''' Three mutually exclusive paths: a flat per-length rate applied only beyond the
         ''' non-fill-up length, per-tube-kind rates for chargeless-refrigerant units, or
         ''' per-tube-kind or renewal-pipe rates otherwise. The result is 0 when there is no typical
-        ''' outdoor unit.
+        ''' outdoor unit or it has no model.
         ''' </summary>
         Public ReadOnly Property AdditionalChargeAmount As Double
             Get
                 Dim amount As Double = 0.0R
 
-                If Me.OutdoorUnits.Typical IsNot Nothing Then
+                If Me.OutdoorUnits.Typical IsNot Nothing AndAlso Me.OutdoorUnits.Typical.Master IsNot Nothing Then
                     If Me.OutdoorUnits.Typical.Master.AdditionalCharge > 0.0R AndAlso Me.OutdoorUnits.Typical.Master.NonFillupLength > 0.0R _
                         AndAlso Not Me.OutdoorUnits.Typical.Master.IsValidChargelessRerigerant Then
 

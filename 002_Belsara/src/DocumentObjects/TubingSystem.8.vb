@@ -25,6 +25,8 @@ Namespace DocumentObjects
             _eqLengthCheckItems2.Clear()
             '室外機が存在しない場合は、以降の計算を行わない
             If _outdoorUnits.Count = 0 Then Exit Sub
+            ' Without a model there are no limits to check: only the lists are refreshed.
+            If _outdoorUnits.Typical.Master Is Nothing Then GoTo lblLast
 
             '配管全長を取得
             For Each tubeObj As Tube In _tubes

@@ -270,7 +270,7 @@ Friend Class UnitListManager
               ' outdoor master's AdditionalCharge. A tube whose first outlet is an indoor unit
               ' does not. On a non-multi system with four indoor units, a tube running from branch
               ' to branch does not either, and it sets dtFlag, which selects AddChargeDT1st below.
-              If ts.OutdoorUnits.Typical.Master.IsValidChargelessRerigerant Then
+              If ts.OutdoorUnits.Typical.Master IsNot Nothing AndAlso ts.OutdoorUnits.Typical.Master.IsValidChargelessRerigerant Then
                 is3Way = True
                 If ts.Tubes.Count = 1 Then
                   is3Way = True
@@ -295,7 +295,7 @@ Friend Class UnitListManager
                 ' not the outdoor unit is chargeless. With four units and dtFlag unset,
                 ' AddChargeDT2nd is used. A rate of 0, or any other count, falls back to the tube
                 ' master's rate.
-                If ts.OutdoorUnitDivision.IsMulti = False AndAlso ts.IndoorUnits.Count > 1 Then
+                If ts.OutdoorUnitDivision.IsMulti = False AndAlso ts.IndoorUnits.Count > 1 AndAlso ts.OutdoorUnits.Typical.Master IsNot Nothing Then
                   Select Case ts.IndoorUnits.Count
                     Case 2
                       acFree = ts.OutdoorUnits.Typical.Master.AddChargeTwin
@@ -367,7 +367,7 @@ Friend Class UnitListManager
               ' 0.3 = 1.26.
               Dim value1_4 As Decimal = 0
               For Each iu As IndoorUnit In ts.IndoorUnits
-                value1_4 += New Decimal(iu.Master.UnitSize / 10)
+                If iu.Master IsNot Nothing Then value1_4 += New Decimal(iu.Master.UnitSize / 10)
               Next
               Me._totalOtherChargeRenewal += (0.1 * value1_4) + 0.3
               total1 += (0.1 * value1_4) + 0.3
@@ -398,7 +398,7 @@ Friend Class UnitListManager
               Dim total2A As Double = 0
               ' A chargeless outdoor unit with more than one indoor unit takes a fixed deduction
               ' chosen by indoor count.
-              If ts.OutdoorUnits.Typical.Master.IsValidChargelessRerigerant AndAlso ts.IndoorUnits.Count > 1 Then
+              If ts.OutdoorUnits.Typical.Master IsNot Nothing AndAlso ts.OutdoorUnits.Typical.Master.IsValidChargelessRerigerant AndAlso ts.IndoorUnits.Count > 1 Then
 
                 total2A = 0
                 Select Case ts.IndoorUnits.Count
@@ -424,7 +424,7 @@ Friend Class UnitListManager
                 End If
 
               End If
-              If ts.OutdoorUnits.Typical.Master.IsValidChargelessRerigerant And ts.IndoorUnits.Count > 1 Then
+              If ts.OutdoorUnits.Typical.Master IsNot Nothing AndAlso ts.OutdoorUnits.Typical.Master.IsValidChargelessRerigerant And ts.IndoorUnits.Count > 1 Then
 
               Else
                 ' Outside the chargeless case, the outdoor share is whatever is left of the
@@ -464,7 +464,7 @@ Friend Class UnitListManager
 
             Dim value1_4 As Decimal = 0
             For Each iu As IndoorUnit In ts.IndoorUnits
-              value1_4 += New Decimal(iu.Master.UnitSize / 10)
+              If iu.Master IsNot Nothing Then value1_4 += New Decimal(iu.Master.UnitSize / 10)
             Next
             Me._totalOtherCharge += (0.1 * value1_4) + 0.3
             total1 += (0.1 * value1_4) + 0.3
@@ -489,7 +489,7 @@ Friend Class UnitListManager
 
             Case Else
               Dim total2A As Double = 0
-              If ts.OutdoorUnits.Typical.Master.IsValidChargelessRerigerant AndAlso ts.IndoorUnits.Count > 1 Then
+              If ts.OutdoorUnits.Typical.Master IsNot Nothing AndAlso ts.OutdoorUnits.Typical.Master.IsValidChargelessRerigerant AndAlso ts.IndoorUnits.Count > 1 Then
                 total2A = 0
                 Select Case ts.IndoorUnits.Count
                   Case 1

@@ -261,7 +261,7 @@ Namespace PrintObjects
                                 ' A factory-charged (chargeless) value is only considered for
                                 ' outdoor units that allow it. Otherwise the per-tube charge below
                                 ' is used.
-                                If tubingSystem.OutdoorUnits.Typical.Master.IsValidChargelessRerigerant Then
+                                If tubingSystem.OutdoorUnits.Typical.Master IsNot Nothing AndAlso tubingSystem.OutdoorUnits.Typical.Master.IsValidChargelessRerigerant Then
 
                                     If tubingSystem.IndoorUnits.Count > 1 Then
                                         noChargingFactoryProvided = True ' 2Rの時だけ必ず配管は工場封入有りで接続される
@@ -370,7 +370,7 @@ Namespace PrintObjects
                                     ' outdoor unit's twin, triple or DT value is shown instead of
                                     ' the tube's own value. The DT1st value is used only for the
                                     ' branch-to-branch tube found above.
-                                    If (tubingSystem.OutdoorUnitDivision.IsMulti = False) AndAlso tubingSystem.IndoorUnits.Count > 1 Then
+                                    If (tubingSystem.OutdoorUnitDivision.IsMulti = False) AndAlso tubingSystem.IndoorUnits.Count > 1 AndAlso tubingSystem.OutdoorUnits.Typical.Master IsNot Nothing Then
 
                                         Select Case tubingSystem.IndoorUnits.Count
                                             Case 2
