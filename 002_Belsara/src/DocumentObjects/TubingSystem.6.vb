@@ -243,6 +243,7 @@ Namespace DocumentObjects
             If Not e Is Nothing Then
                 Dim tag As Object = Nothing
                 For Each sh In e
+                    tag = Nothing
                     ' Only shapes of type 校正計測線 are counted. The tag is resolved to master data,
                     ' whether it holds a ShapeTagItem, an indoor unit or an outdoor unit.
                     If sh.ShapeType = SdoShapeTypes.イメージ Then
