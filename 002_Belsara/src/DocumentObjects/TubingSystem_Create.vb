@@ -418,10 +418,11 @@ Partial Friend Class TubingSystem
                     step1 = -1
                 End If
 
+                Dim frontAtPin As Boolean = fTube.Shape.Vertexes.Item(0).Identical(red.Shape.Pin)
                 For it = sIndex To eIndex Step step1
                     ' Inserting each vertex at index 0 while walking away from the reducer puts
                     ' the far end first, so fTube's vertex order stays continuous.
-                    If fTube.Shape.Vertexes.Item(0).Identical(red.Shape.Pin) = True Then
+                    If frontAtPin = True Then
                         fTube.Shape.Vertexes.Insert(0, cView.Shape.Vertexes.Item(it))
                     Else
                         fTube.Shape.Vertexes.Add(cView.Shape.Vertexes.Item(it))
@@ -563,8 +564,9 @@ Partial Friend Class TubingSystem
 
 
 
+                                Dim frontAtPin As Boolean = MainTube.Shape.Vertexes.Item(0).Identical(red.Shape.Pin)
                                 For it = sIndex To eIndex Step step1
-                                    If MainTube.Shape.Vertexes.Item(0).Identical(red.Shape.Pin) = True Then
+                                    If frontAtPin = True Then
                                         MainTube.Shape.Vertexes.Insert(0, cView.Shape.Vertexes.Item(it))
                                     Else
                                         MainTube.Shape.Vertexes.Add(cView.Shape.Vertexes.Item(it))
