@@ -140,6 +140,7 @@ Namespace DocumentObjects
                         End If
                     End If
                 Next
+                If ac = -1.0 Then ac = 0.0
                 If ac <> -2.0 Then
                     Return ac.ToString("0.000")
                 Else
