@@ -211,14 +211,20 @@ Friend Class UnitListManager
     Dim key As Integer = 0
     Dim capacityFlags As New Dictionary(Of Integer, Boolean)
 
-    ' Only these two totals start from zero on each call. The renewal totals keep adding to their
-    ' current values.
+    ' These totals start from zero on each call.
     Me._totalAddCharge = 0
     Me._totalCharge = 0
+    Me._totalAddChargeRenewal = 0
+    Me._totalOtherChargeRenewal = 0
+    Me._eq1600totalAddChargeRenewal1 = 0
+    Me._eq1600totalAddChargeRenewal2 = 0
 
     'Loop System
 
     For Each ts As TubingSystem In Me._tubingSystems.Values
+
+      Dim otherChargeStart As Double = Me._totalCharge - Me._totalAddCharge
+      Dim otherChargeRenewalStart As Double = Me._totalOtherChargeRenewal
 
       ' Dictionary.Add throws if two systems share a Key.
       capacityFlags.Add(ts.Key, False)
@@ -1021,15 +1027,15 @@ Friend Class UnitListManager
 
           If ts.OutdoorUnitDivision IsNot Nothing Then
             ' The other charge is split evenly between the halves, e.g. 8.4 gives 4.2 each. It is
-            ' taken from the running total across systems.
-            Me._eq1600totalOtherChargeRenewal1 = Me._totalOtherChargeRenewal / 2
-            Me._eq1600totalOtherChargeRenewal2 = Me._totalOtherChargeRenewal / 2
+            ' this system's share of the running total.
+            Me._eq1600totalOtherChargeRenewal1 = (Me._totalOtherChargeRenewal - otherChargeRenewalStart) / 2
+            Me._eq1600totalOtherChargeRenewal2 = (Me._totalOtherChargeRenewal - otherChargeRenewalStart) / 2
           End If
 
         Else
 
-          Me._eq1600totalOtherCharge1 = Me._totalOtherCharge / 2
-          Me._eq1600totalOtherCharge2 = Me._totalOtherCharge / 2
+          Me._eq1600totalOtherCharge1 = (Me._totalOtherCharge - otherChargeStart) / 2
+          Me._eq1600totalOtherCharge2 = (Me._totalOtherCharge - otherChargeStart) / 2
 
         End If
 
