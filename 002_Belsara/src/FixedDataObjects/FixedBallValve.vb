@@ -19,14 +19,16 @@ Namespace FixedDataObjects
         ''' <param name="cn">接続済みの DBConnection オブジェクト</param>
         ''' ------------------------------------------------------------
         Public Sub New(ByVal cn As System.Data.OleDb.OleDbConnection)
-            Dim cm As New System.Data.OleDb.OleDbCommand("SELECT * FROM [Ball Valve]", cn)
-            Dim dr As System.Data.OleDb.OleDbDataReader = cm.ExecuteReader()
+            Using cm As New System.Data.OleDb.OleDbCommand("SELECT * FROM [Ball Valve]", cn)
+            Using dr As System.Data.OleDb.OleDbDataReader = cm.ExecuteReader()
             ' Rows are kept in reader order, and the query has no ORDER BY. The last row read
             ' becomes FieldSupplyBallValve.
             While dr.Read
                 Dim fixedBaseValve As FixedBallValve = Me.Add(CInt(dr("Key")))
                 fixedBaseValve.ReadField(dr)
             End While
+            End Using
+            End Using
         End Sub
 
         Protected Overrides Function CreateItem(ByVal key As Integer) As Object
