@@ -22,6 +22,8 @@ Namespace FixedDataObjects
                 Dim _fixedBranch As FixedBranch = Me.Add(CInt(dr("Key")))
                 _fixedBranch.ReadField(dr)
             End While
+            dr.Close()
+            cm.Dispose()
 
             ' Related parts are resolved only after every row is in the collection, because
             ' RelationSetModelName looks up other keys in it.
