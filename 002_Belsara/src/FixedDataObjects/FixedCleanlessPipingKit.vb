@@ -22,8 +22,8 @@ Namespace FixedDataObjects
         End Enum
 
         Public Sub New(ByVal cn As System.Data.OleDb.OleDbConnection)
-            Dim cm As New System.Data.OleDb.OleDbCommand("SELECT * FROM [Cleanless Piping Kit]", cn)
-            Dim dr As System.Data.OleDb.OleDbDataReader = cm.ExecuteReader()
+            Using cm As New System.Data.OleDb.OleDbCommand("SELECT * FROM [Cleanless Piping Kit]", cn)
+            Using dr As System.Data.OleDb.OleDbDataReader = cm.ExecuteReader()
 
             ' Rows are added in reader order, which sets the order that FindModelName and IsNaizo
             ' search in.
@@ -31,6 +31,8 @@ Namespace FixedDataObjects
                 Dim _fixedCleanlessPipingKit As FixedCleanlessPipingKit = Me.Add(CInt(dr("Key")))
                 _fixedCleanlessPipingKit.ReadField(dr)
             End While
+            End Using
+            End Using
 
         End Sub
 
