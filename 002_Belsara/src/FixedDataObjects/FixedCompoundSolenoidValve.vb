@@ -19,13 +19,15 @@ Namespace FixedDataObjects
         ''' <param name="cn">接続済みの DBConnection オブジェクト</param>
         ''' ------------------------------------------------------------
         Public Sub New(ByVal cn As System.Data.OleDb.OleDbConnection)
-            Dim cm As New System.Data.OleDb.OleDbCommand("SELECT * FROM [Compound Solenoid Valve]", cn)
-            Dim dr As System.Data.OleDb.OleDbDataReader = cm.ExecuteReader()
+            Using cm As New System.Data.OleDb.OleDbCommand("SELECT * FROM [Compound Solenoid Valve]", cn)
+            Using dr As System.Data.OleDb.OleDbDataReader = cm.ExecuteReader()
             ' Each row is added under its Key column, in reader order.
             While dr.Read
                 Dim fixedBaseCompusolidValve As FixedCompoundSolenoidValve = Me.Add(CInt(dr("Key")))
                 fixedBaseCompusolidValve.ReadField(dr)
             End While
+            End Using
+            End Using
         End Sub
 
         Protected Overrides Function CreateItem(ByVal key As Integer) As Object
