@@ -65,6 +65,7 @@ Namespace DocumentObjects
                 hct.HotCatalog = CDbl(r("HotCatalog"))
                 _hotCapaTables.Add(hct.Cool, hct)
             Loop
+            r.Close()
         End Sub
 
         ''' <summary>

@@ -834,6 +834,7 @@ Namespace FixedDataObjects
                 vek = Add(CInt(dr.Item("Key")))
                 vek.ReadField(dr)
             End While
+            dr.Close()
 
         End Sub
 
@@ -950,6 +951,7 @@ Namespace FixedDataObjects
                 vek = Add(CInt(dr.Item("Key")))
                 vek.ReadField(dr)
             End While
+            dr.Close()
 
         End Sub
 
