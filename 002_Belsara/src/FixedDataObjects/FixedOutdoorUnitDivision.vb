@@ -310,12 +310,14 @@ Namespace FixedDataObjects
 
     Public Sub New(ByVal cn As OleDbConnection)
       ' Rows are read in Order column sequence.
-      Dim cmd As OleDbCommand = New OleDbCommand("SELECT * FROM [" & _tableName & "] ORDER BY [Order]", cn)
-      Dim dr As OleDbDataReader = cmd.ExecuteReader
-      While dr.Read
-        Dim ns As FixedOutdoorUnitDivision = Me.Add(CType(dr("Key"), Integer))
-        ns.ReadField(dr)
-      End While
+      Using cmd As OleDbCommand = New OleDbCommand("SELECT * FROM [" & _tableName & "] ORDER BY [Order]", cn)
+        Using dr As OleDbDataReader = cmd.ExecuteReader
+          While dr.Read
+            Dim ns As FixedOutdoorUnitDivision = Me.Add(CType(dr("Key"), Integer))
+            ns.ReadField(dr)
+          End While
+        End Using
+      End Using
     End Sub
 
     Protected Overrides Function CreateItem(ByVal key As Integer) As Object
