@@ -28,11 +28,12 @@ Namespace FixedDataObjects
 		Public Sub New(ByVal cn As OleDbConnection)
 
 			Dim cmd As OleDbCommand = New OleDbCommand("SELECT * FROM [" & _tableName & "] ORDER BY [DivisionKey],[Order]", cn)
-			Dim dr As OleDbDataReader = cmd.ExecuteReader
-			While dr.Read
-				Dim ns As FixedOutdoorUnit = Me.Add(CType(dr("Key"), Integer))
-				ns.ReadField(dr)
-			End While
+			Using dr As OleDbDataReader = cmd.ExecuteReader
+				While dr.Read
+					Dim ns As FixedOutdoorUnit = Me.Add(CType(dr("Key"), Integer))
+					ns.ReadField(dr)
+				End While
+			End Using
 			' Runs as a second pass after every row is added, so each call sees the full
 			' collection whatever the row order.
 			For Each ofou As FixedOutdoorUnit In Me
