@@ -58,11 +58,12 @@ Namespace FixedDataObjects
     Public Sub New(ByVal cn As OleDbConnection)
       ' No ORDER BY, so rows come in the order the database returns them. Use Order to sort.
       Dim cmd As OleDbCommand = New OleDbCommand("SELECT * FROM [" & _tableName & "]", cn)
-      Dim dr As OleDbDataReader = cmd.ExecuteReader
-      While dr.Read
-        Dim ns As FixedRAPValve = Me.Add(CType(dr("Key"), Integer))
-        ns.ReadField(dr)
-      End While
+      Using dr As OleDbDataReader = cmd.ExecuteReader
+        While dr.Read
+          Dim ns As FixedRAPValve = Me.Add(CType(dr("Key"), Integer))
+          ns.ReadField(dr)
+        End While
+      End Using
     End Sub
 
     Protected Overrides Function CreateItem(ByVal key As Integer) As Object
