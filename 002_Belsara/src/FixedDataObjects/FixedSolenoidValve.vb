@@ -55,12 +55,14 @@ Namespace FixedDataObjects
     Public Sub New(ByVal cn As OleDbConnection)
       ' No ORDER BY, so row order is whatever the database returns. Order holds the intended
       ' sequence.
-      Dim cmd As OleDbCommand = New OleDbCommand("SELECT * FROM [" & _tableName & "]", cn)
-      Dim dr As OleDbDataReader = cmd.ExecuteReader
-      While dr.Read
-        Dim ns As FixedSolenoidValve = Me.Add(CType(dr("Key"), Integer))
-        ns.ReadField(dr)
-      End While
+      Using cmd As OleDbCommand = New OleDbCommand("SELECT * FROM [" & _tableName & "]", cn)
+        Using dr As OleDbDataReader = cmd.ExecuteReader
+          While dr.Read
+            Dim ns As FixedSolenoidValve = Me.Add(CType(dr("Key"), Integer))
+            ns.ReadField(dr)
+          End While
+        End Using
+      End Using
     End Sub
 
     Protected Overrides Function CreateItem(ByVal key As Integer) As Object
