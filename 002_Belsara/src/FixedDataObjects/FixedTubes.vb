@@ -83,12 +83,16 @@ Namespace FixedDataObjects
             ' The connection must already be open for ExecuteReader to succeed.
             Cmd = New OleDb.OleDbCommand("SELECT * FROM [" & _tableName & "]", cn)
             dr = Cmd.ExecuteReader
-            Do While dr.Read
-                ' Each row's "Key" column becomes the item key, and the item reads its fields only
-                ' after it has been added.
-                Dim item As FixedTube = Add(CInt(dr("Key")))
-                item.ReadField(dr)
-            Loop
+            Try
+                Do While dr.Read
+                    ' Each row's "Key" column becomes the item key, and the item reads its fields only
+                    ' after it has been added.
+                    Dim item As FixedTube = Add(CInt(dr("Key")))
+                    item.ReadField(dr)
+                Loop
+            Finally
+                dr.Close()
+            End Try
         End Sub
         ''' <summary>
         ''' Due to mode types to constainedPipeSize. GasPipeSize-TubeType-DischargePipeSize-LiquidPipeSize is a key of TubeSize in inGradPlus. 
