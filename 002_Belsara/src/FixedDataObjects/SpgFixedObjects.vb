@@ -89,6 +89,7 @@ Namespace FixedDataObjects
                 Dim item As FixedIceThermalStorageUnit = Me.Add(CInt(dr("Key")))
                 item.ReadField(dr)
             End While
+            dr.Close()
         End Sub
         ''' <summary>
         ''' Leaves the collection empty.
@@ -541,6 +542,7 @@ Namespace FixedDataObjects
                 Dim item As FixedIndoorUnitDivision = Me.Add(CInt(dr("Key")))
                 item.ReadField(dr)
             End While
+            dr.Close()
         End Sub
         Protected Overrides Function CreateItem(ByVal key As Integer) As Object
             Return (New FixedIndoorUnitDivision(Me, key))
@@ -559,6 +561,7 @@ Namespace FixedDataObjects
                 Dim item As FixedIndoorUnit = Me.Add(CInt(dr("Key")))
                 item.ReadField(dr)
             End While
+            dr.Close()
         End Sub
         Protected Overrides Function CreateItem(ByVal key As Integer) As Object
             Return (New FixedIndoorUnit(Me, key))
