@@ -118,6 +118,7 @@ Public Class ImageManager
         tag = DirectCast(img.Clone, Image)
         tag.RotateFlip(RotateFlipType.Rotate90FlipNone)
         _images.Add("cleanless_pipingkit_left", tag)
+        DirectCast(_images("cleanless_pipingkit_left"), Image).Tag = "cleanless_pipingkit_left"
     End Sub
 
 #Region "IDisposable Support"
