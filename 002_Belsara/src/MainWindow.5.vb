@@ -441,6 +441,7 @@ Partial Friend Class MainWindow
             ' _sdoActivePage must be set by this point, for a new document as well as for an edit.
             _sdoActivePage.Draw()
         End If
+        propertyDialog.Dispose()
 
     End Sub
 
@@ -541,6 +542,7 @@ Partial Friend Class MainWindow
         Dim ret As DialogResult = exportDialog.ShowDialog(Me)
         If ret = DialogResult.OK Then
         End If
+        exportDialog.Dispose()
 
     End Sub
 

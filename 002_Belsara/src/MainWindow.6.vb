@@ -837,6 +837,7 @@ Partial Friend Class MainWindow
 		Else
 			systems.Remove(ts)
 		End If
+		dialog.Dispose()
 	End Sub
 
 	''' <summary>
@@ -897,6 +898,7 @@ Partial Friend Class MainWindow
 			_sdoActivePage.Draw()
 			RefreshTitle()
 		End If
+		dialog.Dispose()
 	End Sub
 
 	Private Sub systemC1DockingTab_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles systemC1DockingTab.SelectedIndexChanged

@@ -755,6 +755,7 @@ Partial Friend Class SPGDSSdoWrapper
             result = True
 
         End If
+        frm.Dispose()
         Return result
     End Function
 

@@ -53,8 +53,10 @@ Partial Friend Class SPGDSSdoWrapper
             If ret = DialogResult.OK Then
                 txtProp.RefrectionData(Me._sdoActivePage.Selection)
                 Me._sdoActivePage.Draw()
+                txtProp.Dispose()
                 Return True
             Else
+                txtProp.Dispose()
                 Return False
             End If
         End If
@@ -181,6 +183,7 @@ Partial Friend Class SPGDSSdoWrapper
 
                     bRefreshUnitInformation = True
                 End If
+                outdoorProp.Dispose()
             Case ObjectTypeKeys.室内機
 
                 Dim indoorShape As SdoImageShape = editShape
@@ -246,6 +249,7 @@ Partial Friend Class SPGDSSdoWrapper
                     ' Only indoor edits request the main tube size-up refresh.
                     Me._refreshMainTubeSizeUp = True
                 End If
+                indoorProp.Dispose()
             Case ObjectTypeKeys.氷蓄熱ユニット
                 If Me._sdoActivePage.Selection.Count > 0 Then
                     ' Only the first selected ice storage unit is edited.
@@ -266,6 +270,7 @@ Partial Friend Class SPGDSSdoWrapper
                         Me._refreshAutoRAPValve = False
                         bRefreshToolBox = True
                     End If
+                    iceProp.Dispose()
                 End If
             Case ObjectTypeKeys.リンク配線
                 If Me._sdoActivePage.Selection.Count > 0 Then
@@ -298,6 +303,7 @@ Partial Friend Class SPGDSSdoWrapper
                         End If
                         Me._root.ActiveDocument.RefreshLinkSystemNumbers()
                     End If
+                    lnkset.Dispose()
                 End If
             Case ObjectTypeKeys.インテリジェントコントローラ, ObjectTypeKeys.マルチコントローラ, ObjectTypeKeys.システムコントローラ, ObjectTypeKeys.通信アダプタ
                 ' Controllers only open their dialog. No refresh flags are set, but OK still
@@ -305,6 +311,7 @@ Partial Friend Class SPGDSSdoWrapper
                 Dim selshape As SdoShape = Me._sdoActivePage.Selection.Item(0)
                 Dim ctrlprop As ControllerProperty = New ControllerProperty(Me._root, selshape.Tag)
                 ret = ctrlprop.ShowDialog(Me._root.MainWindow)
+                ctrlprop.Dispose()
         End Select
 
         ' The shared post-edit steps run only when the dialog closed with OK.
