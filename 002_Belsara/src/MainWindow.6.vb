@@ -202,7 +202,7 @@ Partial Friend Class MainWindow
 			' found.
 			If _sdoWrapper.InputMode = InputModeTypes.冷媒配管 Then
 				If _activeSystem IsNot Nothing Then
-					bl_SelectBranch = False
+					bl_SelectBranch = True
 
 					Dim bl_BranchExists As Boolean = False
 					For Each shape As SdoShape In _sdoActivePage.Shapes
