@@ -240,6 +240,7 @@ Partial Class MainWindow
             End If
 
             Me._lastCurrentY = y
+            rowStringFormat.Dispose()
             penBrush.Dispose()
             lgbrush.Dispose()
         End Using
@@ -445,6 +446,7 @@ Partial Class MainWindow
             End If
 
             Me._lastCurrentY2 = y
+            rowStringFormat.Dispose()
             penBrush.Dispose()
             lgbrush.Dispose()
         End Using
