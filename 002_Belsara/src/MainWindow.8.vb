@@ -21,6 +21,7 @@ Partial Friend Class MainWindow
         With jointListView
             .BeginUpdate()
             .Items.Clear()
+            .Groups.Clear()
 
             ' With no active system the list is only cleared. EndUpdate below still runs, so
             ' BeginUpdate and EndUpdate stay paired.
@@ -148,6 +149,7 @@ Partial Friend Class MainWindow
                 .BeginUpdate()
                 ' Cleared again because the first pass already filled this list from JointList.
                 .Items.Clear()
+                .Groups.Clear()
 
                 If Not _activeSystem Is Nothing Then
                     Dim unitList As New UnitListManager(_root)
@@ -250,6 +252,7 @@ Partial Friend Class MainWindow
             With jointListView2
                 .BeginUpdate()
                 .Items.Clear()
+                .Groups.Clear()
 
                 If Not _activeSystem Is Nothing Then
                     Dim unitList As New UnitListManager(_root)
@@ -420,6 +423,7 @@ Partial Friend Class MainWindow
 
         If dlgResult = Windows.Forms.DialogResult.OK Then
         End If
+        dialog.Dispose()
     End Sub
 
     Private Sub popUpControllerAddressSettingsMenuItem_Click(sender As Object, e As EventArgs) Handles popUpControllerAddressSettingsMenuItem.Click
@@ -450,6 +454,7 @@ Partial Friend Class MainWindow
         If dialogVresult = Windows.Forms.DialogResult.OK Then
         Else
         End If
+        dialog.Dispose()
 
     End Sub
 
@@ -512,6 +517,7 @@ Partial Friend Class MainWindow
         Else
             Dim dialog As New DialogObjects.tubingDetailDialog(_root)
             dialog.ShowDialog(Me)
+            dialog.Dispose()
         End If
 
     End Sub
@@ -550,6 +556,7 @@ Partial Friend Class MainWindow
         Dim dlg As New DialogObjects.PasswordInputDialog(_root)
         dlg.StartPosition = FormStartPosition.CenterParent
         dlg.ShowDialog(Me)
+        dlg.Dispose()
         ' Whether the password was accepted is read from ManagerMode after the dialog closes, not
         ' from the dialog result.
         If _root.ActiveDocument.Properties.ManagerMode Then
