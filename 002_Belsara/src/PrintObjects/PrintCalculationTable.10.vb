@@ -22,8 +22,8 @@ Namespace PrintObjects
 
 			coolCapacity = 0D
 			heatCapacity = 0D
-			' The catalog capacities stay zero unless SetFlg is set. A corrected capacity without
-			' a unit result then prints 0.00.
+			' The catalog capacities stay zero unless SetFlg is set. A capacity without a unit
+			' result then comes from the total result.
 			If ou.Master.Division.SetFlg Then
 				' Only Hz50 selects the 50 Hz values. Every other cycle uses the 60 Hz values.
 				coolCapacity = If(ts.Document.Properties.Cycle = CycleKeys.Hz50, ou.Master.Cool50Hz, ou.Master.Cool60Hz)
@@ -102,8 +102,10 @@ Namespace PrintObjects
 										' The factor is a percentage. For example, a rated 28.0
 										' with a factor of 95.00 prints 26.60.
 										printText = (calc.OutdoorUnitCalcResult(ou.Key).RatedCapacity(coolHeat) * calc.TotalOutdoorUnitResult.CapaEstimationByTemp(coolHeat) / 100D).ToString(ConvertFormat(correctedFormat))
-									Else
+									ElseIf ou.Master.Division.SetFlg Then
 										printText = (If(coolHeat = CoolHeatKeys.冷房, coolCapacity, heatCapacity) * calc.TotalOutdoorUnitResult.CapaEstimationByTemp(coolHeat) / 100D).ToString(ConvertFormat(correctedFormat))
+									Else
+										printText = (calc.TotalOutdoorUnitResult.RatedCapacity(coolHeat) * calc.TotalOutdoorUnitResult.CapaEstimationByTemp(coolHeat) / 100D).ToString(ConvertFormat(correctedFormat))
 									End If
 									align = TextAlignKeys.Right
 								End If
