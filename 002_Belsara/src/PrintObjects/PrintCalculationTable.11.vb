@@ -171,7 +171,7 @@ Namespace PrintObjects
               End If
 
               If _currentY + _normalFontHeight * (writeLineCount + 5) >
-                              _drawArea.Height Then
+                              _drawArea.Bottom Then
 
                 printContinue = False
                 Exit For
