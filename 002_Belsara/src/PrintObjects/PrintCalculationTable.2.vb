@@ -125,9 +125,7 @@ Namespace PrintObjects
                             .DrawString(text1, _normalFont, Brushes.Black, _colsA(key).Center - _textSize.Width / 2, _currentY + _normalFontHeight)
                             _textSize = .MeasureString(text2, _normalFont)
                             .DrawString(text2, _normalFont, Brushes.Black, _colsA(key).Center - _textSize.Width / 2, _currentY + _normalFontHeight * 2)
-                        Case AColKeys.室内温湿度条件
-                            .DrawString(text1, _normalFont, Brushes.Black, _colsA(key).Center - _textSize.Width / 2, _currentY + _normalFontHeight * 3 / 2)
-                        Case AColKeys.室内ユニット補正能力, AColKeys.温度条件による能力補正係数
+                        Case AColKeys.室内ユニット補正能力, AColKeys.室内温湿度条件, AColKeys.温度条件による能力補正係数
                             .DrawString(text1, _normalFont, Brushes.Black, _colsA(key).Center - _textSize.Width / 2, _currentY + _normalFontHeight / 2)
                             _textSize = .MeasureString(text2, _normalFont)
                             .DrawString(text2, _normalFont, Brushes.Black, _colsA(key).Center - _textSize.Width / 2, _currentY + _normalFontHeight * 3 / 2)
