@@ -85,6 +85,7 @@ Namespace PrintObjects
       sf.Trimming = StringTrimming.EllipsisWord
 
       g.DrawString(s, _normalFont, Brushes.Black, TextRect, sf)
+      sf.Dispose()
 
       printPosY += _normalFontHeight
       s = _root.TextManager.GetFormattedText(TextResourceKeys.TargetTubingSystemMeasureCoefficient, ts.MeasureCoefficient.ToString(ConvertFormat("0.0")))

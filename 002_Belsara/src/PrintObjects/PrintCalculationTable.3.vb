@@ -62,6 +62,7 @@ Partial Class PrintCalculationTable
         ' rectangle in the system name column.
         sf1.Trimming = StringTrimming.EllipsisWord
         g.DrawString(tx, _normalFont, Brushes.Black, rect, sf1)
+        sf1.Dispose()
 
         yPoint = yPoint + _normalFontHeight * 2
         tx = _root.TextManager.GetText(TextResourceKeys.オブジェクト_室外機)
@@ -113,7 +114,7 @@ Partial Class PrintCalculationTable
             ' that unit. After a full pass it equals IndoorUnits.Count.
             For _IndoorIndex = _IndoorIndex To ts.IndoorUnits.Count - 1
                 'Current Line is over the Table
-                If _currentY + _textSize.Height + _normalFontTopSpace > _drawArea.Height Then
+                If _currentY + _normalFontHeight * 2 + _normalFontTopSpace * 2 > _drawArea.Bottom Then
                     result_flag = False
                     Exit For
                 End If

@@ -100,6 +100,7 @@ Partial Friend Class PrintCalculationTable
         End With
 
         g.DrawString(sType, _normalFont, Brushes.Black, rect, sf)
+        sf.Dispose()
         iDashPos += _normalFontHeight
         '-----------------------------
         sType = _root.TextManager.GetFormattedText(TextResourceKeys.媒体で_0_室内外機情報, ts.MeasureCoefficient.ToString(ConvertFormat("0.0")))
