@@ -103,6 +103,7 @@ Namespace PrintObjects
                 sf.Trimming = StringTrimming.Character
 
                 .DrawString(strTmp, Me._normalFont, Brushes.Black, rc, sf)
+                sf.Dispose()
 
                 ' The summary is drawn only while no outdoor unit has been printed yet for this
                 ' system.
@@ -429,22 +430,9 @@ Namespace PrintObjects
                                     If ts.IsCancelActualCapacity Then
                                         '能力保証計算限外の場合には、一部の項目を表示しない
                                         Select Case bc
-                                            Case BColKeys.定格能力
-                                            Case BColKeys.機種による能力補正係数
-                                            Case BColKeys.空気条件_温湿度
-                                            Case BColKeys.空気条件_補正係数
-                                            Case BColKeys.配管相当長_高低差
-                                            Case BColKeys.配管相当長_相当長
-                                            Case BColKeys.配管相当長_補正係数
-                                            Case BColKeys.着霜除霜_補正係数
-                                            Case BColKeys.補正能力_kW
-                                            Case BColKeys.補正能力_kcal_h
-                                            Case BColKeys.室内外補正能力比_補正係数
-                                            Case BColKeys.実能力_kW
-                                            Case BColKeys.実能力_kcal_h
-                                            Case BColKeys.電気ヒータ
-                                            Case Else
+                                            Case BColKeys.定格能力, BColKeys.機種による能力補正係数, BColKeys.空気条件_温湿度, BColKeys.空気条件_補正係数, BColKeys.配管相当長_高低差, BColKeys.配管相当長_相当長, BColKeys.配管相当長_補正係数, BColKeys.着霜除霜_補正係数, BColKeys.補正能力_kW, BColKeys.補正能力_kcal_h, BColKeys.室内外補正能力比_補正係数, BColKeys.実能力_kW, BColKeys.実能力_kcal_h, BColKeys.電気ヒータ
                                                 strTmp = ""
+                                            Case Else
                                         End Select
                                     End If
 
