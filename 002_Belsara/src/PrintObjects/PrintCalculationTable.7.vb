@@ -168,7 +168,7 @@ Partial Friend Class PrintCalculationTable
                     If _IndoorIndex = ts.IndoorUnits.Count - 1 Then
                         lType += 4
                     End If
-                    If _currentY + (_normalFontHeight * (lType + 5)) > _drawArea.Height Then
+                    If _currentY + (_normalFontHeight * (lType + 5)) > _drawArea.Bottom Then
                         rtnForNewPage = False       '次ページ
                         Exit For
                     End If
