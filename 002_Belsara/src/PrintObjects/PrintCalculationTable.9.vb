@@ -76,6 +76,7 @@ Namespace PrintObjects
             Dim SF As New StringFormat
             SF.Trimming = StringTrimming.Character
             g.DrawString(stTemp, _normalFont, Brushes.Black, RCTangle2, SF)
+            SF.Dispose()
 
 
             '外部入力が空なら計算表右側に能力・必要能力を計算結果で印字する
