@@ -146,8 +146,8 @@ Namespace PrintObjects
             ' Reset on every call, so each page draws the table title once, just before its first
             ' system.
             Dim irititle As Boolean = False
-            ' Holds the energy type of the last system the loop reached, which L_END uses to
-            ' decide whether the old layout gets its PAC notes. It stays All if no system had a
+            ' Holds the energy type of the last system given a layout on this page, which decides
+            ' whether the old layout gets its PAC notes. It stays All if no system had a
             ' division.
             Dim curEnergy As Talvato.SpgGlobalModule.EnergyTypes = Talvato.SpgGlobalModule.EnergyTypes.All
             ' The loop variable is the field itself, so each page resumes at the system where the
@@ -158,7 +158,6 @@ Namespace PrintObjects
                 ' Systems without an outdoor unit division get no layout, no rows and no effect on
                 ' curEnergy.
                 If ts.OutdoorUnitDivision Is Nothing Then Continue For
-                curEnergy = ts.OutdoorUnitDivision.Type
 
                 Dim nowLayoutKey As LayoutKeys
 
@@ -211,7 +210,7 @@ Namespace PrintObjects
                             SetNotes_E(e)
                         Case LayoutKeys.旧レイアウト
                             '旧レイアウトでも電力のみ作成するノートは当括弧内に記述
-                            If ts.OutdoorUnitDivision.Type = Talvato.SpgGlobalModule.EnergyTypes.PAC Then
+                            If curEnergy = Talvato.SpgGlobalModule.EnergyTypes.PAC Then
                                 SetNotes_A(e)
                             End If
                     End Select
@@ -225,6 +224,7 @@ Namespace PrintObjects
                     Return
                 End If
                 _currentLayoutKey = nowLayoutKey
+                curEnergy = ts.OutdoorUnitDivision.Type
 
                 If irititle = False Then
 
