@@ -271,6 +271,7 @@ Friend Class PrintControllerTable
 			_intelligentControllerIndex = 0
 			_communicationAdapterIndex = 0
 			_printedControllerCount = 0
+			_lastAddressIndex = 0
 		End Sub
 
 #End Region
