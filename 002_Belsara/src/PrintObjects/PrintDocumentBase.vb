@@ -110,7 +110,7 @@ Namespace PrintObjects
         ''' <param name="miriInchiValue"></param>
         ''' <remarks></remarks>
         Private Function MInchToMMeter(ByVal miriInchiValue As Integer) As Integer
-            Return CInt(miriInchiValue * 100 / 25.4)
+            Return CInt(miriInchiValue * 25.4 / 100)
         End Function
 
         ''' <summary>
