@@ -67,6 +67,7 @@ Namespace DialogObjects
                     ' and identifiers are drawn. calc is never read in this branch.
                     row = 4
                     For Each outU As DocumentObjects.OutdoorUnit In ts.OutdoorUnits
+                        If outU.Master Is Nothing Then Continue For
                         'ヘッダーの設定
                         For header As AActualCapacityHeaderColumns = AActualCapacityHeaderColumns.番号_図番 To AActualCapacityHeaderColumns.電気ヒータ
                             Select Case header
@@ -131,6 +132,7 @@ Namespace DialogObjects
 
                     '行データ設定
                     For Each inU As DocumentObjects.IndoorUnit In ts.IndoorUnits
+                        If inU.Master Is Nothing Then Continue For
                         'ヘッダーの設定
                         For header As AActualCapacityHeaderColumns = AActualCapacityHeaderColumns.番号_図番 To AActualCapacityHeaderColumns.電気ヒータ
                             Select Case header
@@ -195,6 +197,7 @@ Namespace DialogObjects
 
                     '行データ設定
                     For Each outU As DocumentObjects.OutdoorUnit In ts.OutdoorUnits
+                        If outU.Master Is Nothing Then Continue For
                         SetAtype_OutdoorUnit(calc, ts, outU, row, first)
 
                         'データ設定
@@ -203,6 +206,7 @@ Namespace DialogObjects
 
                     '行データ設定
                     For Each inU As DocumentObjects.IndoorUnit In ts.IndoorUnits
+                        If inU.Master Is Nothing Then Continue For
                         'ヘッダーの設定
                         For header As AActualCapacityHeaderColumns = AActualCapacityHeaderColumns.番号_図番 To AActualCapacityHeaderColumns.電気ヒータ
 

@@ -237,6 +237,7 @@ Namespace DialogObjects
                     _count = 0
                     ''室外機分のheaderを作成
                     For Each ou As OutdoorUnit In ts.OutdoorUnits
+                        If ou.Master Is Nothing Then Continue For
                         _count += 1
 
                         outdoorCount = ts.OutdoorUnits.Count
@@ -367,6 +368,7 @@ Namespace DialogObjects
                     _count = 0
                     '' 室内機分のheaderを作成
                     For Each indoor As IndoorUnit In ts.IndoorUnits
+                        If indoor.Master Is Nothing Then Continue For
                         _count += 1
 
                         indoorCount = ts.IndoorUnits.Count
@@ -529,6 +531,7 @@ Namespace DialogObjects
                                     Dim totalCapacity As Decimal
                                     totalCapacity = 0D
                                     For Each indoor As IndoorUnit In ts.IndoorUnits
+                                        If indoor.Master Is Nothing Then Continue For
                                         ' The total is computed from the unrounded kW values, so
                                         ' it can differ in the last digit from the sum of the
                                         ' rounded cells shown above it.

@@ -173,7 +173,7 @@ Partial Friend Class actualCapacity_Dialog
                                 ' The pattern matches text that starts with any single character
                                 ' followed by "-E". The loop does not stop early; one matching
                                 ' outdoor unit is enough to set isS7.
-                                If Regex.IsMatch(_outdoorUnit.Master.Text, "^.-E") Then
+                                If _outdoorUnit.Master IsNot Nothing AndAlso Regex.IsMatch(_outdoorUnit.Master.Text, "^.-E") Then
                                     isS7 = True
                                 End If
                             Next

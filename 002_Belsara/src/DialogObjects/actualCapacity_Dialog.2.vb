@@ -146,6 +146,7 @@ Partial Class actualCapacity_Dialog
                     Dim indoorCool As Double = 0
                     Dim indoorHeat As Double = 0
                     For Each indoor As DocumentObjects.IndoorUnit In ts.IndoorUnits
+                        If indoor.Master Is Nothing Then Continue For
                         indoorCool += Convert.ToDouble(calc.IndoorUnitCalcResult(indoor.Key).EstimationCapa_kw(CoolHeatKeys.冷房))
                         indoorHeat += Convert.ToDouble(calc.IndoorUnitCalcResult(indoor.Key).EstimationCapa_kw(CoolHeatKeys.暖房))
                     Next

@@ -356,6 +356,7 @@ Partial Friend Class actualCapacity_Dialog
             ' 室内ユニットの定格能力が１台でも　５４ｋＷを超える場合ヘッダー文言変更
             Dim isOverKw As Boolean = False
             For Each iu As SD.IndoorUnit In ts.IndoorUnits
+                If iu.Master Is Nothing Then Continue For
                 ' The older print-table caption is chosen when any indoor unit has a positive
                 ' CoolMax or CoolMax2. The search stops at the first match. An empty IndoorUnits
                 ' list leaves isOverKw False.

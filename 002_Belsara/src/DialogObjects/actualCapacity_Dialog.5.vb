@@ -97,7 +97,7 @@ Partial Friend Class actualCapacity_Dialog
                         Case BSystemInformationHeaderColumns.室外機
                             '室外機
                             'outdoorUnitが登録されていない可能性があれば、データ長をめぐって例外が発生する可能性
-                            If Not ts.OutdoorUnits.Typical Is Nothing Then
+                            If Not ts.OutdoorUnits.Typical Is Nothing AndAlso Not ts.OutdoorUnits.Typical.Master Is Nothing Then
                                 _item.Data = ts.OutdoorUnits.Typical.Master.ModelName
                             End If
 
@@ -223,6 +223,7 @@ Partial Friend Class actualCapacity_Dialog
                     Dim iRowPerIndoorUnit As Integer = 4
 
                     For Each iu As IndoorUnit In ts.IndoorUnits
+                        If iu.Master Is Nothing Then Continue For
                         For c As BActualCapacityHeaderColumns = BActualCapacityHeaderColumns.番号_図番 To BActualCapacityHeaderColumns.実能力_kcal_h
 
                             Select Case (c)
@@ -295,6 +296,7 @@ Partial Friend Class actualCapacity_Dialog
                     Dim iRowPerIndoorUnit As Integer = 4
 
                     For Each iu As IndoorUnit In ts.IndoorUnits
+                        If iu.Master Is Nothing Then Continue For
                         For c As BActualCapacityHeaderColumns = BActualCapacityHeaderColumns.番号_図番 To BActualCapacityHeaderColumns.実能力_kcal_h
 
                             Select Case (c)

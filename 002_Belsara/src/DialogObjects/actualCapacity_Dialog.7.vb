@@ -197,6 +197,7 @@ Namespace DialogObjects
                     '室外機
                     _count = 0          '初期化
                     For Each OutdoorUnit As OutdoorUnit In ts.OutdoorUnits
+                        If OutdoorUnit.Master Is Nothing Then Continue For
                         '_count：室外機履歴
                         _count += 1
                         '_max：室外機合計数
@@ -316,6 +317,7 @@ Namespace DialogObjects
 
                     '室内機
                     For Each IndoorUnit As IndoorUnit In ts.IndoorUnits
+                        If IndoorUnit.Master Is Nothing Then Continue For
                         '_count：インデックス
                         _count += 1
                         '_max：カウント数
@@ -493,6 +495,7 @@ Namespace DialogObjects
                                     ' indoor units the total shows 0.00.
                                     Dim total As Decimal = 0
                                     For Each IndoorUnit As IndoorUnit In ts.IndoorUnits
+                                        If IndoorUnit.Master Is Nothing Then Continue For
                                         total += CalcData.IndoorUnitCalcResult(IndoorUnit.Key).ActualCapacity_kw(h)
                                     Next
                                     .Item(SetOutdoorRow + h, i) = total.ToString(ConvertFormat("0.00"))

@@ -349,8 +349,9 @@ Partial Class actualCapacity_Dialog
                                                  * calc.TotalOutdoorUnitResult.CapaEstimationByFrostDefrost(CoolHeatKeys.暖房) / 100)
                             Else
                                 For Each outdoor As OutdoorUnit In ts.OutdoorUnits
-                                    ' OutdoorUnitCalcResult is looked up by outdoor.Key, so every
-                                    ' outdoor unit of the system needs an entry there.
+                                    If outdoor.Master Is Nothing Then Continue For
+                                    ' OutdoorUnitCalcResult is looked up by outdoor.Key. Units without a
+                                    ' model have no entry there and are skipped.
                                     outdoorSystemCapa_c += CDbl(calc.OutdoorUnitCalcResult(outdoor.Key).ActualCapacity_kw(CoolHeatKeys.冷房))
                                     outdoorSystemCapa_h += CDbl(calc.OutdoorUnitCalcResult(outdoor.Key).ActualCapacity_kw(CoolHeatKeys.暖房))
                                 Next
@@ -361,8 +362,9 @@ Partial Class actualCapacity_Dialog
                             Dim indoorSystemCapa_c As Double = 0
                             Dim indoorSystemCapa_h As Double = 0
                             For Each indoor As IndoorUnit In ts.IndoorUnits
-                                ' IndoorUnitCalcResult is looked up by indoor.Key, so every indoor
-                                ' unit of the system needs an entry. With no indoor units both
+                                If indoor.Master Is Nothing Then Continue For
+                                ' IndoorUnitCalcResult is looked up by indoor.Key. Units without a
+                                ' model have no entry and are skipped. With no indoor units both
                                 ' totals stay 0.
                                 indoorSystemCapa_c += CDbl(calc.IndoorUnitCalcResult(indoor.Key).ActualCapacity_kw(CoolHeatKeys.冷房))
                                 indoorSystemCapa_h += CDbl(calc.IndoorUnitCalcResult(indoor.Key).ActualCapacity_kw(CoolHeatKeys.暖房))

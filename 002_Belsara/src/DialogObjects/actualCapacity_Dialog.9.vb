@@ -66,6 +66,7 @@ Partial Class actualCapacity_Dialog
                     listedOutdoorUnits.Add(setUnit)
                 End If
                 For Each outdoorUnit As DocumentObjects.OutdoorUnit In ts.OutdoorUnits
+                    If outdoorUnit.Master Is Nothing Then Continue For
                     listedOutdoorUnits.Add(outdoorUnit)
                 Next
                 For Each outdoorUnit As DocumentObjects.OutdoorUnit In listedOutdoorUnits
@@ -123,6 +124,7 @@ Partial Class actualCapacity_Dialog
                 Next
 
                 For Each indoorUnit As DocumentObjects.IndoorUnit In ts.IndoorUnits
+                    If indoorUnit.Master Is Nothing Then Continue For
                     For column As DActualCapacityHeaderColumns = DActualCapacityHeaderColumns.番号_図番 To 13
                         Select Case column
                             Case DActualCapacityHeaderColumns.番号_図番, DActualCapacityHeaderColumns.室名_品番, DActualCapacityHeaderColumns.配管相当長による能力補正_相当長, DActualCapacityHeaderColumns.配管相当長による能力補正_高低差
@@ -181,12 +183,14 @@ Partial Class actualCapacity_Dialog
                 End If
 
                 For Each outdoorUnit As DocumentObjects.OutdoorUnit In ts.OutdoorUnits
+                    If outdoorUnit.Master Is Nothing Then Continue For
                     indexCounter = indexCounter + 1
                     SetDtype_OutdoorUnit(calc, ts, outdoorUnit, rowIndex, isSetUnit, indexCounter)
                     rowIndex = rowIndex + 2
                 Next
 
                 For Each indoorUnit As DocumentObjects.IndoorUnit In ts.IndoorUnits
+                    If indoorUnit.Master Is Nothing Then Continue For
                     For column As DActualCapacityHeaderColumns = DActualCapacityHeaderColumns.番号_図番 To 13
                         Dim cancelFlg As Boolean = False
                         If ts.IsCancelActualCapacity Then

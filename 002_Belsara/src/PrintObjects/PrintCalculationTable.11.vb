@@ -133,6 +133,7 @@ Namespace PrintObjects
             End If
 
             targetOutdoorUnit = ts.OutdoorUnits.ItemAt(_OutdoorIndex)
+            If targetOutdoorUnit.Master Is Nothing Then Continue For
 
             writeCountOutdoorMax += 1
 
@@ -179,6 +180,7 @@ Namespace PrintObjects
               End If
 
               targetIndoorUnit = ts.IndoorUnits.ItemAt(_IndoorIndex)
+              If targetIndoorUnit.Master Is Nothing Then Continue For
 
               writeCountIndoorMax += 1
 
@@ -344,6 +346,7 @@ Namespace PrintObjects
           ' The total sums all indoor units of the system, including those printed on earlier
           ' pages, separately for cooling and heating.
           For Each indoor In ts.IndoorUnits
+            If indoor.Master Is Nothing Then Continue For
             totalCapacity += calcResult.IndoorUnitCalcResult(indoor.Key).ActualCapacity_kw(ehKey2)
           Next
           'USPR00032

@@ -121,6 +121,7 @@ Partial Class PrintCalculationTable
 
                 Dim canvas1 As Boolean = False
                 Dim iu As IndoorUnit = ts.IndoorUnits.ItemAt(_IndoorIndex)
+                If iu.Master Is Nothing Then Continue For
 
 
                 IuCount = IuCount + 1

@@ -123,6 +123,7 @@ Namespace PrintObjects
                     '値の確認
                     indoorTotalKwCool = Decimal.Zero
                     For i = 0 To ts.IndoorUnits.Count - 1
+                        If ts.IndoorUnits.ItemAt(i).Master Is Nothing Then Continue For
                         indoorTotalKwCool = indoorTotalKwCool + cacr.IndoorUnitCalcResult(ts.IndoorUnits.ItemAt(i).Key).RatedCapacity(CoolHeatKeys.冷房)
                     Next
 
@@ -136,6 +137,7 @@ Namespace PrintObjects
                     '値の確認
                     indoorTotalKwWarm = Decimal.Zero
                     For i = 0 To ts.IndoorUnits.Count - 1
+                        If ts.IndoorUnits.ItemAt(i).Master Is Nothing Then Continue For
                         indoorTotalKwWarm = indoorTotalKwWarm + cacr.IndoorUnitCalcResult(ts.IndoorUnits.ItemAt(i).Key).RatedCapacity(CoolHeatKeys.暖房)
                     Next
 
@@ -155,6 +157,7 @@ Namespace PrintObjects
                     '値の確認
                     testValKwCool = Decimal.Zero
                     For i = 0 To ts.IndoorUnits.Count - 1
+                        If ts.IndoorUnits.ItemAt(i).Master Is Nothing Then Continue For
                         testValKwCool = testValKwCool + cacr.IndoorUnitCalcResult(ts.IndoorUnits.ItemAt(i).Key).EstimationCapa_kw(CoolHeatKeys.冷房)
                     Next
 
@@ -167,6 +170,7 @@ Namespace PrintObjects
                     '値の確認
                     testValKwWarm = Decimal.Zero
                     For i = 0 To ts.IndoorUnits.Count - 1
+                        If ts.IndoorUnits.ItemAt(i).Master Is Nothing Then Continue For
                         testValKwWarm = testValKwWarm + cacr.IndoorUnitCalcResult(ts.IndoorUnits.ItemAt(i).Key).EstimationCapa_kw(CoolHeatKeys.暖房)
                     Next
 
@@ -311,6 +315,7 @@ Namespace PrintObjects
                         ' of the unit that did not fit, so the next page starts there. After a
                         ' full pass it holds Count, so the summary is not drawn again.
                         For Me._OutdoorIndex = Me._OutdoorIndex To ts.OutdoorUnits.Count - 1
+                            If ts.OutdoorUnits.ItemAt(Me._OutdoorIndex).Master Is Nothing Then Continue For
                             ' Each unit row needs eight font heights of free space. If it does not
                             ' fit, stop and leave the remaining units for the next page.
                             If (Me._currentY + (Me._normalFontHeight * 8.0F) > Me._drawArea.Bottom) Then
@@ -343,6 +348,7 @@ Namespace PrintObjects
                         ' This loop resumes from _IndoorIndex the same way. It runs only after
                         ' every outdoor row has fit, because a False bRes skips it.
                         For Me._IndoorIndex = Me._IndoorIndex To ts.IndoorUnits.Count - 1
+                            If ts.IndoorUnits.ItemAt(Me._IndoorIndex).Master Is Nothing Then Continue For
 
                             If (Me._currentY + (Me._normalFontHeight * 8.0F) > Me._drawArea.Bottom) Then
                                 bRes = False

@@ -141,6 +141,7 @@ Partial Friend Class PrintCalculationTable
                         Exit For
                     End If
                     ou = ts.OutdoorUnits.ItemAt(Me._OutdoorIndex)
+                    If ou.Master Is Nothing Then Continue For
                     nGmCount += 1
                     ' The connection capacity ratio goes on every outdoor row, unless the master
                     ' row was drawn in this same call. Then it appears only on the master row.
@@ -173,6 +174,7 @@ Partial Friend Class PrintCalculationTable
                         Exit For
                     End If
                     unit = ts.IndoorUnits.ItemAt(Me._IndoorIndex)
+                    If unit.Master Is Nothing Then Continue For
                     nUCount += 1
                     ' This walks the CColKeys values from 番号_図番 to 実能力_kW in order. Any key whose
                     ' value falls in that range becomes a printed column.
@@ -323,6 +325,7 @@ Partial Friend Class PrintCalculationTable
                 ' it stays complete after a page break. With no indoor units it prints 0.00.
                 Dim label As Decimal = 0
                 For Each unit In ts.IndoorUnits
+                    If unit.Master Is Nothing Then Continue For
                     label += calc.IndoorUnitCalcResult(unit.Key).ActualCapacity_kw(ch)
                 Next
                 sType = label.ToString(ConvertFormat("0.00"))

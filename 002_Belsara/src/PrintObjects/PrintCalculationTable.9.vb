@@ -102,9 +102,10 @@ Namespace PrintObjects
 
                 Dim subTotalIndoor_RatedCapacity As Decimal = 0D
 
-                ' With no indoor units the sum stays 0 and prints as 0.00. Every indoor key must
-                ' have an entry in IndoorUnitCalcResult.
+                ' With no indoor units the sum stays 0 and prints as 0.00. Units without a model
+                ' have no entry in IndoorUnitCalcResult and are skipped.
                 For i As Integer = 0 To ts.IndoorUnits.Count - 1
+                    If ts.IndoorUnits.ItemAt(i).Master Is Nothing Then Continue For
                     subTotalIndoor_RatedCapacity += cacResult.IndoorUnitCalcResult(ts.IndoorUnits.ItemAt(i).Key).RatedCapacity(CoolHeatKeys.冷房)
                 Next i
                 ' Text 51339 is used for the cooling figures and 51340 for the heating figures in
@@ -116,6 +117,7 @@ Namespace PrintObjects
                 Dim subTotalIndoor_RatedCapacityHeat As Decimal = 0D
 
                 For i As Integer = 0 To ts.IndoorUnits.Count - 1
+                    If ts.IndoorUnits.ItemAt(i).Master Is Nothing Then Continue For
                     subTotalIndoor_RatedCapacityHeat += cacResult.IndoorUnitCalcResult(ts.IndoorUnits.ItemAt(i).Key).RatedCapacity(CoolHeatKeys.暖房)
                 Next i
                 stTemp = _root.TextManager.GetFormattedText(51340, subTotalIndoor_RatedCapacityHeat.ToString(Talvato.SpgGlobalModule.ConvertFormat(_kw_format)))
@@ -203,6 +205,7 @@ Namespace PrintObjects
                 Dim subTotal_ActualCapacity_kw As Decimal = 0D
 
                 For i As Integer = 0 To ts.IndoorUnits.Count - 1
+                    If ts.IndoorUnits.ItemAt(i).Master Is Nothing Then Continue For
                     subTotal_ActualCapacity_kw += cacResult.IndoorUnitCalcResult(ts.IndoorUnits.ItemAt(i).Key).ActualCapacity_kw(CoolHeatKeys.冷房)
                 Next i
                 stTemp = _root.TextManager.GetFormattedText(51339, subTotal_ActualCapacity_kw.ToString(Talvato.SpgGlobalModule.ConvertFormat(_kw_format)))
@@ -213,6 +216,7 @@ Namespace PrintObjects
                 Dim subTotal_ActualCapacityHeat_kw As Decimal = 0D
 
                 For i As Integer = 0 To ts.IndoorUnits.Count - 1
+                    If ts.IndoorUnits.ItemAt(i).Master Is Nothing Then Continue For
                     subTotal_ActualCapacityHeat_kw += cacResult.IndoorUnitCalcResult(ts.IndoorUnits.ItemAt(i).Key).ActualCapacity_kw(CoolHeatKeys.暖房)
                 Next i
                 stTemp = _root.TextManager.GetFormattedText(51340, subTotal_ActualCapacityHeat_kw.ToString(Talvato.SpgGlobalModule.ConvertFormat(_kw_format)))
@@ -270,6 +274,7 @@ Namespace PrintObjects
                         End If
 
                         Dim outdoor As OutdoorUnit = ts.OutdoorUnits.ItemAt(_OutdoorIndex)
+                        If outdoor.Master Is Nothing Then Continue For
                         rowProcessed = rowProcessed + 1
 
                         '室外機データのセット
@@ -313,6 +318,7 @@ Namespace PrintObjects
                         End If
 
                         Dim indoor As IndoorUnit = ts.IndoorUnits.ItemAt(_IndoorIndex)
+                        If indoor.Master Is Nothing Then Continue For
 
                         rowIndex = rowIndex + 1
 

@@ -178,7 +178,7 @@ Namespace PrintObjects
                     ' hybrid layout. "XY-E…" does not match.
                     If ts.OutdoorUnitDivision.GroupKey = OutdoorUnitGroupKeys.GHP_EP_ハイブリッドシステム OrElse ts.OutdoorUnitDivision.GroupKey = OutdoorUnitGroupKeys.GHP_EP_ハイブリッド_リニューアル Then
                         For Each ou As Belsara.DocumentObjects.OutdoorUnit In ts.OutdoorUnits
-                            If System.Text.RegularExpressions.Regex.IsMatch(ou.Master.Text, "^.-E") Then
+                            If ou.Master IsNot Nothing AndAlso System.Text.RegularExpressions.Regex.IsMatch(ou.Master.Text, "^.-E") Then
                                 hybridFlag = True
                             End If
                         Next

@@ -996,7 +996,7 @@ Namespace PrintObjects
                                 text = outdoor.DrawingNumber
 
                             Case TableColumns.室外機_品番
-                                text = outdoor.Master.ModelName
+                                text = If(outdoor.Master IsNot Nothing, outdoor.Master.ModelName, "")
 
                             Case TableColumns.S1
                                 text = "S1"
@@ -1151,7 +1151,7 @@ Namespace PrintObjects
                 For Me._IndoorIndex = _IndoorIndex To ts.IndoorUnits.Count - 1
                     Dim indoor As IndoorUnit
 
-                    If Me._currentY + Me._normalFontHeight * 1.5 > Me._drawArea.Height Then
+                    If Me._currentY + Me._normalFontHeight * 1.5 > Me._drawArea.Bottom Then
                         returnvalue = False
                         Exit For
                     End If
@@ -1177,7 +1177,7 @@ Namespace PrintObjects
                                 text = indoor.MasterDivision.ShortDivisionName
 
                             Case TableColumns.室内機_品番
-                                text = indoor.Master.ModelName
+                                text = If(indoor.Master IsNot Nothing, indoor.Master.ModelName, "")
 
                             Case TableColumns.コントローラ_SC
                                 text = "SC"
@@ -1332,6 +1332,10 @@ Namespace PrintObjects
                         )
 
             g = Nothing
+
+            F01Font.Dispose()
+            F02Font.Dispose()
+            sf.Dispose()
 
             Return returnvalue
 

@@ -278,6 +278,7 @@ Namespace TextExportObjects
                 '合計室内機補正能力
                 Dim total_indoor_unit_capacityCool As Decimal = 0
                 For index As Integer = 0 To ts.IndoorUnits.Count - 1
+                    If ts.IndoorUnits.ItemAt(index).Master Is Nothing Then Continue For
                     total_indoor_unit_capacityCool += r.IndoorUnitCalcResult(ts.IndoorUnits.ItemAt(index).Key).EstimationCapa_kw(CoolHeatKeys.冷房)
                 Next
                 str = total_indoor_unit_capacityCool.ToString(ConvertFormat("0.00"))
@@ -285,6 +286,7 @@ Namespace TextExportObjects
 
                 Dim total_indoor_unit_capacityHeat As Decimal = 0
                 For index As Integer = 0 To ts.IndoorUnits.Count - 1
+                    If ts.IndoorUnits.ItemAt(index).Master Is Nothing Then Continue For
                     total_indoor_unit_capacityHeat += r.IndoorUnitCalcResult(ts.IndoorUnits.ItemAt(index).Key).EstimationCapa_kw(CoolHeatKeys.暖房)
                 Next
                 str = total_indoor_unit_capacityHeat.ToString(ConvertFormat("0.00"))
@@ -324,11 +326,13 @@ Namespace TextExportObjects
 
 
                 '室内外能力比
-                result = total_indoor_unit_capacityCool / total_outdoor_unit_capacityCool * 100
+                ' A zero outdoor total (no outdoor unit with a model) gives 0.00, as Decimal
+                ' division by zero throws.
+                result = If(total_outdoor_unit_capacityCool = 0, 0D, total_indoor_unit_capacityCool / total_outdoor_unit_capacityCool * 100)
                 str = result.ToString(ConvertFormat("0.00"))
                 SetData(_row + 0, ASystemInformationColumnKeys.室内外補正能力比, str)
 
-                result = total_indoor_unit_capacityHeat / total_outdoor_unit_capacityHeat * 100
+                result = If(total_outdoor_unit_capacityHeat = 0, 0D, total_indoor_unit_capacityHeat / total_outdoor_unit_capacityHeat * 100)
                 str = result.ToString(ConvertFormat("0.00"))
                 SetData(_row + 1, ASystemInformationColumnKeys.室内外補正能力比, str)
 
@@ -367,6 +371,7 @@ Namespace TextExportObjects
 
                 '室外機のみデータを入れる
                 For Each unit As OutdoorUnit In ts.OutdoorUnits
+                    If unit.Master Is Nothing Then Continue For
                     SetData(_row + 1, AActualCapacityColumnKeys.番号_図番, unit.DrawingNumber)
                     SetData(_row + 1, AActualCapacityColumnKeys.室名_品番, unit.Master.ModelName)
                     For chr As CoolHeatKeys = CoolHeatKeys.冷房 To CoolHeatKeys.暖房
@@ -377,6 +382,7 @@ Namespace TextExportObjects
                     _row += 2
                 Next
                 For Each unit As IndoorUnit In ts.IndoorUnits
+                    If unit.Master Is Nothing Then Continue For
                     ' The leading apostrophe is the spreadsheet text marker. Without it "(3)" can
                     ' be read as the number -3. The number is the unit's IndexOf plus one, so
                     ' IndexOf 2 gives "'(3)".
@@ -394,6 +400,7 @@ Namespace TextExportObjects
             Else
 
                 For Each unit As OutdoorUnit In ts.OutdoorUnits
+                    If unit.Master Is Nothing Then Continue For
                     Dim r1 As Decimal
                     SetData(_row + 1, AActualCapacityColumnKeys.番号_図番, unit.DrawingNumber)
                     SetData(_row + 1, AActualCapacityColumnKeys.室名_品番, unit.Master.ModelName)
@@ -456,6 +463,7 @@ Namespace TextExportObjects
                 Next
 
                 For Each unit As IndoorUnit In ts.IndoorUnits
+                    If unit.Master Is Nothing Then Continue For
                     Dim r1 As Decimal 'Result1
                     SetData(_row, AActualCapacityColumnKeys.番号_図番, "'" & "(" & (unit.IndexOf + 1).ToString & ")")
                     SetData(_row + 1, AActualCapacityColumnKeys.番号_図番, unit.DrawingNumber)
@@ -542,6 +550,7 @@ Namespace TextExportObjects
                 ' CoolMax2. It only switches the rated-capacity heading to the text from the
                 ' 印刷_実能力計算表_旧 set. The heater column is still filled below.
                 For Each unit As IndoorUnit In ts.IndoorUnits
+                    If unit.Master Is Nothing Then Continue For
                     If unit.Master.CoolMax > 0 Or unit.Master.CoolMax2 > 0 Then
                         cancelHeater = True
                         Exit For
@@ -564,7 +573,7 @@ Namespace TextExportObjects
             Else
 
                 '室外機
-                If Not ts.OutdoorUnits.Typical Is Nothing Then
+                If Not ts.OutdoorUnits.Typical Is Nothing AndAlso Not ts.OutdoorUnits.Typical.Master Is Nothing Then
                     SetData(_row, BSystemInformationColumnKeys.室外機, ts.OutdoorUnits.Typical.Master.ModelName)
                 End If
 
@@ -611,6 +620,7 @@ Namespace TextExportObjects
                 ' Layout B lists only indoor units. Outdoor units appear only through the model
                 ' name in the system block.
                 For Each unit As IndoorUnit In ts.IndoorUnits
+                    If unit.Master Is Nothing Then Continue For
                     SetData(_row, BActualCapacityColumnKeys.番号_図番, "'" & "(" & (unit.IndexOf + 1).ToString & ")")
                     SetData(_row + 1, BActualCapacityColumnKeys.番号_図番, unit.DrawingNumber)
                     SetData(_row, BActualCapacityColumnKeys.室名_品番, unit.RoomName)
@@ -758,6 +768,7 @@ Namespace TextExportObjects
                 End If
 
                 For Each unit As OutdoorUnit In ts.OutdoorUnits
+                    If unit.Master Is Nothing Then Continue For
                     Dim lungCalc As Boolean
                     lungCalc = r.OutdoorUnitCalcResults.ContainsKey(unit.Key)
                     SetData(_row + 1, CActualCapacityColumnKeys.番号_図番, unit.DrawingNumber)
@@ -790,6 +801,7 @@ Namespace TextExportObjects
                 Next
 
                 For Each unit As IndoorUnit In ts.IndoorUnits
+                    If unit.Master Is Nothing Then Continue For
                     SetData(_row, CActualCapacityColumnKeys.番号_図番, "'" & "(" & (unit.IndexOf + 1).ToString & ")")
                     SetData(_row + 1, CActualCapacityColumnKeys.番号_図番, unit.DrawingNumber)
                     ' In this layout the model name is on the first row and the room name on the
@@ -850,6 +862,7 @@ Namespace TextExportObjects
                     SetData(_row + chr, CActualCapacityColumnKeys.冷暖房, _root.TextManager.GetText(resourceKey1, TestResourceOffsetKeys.Spread, 11 + chr))
                     Dim total As Decimal = 0
                     For Each unit As IndoorUnit In ts.IndoorUnits
+                        If unit.Master Is Nothing Then Continue For
                         total += r.IndoorUnitCalcResult(unit.Key).ActualCapacity_kw(chr)
                     Next
                     SetData(_row + chr, CActualCapacityColumnKeys.実能力, total.ToString(ConvertFormat("0.00")))
@@ -1000,6 +1013,7 @@ Namespace TextExportObjects
                 ''合計室内機補正能力
                 Dim total_indoor_unit_capacityCoolcal As Decimal = 0
                 For index As Integer = 0 To ts.IndoorUnits.Count - 1
+                    If ts.IndoorUnits.ItemAt(index).Master Is Nothing Then Continue For
                     ' The indoor total sums each unit's actual capacity, so it can be compared
                     ' with the outdoor total above for the same mode.
                     total_indoor_unit_capacityCoolcal = total_indoor_unit_capacityCoolcal + r.IndoorUnitCalcResult(ts.IndoorUnits.ItemAt(index).Key).ActualCapacity_kw(CoolHeatKeys.冷房)
@@ -1010,6 +1024,7 @@ Namespace TextExportObjects
 
                 Dim total_indoor_unit_capacityHeatcal As Decimal = 0
                 For index As Integer = 0 To ts.IndoorUnits.Count - 1
+                    If ts.IndoorUnits.ItemAt(index).Master Is Nothing Then Continue For
                     total_indoor_unit_capacityHeatcal = total_indoor_unit_capacityHeatcal + r.IndoorUnitCalcResult(ts.IndoorUnits.ItemAt(index).Key).ActualCapacity_kw(CoolHeatKeys.暖房)
                 Next
                 str = total_indoor_unit_capacityHeatcal.ToString(ConvertFormat("0.00"))
@@ -1042,6 +1057,7 @@ Namespace TextExportObjects
 
                 '実能力計算結果を行わない場合室外機のみデータを入れる
                 For Each unit As OutdoorUnit In ts.OutdoorUnits
+                    If unit.Master Is Nothing Then Continue For
                     SetData(_row + 1, DActualCapacityColumnKeys.番号_図番, unit.DrawingNumber)
                     SetData(_row + 1, DActualCapacityColumnKeys.室名_品番, unit.Master.ModelName)
                     For chr As CoolHeatKeys = CoolHeatKeys.冷房 To CoolHeatKeys.暖房
@@ -1052,6 +1068,7 @@ Namespace TextExportObjects
                     _row += 2
                 Next
                 For Each unit As IndoorUnit In ts.IndoorUnits
+                    If unit.Master Is Nothing Then Continue For
                     SetData(_row, DActualCapacityColumnKeys.番号_図番, "'" & "(" & (unit.IndexOf + 1).ToString & ")")
                     SetData(_row + 1, DActualCapacityColumnKeys.番号_図番, unit.DrawingNumber)
                     SetData(_row, DActualCapacityColumnKeys.室名_品番, unit.RoomName)
@@ -1122,6 +1139,7 @@ Namespace TextExportObjects
                 End If
 
                 For Each unit As OutdoorUnit In ts.OutdoorUnits
+                    If unit.Master Is Nothing Then Continue For
                     SetData(_row + 1, DActualCapacityColumnKeys.番号_図番, unit.DrawingNumber)
                     SetData(_row + 1, DActualCapacityColumnKeys.室名_品番, unit.Master.ModelName)
 
@@ -1174,6 +1192,7 @@ Namespace TextExportObjects
                 Next
 
                 For Each unit As IndoorUnit In ts.IndoorUnits
+                    If unit.Master Is Nothing Then Continue For
                     SetData(_row, DActualCapacityColumnKeys.番号_図番, "'" & "(" & (unit.IndexOf + 1).ToString & ")")
                     SetData(_row + 1, DActualCapacityColumnKeys.番号_図番, unit.DrawingNumber)
                     SetData(_row, DActualCapacityColumnKeys.室名_品番, unit.RoomName)
