@@ -131,6 +131,10 @@ Namespace PrintObjects
                         currentSystemIndex += 1
                     End If
                 Next
+                If is1600 = True Then
+                    secondRowsOffset = currentSystemIndex
+                    secondRowsChangeSystemFlg = changeSystemFlg
+                End If
                 ' Restores the walk so the header pass starts from the same system.
                 currentSystemIndex = savedCurrentSystemIndex
                 changeSystemFlg = savedchangeSystemFlg
@@ -428,9 +432,8 @@ Namespace PrintObjects
                 ' 系ごとの配管金額上部ライン
                 _currentTableUnderLine = _currentY + _normalFontHeight * 6
 
-                ' The charge block below the tube lines is six font heights tall, or four when any
-                ' active system has a system add-charge list. The rectangle and the next row's
-                ' start follow this height.
+                ' The charge block below the tube lines is six font heights tall. The rectangle
+                ' and the next row's start follow this height.
                 Dim haveSystemAddCharge As Boolean = False
                 For Each ts As DocumentObjects.TubingSystem In _usedTubingSystems.Values
                     If ts.OutdoorUnitDivision Is Nothing Then
@@ -440,7 +443,7 @@ Namespace PrintObjects
 
                             If ts.OutdoorUnitDivision.SystemAddChargeList IsNot Nothing Then
                                 haveSystemAddCharge = True
-                                _currentTableUnderLine = _currentY + _normalFontHeight * 4
+                                _currentTableUnderLine = _currentY + _normalFontHeight * 6
                                 Exit For
                             End If
                         End If
