@@ -398,10 +398,10 @@ Namespace PrintObjects
                         Not tubSys.OutdoorUnitDivision.SystemAddChargeList Is Nothing Then
 
                         ' The check covers all used systems, not just those in this block. If any
-                        ' renewal system has a SystemAddChargeList, every block's totals area is 4
-                        ' rows tall instead of 6, and the system add charge is drawn.
+                        ' renewal system has a SystemAddChargeList, the system add charge is drawn
+                        ' in every block's totals area, which stays 6 rows tall.
                         is1600rerigerantcharge = True
-                        _currentTableUnderLine = _currentY + (_normalFontHeight * 4)
+                        _currentTableUnderLine = _currentY + (_normalFontHeight * 6)
                         Exit For
 
                     End If
