@@ -112,6 +112,10 @@ Partial Friend Class PrintSystemDiagram
                 End If
             Next
             ul.UpdateUnitList()     ' ※
+            If existFlag = True Then
+                preBlockIndex = tsIndex
+                previousValueExist = eq1600LeftFlag
+            End If
             ' Restored so that the header pass and every quantity row walk the same columns from
             ' the same start.
             tsIndex = preTsIndex
@@ -173,7 +177,7 @@ Partial Friend Class PrintSystemDiagram
 
                 If existFlag = True Then
                     ' Records where the header walk ended, including a 1600 system split across
-                    ' blocks, for the jump to the next block. It is only set when drawing.
+                    ' blocks, for the jump to the next block. The column walk above sets the same values when only measuring.
                     preBlockIndex = tsIndex
                     previousValueExist = eq1600LeftFlag
                 End If
