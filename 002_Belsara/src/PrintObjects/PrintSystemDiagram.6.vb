@@ -156,6 +156,10 @@ Namespace PrintObjects
                         Next
                         If Not pendingSecond Then systemIndex += 1
                     Next
+                    If hasUXEquipment1600 Then
+                        nextIndex = systemIndex
+                        nextPendingSecond = pendingSecond
+                    End If
                     systemIndex = rowStartIndex
                     pendingSecond = rowStartPendingSecond
 
@@ -253,6 +257,7 @@ Namespace PrintObjects
                             systemIndex = rowStartIndex
                             pendingSecond = rowStartPendingSecond
                         End If
+                        If getBlockSize AndAlso (key = TubingLengthCheckItemKeys.限界濃度 OrElse key = TubingLengthCheckItemKeys.各室外機から第一分岐最大) Then _currentY += _normalFontHeight
                         _currentY += _normalFontHeight
                     Next
 
