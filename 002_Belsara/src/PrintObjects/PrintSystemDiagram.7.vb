@@ -187,6 +187,10 @@ Namespace PrintObjects
                         j += 1
                     End If
                 Next
+                If hasTWin Then
+                    tsIndex = j
+                    divTWin2 = isSwitching
+                End If
                 ' This resets again so every count loop below starts at the block's first column.
                 j = s_j
                 isSwitching = sv_isSwitching
@@ -367,12 +371,23 @@ Namespace PrintObjects
                                     nu += 1
                                 Next
 
+                                If t.IsUXEquipment1600 Then
+                                    If isSwitching = False Then
+                                        isSwitching = True
+                                    Else
+                                        nu = 0
+                                        isSwitching = False
+                                    End If
+                                End If
                                 If nu > 0 Then
                                     str = nu.ToString()
                                     _textSize = g.MeasureString(str, _normalFont)
                                     g.DrawString(str, _normalFont, Brushes.Black, columns(2 + sIndx3).Right - _textSize.Width - _normalFontWidth / 2, _currentY + _normalFontMarginTop)
                                 End If
-                                j += 1
+                                If isSwitching = True Then
+                                Else
+                                    j += 1
+                                End If
                             Next
 
                             j = s_j
