@@ -83,7 +83,7 @@ Partial Friend Class PrintSystemDiagram
         sysconnection = FixedDatas.GetMasterDatabaseConnection
         sysconnection.Open()
         ' Rows print in the table's [Order] column. The query also runs in size-only mode, because
-        ' the row count sets the height.
+        ' the rows and their wrapped lines set the height.
         asyncAdapter = New OleDbDataAdapter("SELECT * FROM [For Printing Diagram] ORDER BY [Order]", sysconnection)
         asyncDataset = New DataSet
         asyncAdapter.Fill(asyncDataset)
@@ -129,6 +129,7 @@ Partial Friend Class PrintSystemDiagram
                 str = syncRow("DivisionName").ToString
                 _textSize = g.MeasureString(str, _normalFont)
                 g.DrawString(str, _normalFont, Brushes.Black, infoColumns(ControllerColumns.コントローラ等の名称).Left + _normalFontWidth / 2, _currentY + _normalFontMarginTop)
+            End If
 
                 '品番が列幅を超える場合は、次の行に続けて印字する。
                 str = syncRow("ModelName").ToString
@@ -153,13 +154,13 @@ Partial Friend Class PrintSystemDiagram
                     End If
                     If g.MeasureString(str.Substring(lastCutSize, length), _normalFont).Width >= width Then
                         If cutStr = "" Then
-                            g.DrawString(str.Substring(lastCutSize, length - 1), _normalFont, Brushes.Black, infoColumns(ControllerColumns.品番).Left + _normalFontWidth / 2, _currentY + _normalFontMarginTop)
-                            lastCutSize = i
+                            If Not getBlockSize Then g.DrawString(str.Substring(lastCutSize, length - 1), _normalFont, Brushes.Black, infoColumns(ControllerColumns.品番).Left + _normalFontWidth / 2, _currentY + _normalFontMarginTop)
+                            lastCutSize = i - 1
                             ' Each wrapped line adds one line height. The final piece and the row
                             ' itself are advanced at the end of the row.
                             _currentY += _normalFontHeight
                         Else
-                            g.DrawString(cutStr, _normalFont, Brushes.Black, infoColumns(ControllerColumns.品番).Left + _normalFontWidth / 2, _currentY + _normalFontMarginTop)
+                            If Not getBlockSize Then g.DrawString(cutStr, _normalFont, Brushes.Black, infoColumns(ControllerColumns.品番).Left + _normalFontWidth / 2, _currentY + _normalFontMarginTop)
                             ' The next segment starts just after the comma. The scan goes on from
                             ' the current character rather than rewinding.
                             lastCutSize = lastLength
@@ -171,9 +172,8 @@ Partial Friend Class PrintSystemDiagram
 
                 ' Prints whatever is left after the last break, or the whole name when no wrap
                 ' happened.
-                g.DrawString(str.Substring(lastCutSize), _normalFont, Brushes.Black, infoColumns(ControllerColumns.品番).Left + _normalFontWidth / 2, _currentY + _normalFontMarginTop)
+                If Not getBlockSize Then g.DrawString(str.Substring(lastCutSize), _normalFont, Brushes.Black, infoColumns(ControllerColumns.品番).Left + _normalFontWidth / 2, _currentY + _normalFontMarginTop)
 
-            End If
             _currentY += _normalFontHeight
         Next
 
