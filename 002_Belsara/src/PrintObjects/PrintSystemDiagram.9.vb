@@ -215,10 +215,11 @@ Partial Class PrintSystemDiagram
                                    columns(nowColId).Left, _currentY + _normalFontHeight)
                     Next
 
-                    ' preTubeType changes only here, on the drawing pass. The next system of the
-                    ' same type then draws a separator line instead of a new header.
-                    preTubeType = tubeType
                 End If
+
+                ' preTubeType changes only here, in both modes. The next system of the
+                ' same type then draws a separator line instead of a new header.
+                preTubeType = tubeType
 
                 '行進
                 _currentY = _currentY + _normalFontHeight
@@ -680,8 +681,8 @@ Partial Class PrintSystemDiagram
        _normalFont, Brushes.Black, _
        columns(PowerWireWidthColumns.系統).Left, _currentY + _normalFontMarginTop)
 
-            ' The position advances by three line heights, however many footnote lines were built.
-            _currentY = _currentY + (_normalFontHeight * 3)
+            ' The position advances by one line height more than the number of footnote lines built.
+            _currentY = _currentY + (_normalFontHeight * (txt.Split(ControlChars.Lf).Length + 1))
             _currentTableUnderLine = _currentY
         End If
 
