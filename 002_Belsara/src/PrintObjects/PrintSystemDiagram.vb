@@ -202,6 +202,7 @@ Namespace PrintObjects
                 format.Alignment = StringAlignment.Center
                 format.LineAlignment = StringAlignment.Center
                 e.Graphics.DrawString(comment, Me._titleFont, Brushes.Black, Me._graphArea, format)
+                format.Dispose()
                 e.Graphics.DrawRectangle(Me._linePen, Me._graphArea.Left, Me._graphArea.Top, Me._graphArea.Width, Me._graphArea.Height)
             End If
 
@@ -626,6 +627,7 @@ Namespace PrintObjects
                                  printArea, _
                                  format)
                     Me._currentY += printArea.Height + Me._normalFontMarginTop
+                    format.Dispose()
                 ElseIf roomCapacity = 0.0# And bottomRoomCapacity = 0.0# Then
                     text = Me._root.TextManager.GetText(TextResourceKeys.印刷_冷媒配管系統図, TestResourceOffsetKeys.Base, _
                                                         8)
@@ -685,6 +687,7 @@ Namespace PrintObjects
                                      printArea, _
                                      format)
                         Me._currentY += printArea.Height + Me._normalFontMarginTop
+                        format.Dispose()
                     End If
 
                     ' The bottom-room density has two limits. Above 0.42 prints message 53, and
@@ -723,6 +726,7 @@ Namespace PrintObjects
                                      printArea, _
                                      format)
                         Me._currentY += printArea.Height + Me._normalFontMarginTop
+                        format.Dispose()
                     ElseIf limitDencity2 > 0.39 Then
                         ' Only this branch puts a blank line after an upper-room warning. The
                         ' branch above 0.42 follows it directly.
@@ -761,6 +765,7 @@ Namespace PrintObjects
                                      printArea, _
                                      format)
                         Me._currentY += printArea.Height + Me._normalFontMarginTop
+                        format.Dispose()
                     End If
 
                 End If

@@ -88,6 +88,7 @@ Partial Class PrintSystemDiagram
             _textSize = .MeasureString(noteText, _normalFont, noteAreaSize, noteFormat)
             noteArea = New RectangleF(_currentX + _normalFontWidth / 2, _currentY + _normalFontMarginTop, _infoArea.Width - (_normalFontWidth / 2 * 2), _textSize.Height)
             .DrawString(noteText, _normalFont, Brushes.Black, noteArea, noteFormat)
+            noteFormat.Dispose()
 
             Dim topLine As Single = _currentY
             ' The box bottom is the text height plus one margin above and one below. For example,
