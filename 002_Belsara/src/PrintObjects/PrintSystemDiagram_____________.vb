@@ -15,7 +15,7 @@ Partial Class PrintSystemDiagram
             Dim ts As TubingSystem = _usedTubingSystems.Values(i)
 
             '3.0.0:ビル用マルチ(ビル,設置スペース,ビルマルチ)の判定
-            buildingMulti = IsBuildingMulti(ts.OutdoorUnitDivision)
+            If IsBuildingMulti(ts.OutdoorUnitDivision) Then buildingMulti = True
 
         Next
 
