@@ -1057,10 +1057,13 @@ Namespace PrintObjects
                 'データ
                 oldTypeName = ""
 
-                ' Resumes from the saved index, the same way as the unit list. This loop has no
-                ' height check, so every remaining joint is drawn on this page.
+                ' Resumes from the saved index, the same way as the unit list. A row that would
+                ' pass the page bottom stops the loop, and the list continues on the next page.
                 For _jointListIndex = _jointListIndex To _ulm.JointList.Count - 1
                     unitListItem = _ulm.JointList.Values(_jointListIndex)
+                    If _currentY + _normalFontHeight + _normalFontTopSpace > _drawArea.Bottom Then
+                        Exit For
+                    End If
 
                     'ラインチェック
                     .DrawLine(_linePen, ciList(JointTypeColumns.継手類種類).Left, _currentY, ciList(JointTypeColumns.数量).Right, _currentY)
@@ -1097,8 +1100,8 @@ Namespace PrintObjects
                 .DrawLine(_linePen, ciList(JointTypeColumns.継手類種類).Right, _currentTableTopLine, ciList(JointTypeColumns.継手類種類).Right, _currentTableUnderLine)
                 .DrawLine(_linePen, ciList(JointTypeColumns.品番).Right, _currentTableTopLine, ciList(JointTypeColumns.品番).Right, _currentTableUnderLine)
 
-                ' Because the loop above always runs to the end, the index finishes at Count here
-                ' and the result is True.
+                ' True only when every joint row has been drawn. An early exit leaves the index at
+                ' the first row that did not fit.
                 Return _jointListIndex > _ulm.JointList.Count - 1
             End With
 
@@ -1260,10 +1263,13 @@ Namespace PrintObjects
                 'データ
                 oldTypeName = ""
 
-                ' Like the joint list, this has no height check, so all remaining controllers are
-                ' drawn on this page.
+                ' Like the joint list, a row that would pass the page bottom stops the loop, and
+                ' the remaining controllers continue on the next page.
                 For _controllerListIndex = _controllerListIndex To _ulm.ControllerList.Count - 1
                     unitListItem = _ulm.ControllerList.Values(_controllerListIndex)
+                    If _currentY + _normalFontHeight + _normalFontTopSpace > _drawArea.Bottom Then
+                        Exit For
+                    End If
 
                     'ラインチェック
                     .DrawLine(_linePen, ciList(ControllerColumns.タイプ).Left, _currentY, ciList(ControllerColumns.数量).Right, _currentY)
