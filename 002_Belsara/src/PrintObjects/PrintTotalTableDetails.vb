@@ -36,6 +36,7 @@ Namespace PrintObjects
         Private _tubeListIndexRenewal As Integer = 0  'リニューアル配管用継手カウンタ
         Private _jointListIndex As Integer = 0 '継手類種類カウンタ
         Private _unitListIndex As Integer = 0 'タイプカウンタ
+        Private _groupFirstSystemIndex As Integer = 0 '現在のページ群の先頭系統
 
         'ブロック
         Private Enum PrintBlockKeys
@@ -213,6 +214,7 @@ Namespace PrintObjects
                 ' A new group gets the next primary number and restarts sub numbering at 1.
                 _primaryPageNumber += 1
                 _subPageNumber = 1
+                _groupFirstSystemIndex = _systemIndex
             Else
                 '小ページ番号カウントアップ
                 _subPageNumber += 1
@@ -223,7 +225,7 @@ Namespace PrintObjects
 
             ' Every collection loop on this page starts from this same index, not from where an
             ' earlier block's loop stopped.
-            Dim lastTubingSystemIndex As Integer = _systemIndex
+            Dim lastTubingSystemIndex As Integer = _groupFirstSystemIndex
             '配管用継手
             If _lastPrintBlock < PrintBlockKeys.配管サイズ Then
                 _ulm.Clear()
@@ -532,6 +534,7 @@ Namespace PrintObjects
                 ' The field is the loop variable, so a later call resumes from the row saved here;
                 ' after a full run it equals TubeList.Count.
                 For _tubeListIndex = _tubeListIndex To _ulm.TubeList.Count - 1
+                    If _currentY + _normalFontHeight + _normalFontTopSpace > _drawArea.Bottom Then Exit For
                     tubeListItem = _ulm.TubeList.Values(_tubeListIndex)
                     tubeData = CType(tubeListItem.LinkObject, FixedTube)
 
@@ -727,6 +730,7 @@ Namespace PrintObjects
                 ' Same resume scheme as the non-renewal table, with its own cursor so the two pipe
                 ' tables page independently.
                 For _tubeListIndexRenewal = _tubeListIndexRenewal To _ulm.TubeListRenewal.Count - 1
+                    If _currentY + _normalFontHeight + _normalFontTopSpace > _drawArea.Bottom Then Exit For
                     tubeListItem = _ulm.TubeListRenewal.Values(_tubeListIndexRenewal)
                     tubeData = CType(tubeListItem.LinkObject, FixedTube)
 
