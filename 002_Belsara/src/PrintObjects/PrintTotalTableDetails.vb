@@ -283,16 +283,20 @@ Namespace PrintObjects
             ' all it stays 0, this test fails, and the document is one page of empty tables.
             If _systemIndex <= _document.TubingSystems.Count - 1 Then
                 e.HasMorePages = True
-                ' The row cursors go back to 0 and _lastPrintBlock to None, so the next page
-                ' starts a new group: next primary number, sub page 1 and a cleared _ulm.
-                _tubeListIndex = 0
-                _tubeListIndexRenewal = 0
-                _jointListIndex = 0
-                _unitListIndex = 0
-                _lastPrintBlock = PrintBlockKeys.None
             Else
                 e.HasMorePages = False
+                ' A later run of the same instance (the preview draws it again) starts again
+                ' from the first group.
+                _systemIndex = 0
+                _primaryPageNumber = 0
             End If
+            ' The row cursors go back to 0 and _lastPrintBlock to None, so the next page
+            ' starts a new group: next primary number, sub page 1 and a cleared _ulm.
+            _tubeListIndex = 0
+            _tubeListIndexRenewal = 0
+            _jointListIndex = 0
+            _unitListIndex = 0
+            _lastPrintBlock = PrintBlockKeys.None
 
             'プレビュー印刷時のみ、ページカウントを再計算する
             '(系統と機器を混在して印刷したとき、印刷を行わない系統の機器ページ数を合算として行うため)

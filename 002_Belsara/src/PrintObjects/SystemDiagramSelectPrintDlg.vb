@@ -61,6 +61,8 @@ Namespace PrintObjects
       If Me.ShowError(e) Then
         '最終ページ
         e.HasMorePages = False
+        Me._systemIndex = 0
+        Me._errorListIndex = 0
         ' The page count is reset only in preview mode, and only after the last page.
         If Me._outputMode = PrintDocumentBase.OutputModes.Preview Then
           Me.ResetPageCount()
