@@ -217,7 +217,9 @@ Friend Class ObjectRelationManager
 				oKvp.Value.LinkRemove(RelationItem.RelationInOutKeys.Both, key)
 			End If
 		Next
-		Me._items.Remove(key)
+		If Me._items.Remove(key) Then
+			Me._bitArray(key) = False
+		End If
 	End Sub
 
 	''' <summary>
@@ -234,6 +236,7 @@ Friend Class ObjectRelationManager
 	''' </summary>
 	Public Sub Clear()
 		Me._items.Clear()
+		Me._bitArray.SetAll(False)
 	End Sub
 #End Region
 
