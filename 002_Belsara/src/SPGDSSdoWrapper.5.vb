@@ -82,7 +82,9 @@ Partial Friend Class SPGDSSdoWrapper
                         End If
                     ElseIf TypeOf oNewShape.Tag Is IndoorUnit Then
                         Dim oUnitMaster As IndoorUnit = oNewShape.Tag
-                        oUnitMaster.Master = FixedDatas.IndoorUnits(oUnitMaster.Master.Key)
+                        If Not oUnitMaster.Master Is Nothing Then
+                            oUnitMaster.Master = FixedDatas.IndoorUnits(oUnitMaster.Master.Key)
+                        End If
                         If Not oUnitMaster.Master Is Nothing Then
                             oUnitMaster.MasterDivision = oUnitMaster.Master.Division
                         End If
@@ -633,9 +635,11 @@ Partial Friend Class SPGDSSdoWrapper
                     ElseIf TypeOf oNewShape.Tag Is IndoorUnit Then
                         oNewShape.Pin = New SdoPoint((oNewShape.Pin.X \ 200) * 200 + 100, (oNewShape.Pin.Y \ 200) * 200 + 100)
                         Dim unit As IndoorUnit = oNewShape.Tag
-                        ' Looked up by key before the null check below, so the carried master must
-                        ' be non-null at this point.
-                        unit.Master = FixedDatas.IndoorUnits(unit.Master.Key) 'データベースから取り出しマージ
+                        ' Looked up by key only when the carried master is set; a unit placed by
+                        ' division alone keeps an empty master.
+                        If Not unit.Master Is Nothing Then
+                            unit.Master = FixedDatas.IndoorUnits(unit.Master.Key) 'データベースから取り出しマージ
+                        End If
                         If Not unit.Master Is Nothing Then
                             unit.MasterDivision = unit.Master.Division
                         End If
@@ -689,7 +693,9 @@ Partial Friend Class SPGDSSdoWrapper
                         'インポート時の機器追加チェック処理は行わない。
                         oNewShape.Pin = New SdoPoint((oNewShape.Pin.X \ 200) * 200 + 100, (oNewShape.Pin.Y \ 200) * 200 + 100)
                         Dim unit As IceThermalStorageUnit = oNewShape.Tag
-                        unit.Master = FixedDatas.IceThermalStorageUnits(unit.Master.Key) 'データベースから取り出しマージ
+                        If Not unit.Master Is Nothing Then
+                            unit.Master = FixedDatas.IceThermalStorageUnits(unit.Master.Key) 'データベースから取り出しマージ
+                        End If
                         If Not unit.Master Is Nothing Then
                             oNewShape.Image = _root.ImageManager.GetImage(unit.Master.ImageKey)
                         End If
@@ -702,7 +708,9 @@ Partial Friend Class SPGDSSdoWrapper
                         oNewShape.Pin = New SdoPoint(Math.Round(oNewShape.Pin.X / 10) * 10, Math.Round(oNewShape.Pin.Y / 10) * 10)
                         '既存の点の変換処理
                         Dim h1 As HeaderJoint = oNewShape.Tag
-                        h1.Master = FixedDatas.HeaderJoints(h1.Master.Key) 'データベースから取り出しマージ
+                        If Not h1.Master Is Nothing Then
+                            h1.Master = FixedDatas.HeaderJoints(h1.Master.Key) 'データベースから取り出しマージ
+                        End If
                         Dim oUnit As HeaderJoint = _activeSystem.HeaderJoints.Add
                         oUnit.Shape = oNewShape
                         oUnit.Import(h1)
