@@ -133,6 +133,29 @@ Partial Friend Class SPGDSSdoWrapper
             End If
         End If
 
+        ' Tube labels on layer 102 are checked before anything is removed, so a refused
+        ' deletion leaves the model untouched.
+        For Each s As SdoShape In e.Shapes
+            If s.ShapeType = SdoShapeTypes.テキスト AndAlso TypeOf (s.Tag) Is Comment AndAlso s.LayerKey = 102 Then
+                Dim c As Comment = CType(s.Tag, Comment)
+                Select Case c.Status
+                    Case CommentStatusKeys.Normal, _
+                     CommentStatusKeys.Tube_LengthText, _
+                     CommentStatusKeys.Tube_RenewalGaz, _
+                     CommentStatusKeys.Tube_RenewalLiquid, _
+                     CommentStatusKeys.Tube_RenewalDischarge
+                        If c.OwnerObject IsNot Nothing AndAlso TypeOf c.OwnerObject Is Tube Then
+                            If _activeSystem.Tubes.Contains(DirectCast(c.OwnerObject, Tube).Key) Then
+                                If Not e.Shapes.Contains(DirectCast(c.OwnerObject, Tube).Shape) Then
+                                    e.Cancel = True
+                                    Return
+                                End If
+                            End If
+                        End If
+                End Select
+            End If
+        Next
+
         For Each s As SdoShape In e.Shapes
             Select Case s.ShapeType
                 Case SdoShapeTypes.イメージ
