@@ -351,7 +351,7 @@ Partial Friend Class SPGDSSdoWrapper
                         End If
                     Next
                 End If
-                If e.Button = Windows.Forms.MouseButtons.Left Then
+                If e.Button = Windows.Forms.MouseButtons.Left AndAlso targetShape IsNot Nothing Then
                     Dim selectedShape As SdoShape = SearchSdoShapeEx(_sdoActivePage, _
                                                                      _sdo.ActivePage.ScreenGraphics.GetWorldPoint(e.Location), _
                                                                      CType(targetShape.LayerKey, ReservedLayerKeys), _
