@@ -63,7 +63,7 @@ Partial Friend Class SPGDSSdoWrapper
                         End If
                         Select Case hitKind
                             Case 1
-                                Dim dialog As New LinkSettingDialog(_root)
+                                Using dialog As New LinkSettingDialog(_root)
                                 ' When one link exists, the radio button for its direction is
                                 ' disabled, so a second link can only be added on the other
                                 ' side (0 is left, 1 is right).
@@ -91,6 +91,7 @@ Partial Friend Class SPGDSSdoWrapper
                                     AfterEditProcedure(False)
                                     _sdoActivePage.Draw()
                                 End If
+                                End Using
                             Case 2
                                 MessageBox.Show(_root.TextManager.GetText(TextResourceKeys.全般, 13), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                             Case 3
@@ -123,7 +124,7 @@ Partial Friend Class SPGDSSdoWrapper
                             ' The pasted shape's Tag is still the source unit. Its Master is
                             ' looked up again by key, and when the key is not found, Master
                             ' becomes Nothing and the image falls back to the division image.
-                            sourceOutdoor.Master = FixedDatas.OutdoorUnits(sourceOutdoor.Master.Key)
+                            If sourceOutdoor.Master IsNot Nothing Then sourceOutdoor.Master = FixedDatas.OutdoorUnits(sourceOutdoor.Master.Key)
                             If sourceOutdoor.Master IsNot Nothing Then
                                 sourceOutdoor.MasterDivision = sourceOutdoor.Master.Division
                             End If
@@ -141,7 +142,7 @@ Partial Friend Class SPGDSSdoWrapper
                             imageShape.Refresh()
                         ElseIf TypeOf imageShape.Tag Is IndoorUnit Then
                             Dim sourceIndoor As IndoorUnit = CType(imageShape.Tag, IndoorUnit)
-                            sourceIndoor.Master = FixedDatas.IndoorUnits(sourceIndoor.Master.Key)
+                            If sourceIndoor.Master IsNot Nothing Then sourceIndoor.Master = FixedDatas.IndoorUnits(sourceIndoor.Master.Key)
                             If sourceIndoor.Master IsNot Nothing Then
                                 sourceIndoor.MasterDivision = sourceIndoor.Master.Division
                             End If
@@ -166,7 +167,7 @@ Partial Friend Class SPGDSSdoWrapper
                     Dim imageShape As SdoImageShape = CType(shape, SdoImageShape)
                     If TypeOf imageShape.Tag Is OutdoorUnit Then
                         Dim sourceOutdoor As OutdoorUnit = CType(imageShape.Tag, OutdoorUnit)
-                        sourceOutdoor.Master = FixedDatas.OutdoorUnits(sourceOutdoor.Master.Key)
+                        If sourceOutdoor.Master IsNot Nothing Then sourceOutdoor.Master = FixedDatas.OutdoorUnits(sourceOutdoor.Master.Key)
                         If sourceOutdoor.Master IsNot Nothing Then
                             sourceOutdoor.MasterDivision = sourceOutdoor.Master.Division
                         End If
@@ -182,7 +183,7 @@ Partial Friend Class SPGDSSdoWrapper
                         imageShape.Refresh()
                     ElseIf TypeOf imageShape.Tag Is IndoorUnit Then
                         Dim sourceIndoor As IndoorUnit = CType(imageShape.Tag, IndoorUnit)
-                        sourceIndoor.Master = FixedDatas.IndoorUnits(sourceIndoor.Master.Key)
+                        If sourceIndoor.Master IsNot Nothing Then sourceIndoor.Master = FixedDatas.IndoorUnits(sourceIndoor.Master.Key)
                         If sourceIndoor.Master IsNot Nothing Then
                             sourceIndoor.MasterDivision = sourceIndoor.Master.Division
                         End If
