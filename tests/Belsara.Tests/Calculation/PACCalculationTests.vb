@@ -143,6 +143,30 @@ Public Class PACCalculationTests
         Assert.Equal(Math.Round(cop, 6), Math.Round(calc.CoolCOP, 6))
     End Sub
 
+    ''' <summary>
+    ''' A2W cooling counts the cooling fans, whatever the heating fan count; at its standard
+    ''' temperatures (flood 18 gives WB 18.999) a part load's final result carries its COP.
+    ''' </summary>
+    <Fact>
+    Public Sub StartCalculation_A2WCooling_CountsCoolingFansAndKeepsCop()
+        Dim rated = NewCalculation(PACCalculationModeKeys.A2W6N3Way, 100, 35, 6, 19, 20)
+        rated.FloodTemperatureCoolWB = 18
+        Assert.True(rated.StartCalculation())
+        Dim twoHeatFans = NewCalculation(PACCalculationModeKeys.A2W6N3Way, 100, 35, 6, 19, 20)
+        twoHeatFans.FloodTemperatureCoolWB = 18
+        twoHeatFans.OutdoorUnits.Clear()
+        Dim unit = NewUnit(10)
+        unit.HeatFanCount = 2
+        twoHeatFans.AddOutdoorUnit(unit)
+        Assert.True(twoHeatFans.StartCalculation())
+        Assert.Equal(rated.CoolInputRatio, twoHeatFans.CoolInputRatio)
+
+        Dim partLoad = NewCalculation(PACCalculationModeKeys.A2W6N3Way, 80, 35, 6, 19, 20)
+        partLoad.FloodTemperatureCoolWB = 18
+        Assert.True(partLoad.StartCalculation())
+        Assert.Equal(partLoad.CoolCOP, partLoad.Cool.ResultFinal.COP)
+    End Sub
+
     <Fact>
     Public Sub StartCalculation_LoadAbove100Percent_IsCappedOrRefused()
         ' Older models: the load above 100 % counts a quarter (120 % gives 105 %), and a run at
