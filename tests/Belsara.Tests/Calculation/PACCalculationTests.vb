@@ -64,6 +64,57 @@ Public Class PACCalculationTests
         Assert.Equal(28D, calc.WholeOutdoorUnits.CoolRatedCapacity)
     End Sub
 
+    ''' <summary>
+    ''' Heating at 120 % load and the rated temperatures, on units with no surplus energy above the
+    ''' rated frequency: the low evaporating enthalpy holds the capacity below the flattened 1.05.
+    ''' </summary>
+    <Theory>
+    <InlineData(PACCalculationModeKeys.Ux5vrf)>
+    <InlineData(PACCalculationModeKeys.Uxpr5vrf)>
+    <InlineData(PACCalculationModeKeys.Ulr5vrf)>
+    <InlineData(PACCalculationModeKeys.Uxpr5yvrf)>
+    <InlineData(PACCalculationModeKeys.Uxkr5vrf)>
+    <InlineData(PACCalculationModeKeys.Ux6vrf)>
+    <InlineData(PACCalculationModeKeys.Uxp6vrf)>
+    Public Sub StartCalculation_HeatingOverloadWithoutSurplus_IsLimited(mode As PACCalculationModeKeys)
+        Dim calc = NewCalculation(mode, 120, 35, 6, 19, 20)
+        calc.OutdoorUnits(0).ToRatedCapacitySurplusEnergy = 1D
+
+        Assert.True(calc.StartCalculation())
+
+        Assert.InRange(calc.HeatCapacityRatio, 1D, 1.04D)
+    End Sub
+
+    ''' <summary>
+    ''' Heating capacity rises with the outside wet bulb, also across the rated 6 °C WB, where
+    ''' the older models return their intermediate stage instead of the final one.
+    ''' </summary>
+    <Theory>
+    <InlineData(PACCalculationModeKeys.MiniVRF)>
+    <InlineData(PACCalculationModeKeys.Ren6N3way)>
+    Public Sub StartCalculation_HeatingAtRatedOutsideWB_LiesBetweenNeighbours(mode As PACCalculationModeKeys)
+        Dim ratios As New List(Of Decimal)
+        For Each wb In {5.9D, 6D, 6.1D}
+            Dim calc = NewCalculation(mode, 100, 35, wb, 19, 16)
+            calc.OutdoorUnits(0).ToRatedCapacitySurplusEnergy = 1D
+            Assert.True(calc.StartCalculation())
+            ratios.Add(calc.HeatCapacityRatio)
+        Next
+
+        Assert.InRange(ratios(1), ratios(0), ratios(2))
+    End Sub
+
+    <Fact>
+    Public Sub StartCalculation_A2WHeatingAt7WB_IsNotTheRatedPoint()
+        ' 7 °C is the rated outside dry bulb, not the rated wet bulb: full load needs less input.
+        Dim calc = NewCalculation(PACCalculationModeKeys.A2W6N3Way, 100, 35, 7, 19, 20)
+
+        Assert.True(calc.StartCalculation())
+
+        Assert.Equal(1D, calc.HeatCapacityRatio)
+        Assert.InRange(calc.HeatInputRatio, 0.5D, 0.99D)
+    End Sub
+
     <Fact>
     Public Sub StartCalculation_MissingInput_SetsLastErrorCode()
         Dim noUnit = NewCalculation(PACCalculationModeKeys.Ux5vrf, 100, 35, 6, 19, 20)
