@@ -69,6 +69,8 @@ Namespace DialogTests
             Dim doc As Document = NewDocumentWithUnits()
             ' The unit labels (model, room name, drawing number) are made by the information refresh.
             doc.ActiveSystem.RefreshInformationLayer()
+            ' A cleanless piping kit drawn on a horizontal tube is exported from its part file too.
+            _host.MainWindow.SdoWrapper.SpgAddSdoImageShape(doc.ActiveSystem.SdoPage.Shapes, New SdoPoint(500, 300), "cleanless_pipingkit_left", ObjectTypeKeys.洗浄レス配管キット, ReservedLayerKeys.TubeAccessories)
             Using dialog As New DXFExportDialog(_host)
                 Dim tree As TreeView = DirectCast(Control(dialog, "exportItemTreeView"), TreeView)
                 tree.Nodes(0).Nodes(0).Checked = True
@@ -89,7 +91,7 @@ Namespace DialogTests
                 If dxf.Items.Name = "TEXT" Then texts.Add(dxf.Items.GetValueData(1))
             Next
             ' Each unit's placeholder is replaced by the four lines of its part file.
-            Assert.True(lines >= 8, "LINE entities: " & lines)
+            Assert.True(lines >= 12, "LINE entities: " & lines)
             Dim model As String = doc.ActiveSystem.OutdoorUnits.ItemAt(0).Master.ModelName
             Assert.True(texts.Exists(Function(t) t.Contains(model)), model & " not in the TEXT entities: " & String.Join("|", texts))
         End Sub
