@@ -121,6 +121,8 @@ Namespace DocumentTests
                     Assert.Contains(_host.MainWindow.jointListView.Items.Cast(Of Windows.Forms.ListViewItem), Function(item) item.Text.EndsWith(" " & br.Master.ModelName))
                 Next
                 Assert.Equal(2, counted)
+                ' The list is rebuilt on every edit; it keeps only the branch group.
+                Assert.Equal(1, _host.MainWindow.jointListView.Groups.Count)
             Next
         End Sub
 
