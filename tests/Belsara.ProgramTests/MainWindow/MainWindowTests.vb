@@ -111,6 +111,22 @@ Namespace MainWindowTests
             Assert.Equal(New String() {source.Text, copy.Text}, SystemTabTexts(host.MainWindow).ToArray())
         End Sub
 
+        ''' <summary>
+        ''' The drawing's popup menu in refrigerant tubing mode offers branch selection, enabled
+        ''' once the system has a branch.
+        ''' </summary>
+        <Fact>
+        Public Sub PopupOffersBranchSelectionInRefrigerantTubingMode()
+            Dim host As ProgramHost = ProgramHost.Instance
+            host.NewSampleDocument()
+            host.MainWindow.SdoWrapper.InputMode = Talvato.SpgGlobalModule.InputModeTypes.冷媒配管
+
+            CallMember(host.MainWindow, "RefreshEditMenuEnabled")
+
+            Assert.True(host.MainWindow.popupSelectBranchMenuItem.Available)
+            Assert.True(host.MainWindow.popupSelectBranchMenuItem.Enabled)
+        End Sub
+
     End Class
 
 End Namespace
