@@ -119,7 +119,7 @@ Namespace MainWindowTests
         Public Sub PopupOffersBranchSelectionInRefrigerantTubingMode()
             Dim host As ProgramHost = ProgramHost.Instance
             host.NewSampleDocument()
-            host.MainWindow.SdoWrapper.InputMode = Talvato.SpgGlobalModule.InputModeTypes.冷媒配管
+            host.MainWindow.viewRefrigerantTubingMenuItem.PerformClick()
 
             CallMember(host.MainWindow, "RefreshEditMenuEnabled")
 
