@@ -54,6 +54,8 @@ Namespace DialogTests
             Assert.Equal("North", imported.Text)
             Assert.Equal(12.5, imported.Elevation)
             Assert.Equal(31.0, imported.Temperature.DB.Summer)
+            ' Only the dry bulb changed, so the humidity is worked out from it and the wet bulb.
+            Assert.Equal(New CalcTemperature().GetRH(31, imported.Temperature.WB.Summer), imported.Temperature.RH.Summer)
             Assert.Equal("OU-1", imported.OutdoorUnits.ItemAt(0).DrawingNumber)
             Dim importedIu As IndoorUnit = imported.IndoorUnits.ItemAt(0)
             Assert.Equal("Office", importedIu.RoomName)
@@ -97,16 +99,35 @@ Namespace DialogTests
         End Sub
 
         <Fact>
+        Public Sub DxfExportWritesOneFilePerSystemWhenTheirNamesMatch()
+            Dim folder As String = NewFolder()
+            Dim doc As Document = _host.NewSampleDocument()
+            doc.TubingSystems.ItemAt(1).Text = doc.TubingSystems.ItemAt(0).Text
+            Using dialog As New DXFExportDialog(_host)
+                Dim tree As TreeView = DirectCast(Control(dialog, "exportItemTreeView"), TreeView)
+                tree.Nodes(0).Nodes(0).Checked = True
+                tree.Nodes(1).Nodes(0).Checked = True
+                DirectCast(Control(dialog, "exportFolderTextBox"), TextBox).Text = folder
+                Dim export As MethodInfo = GetType(DXFExportDialog).GetMethod("PerformDXFExport", BindingFlags.Instance Or BindingFlags.NonPublic)
+                Assert.True(CBool(export.Invoke(dialog, Nothing)))
+            End Using
+            Assert.Equal(2, Directory.GetFiles(folder, "*.dxf").Length)
+        End Sub
+
+        <Fact>
         Public Sub OutdoorUnitPropertyOkWritesIntoTheUnit()
             Dim doc As Document = NewDocumentWithUnits()
             Dim ou As OutdoorUnit = doc.ActiveSystem.OutdoorUnits.ItemAt(0)
+            ou.WaterFlow = 5
             WhenShown(Of OutdoorUnitProperty)(
                 Sub(dialog)
                     DirectCast(Control(dialog, "drawingNumberTextBox"), TextBox).Text = "OU-9"
+                    DirectCast(Control(dialog, "waterFlowTextBox"), TextBox).Text = ""
                     DirectCast(Control(dialog, "okButton"), Button).PerformClick()
                 End Sub)
             _host.MainWindow.SdoWrapper.ShowProperty(ou.Shape)
             Assert.Equal("OU-9", ou.DrawingNumber)
+            Assert.Equal(0.0, ou.WaterFlow)
         End Sub
 
         <Fact>
