@@ -130,6 +130,21 @@ Namespace DialogTests
             Assert.Equal(0.0, ou.WaterFlow)
         End Sub
 
+        ''' <summary>A group number such as "*1" beside a group control wire is a text with no comment behind it.</summary>
+        <Fact>
+        Public Sub TextPropertyOkKeepsATextWithoutAComment()
+            Dim doc As Document = NewDocumentWithUnits()
+            Dim page As SdoPage = doc.ActiveSystem.SdoPage
+            Dim text As SdoTextShape = page.Shapes.AddText(500, 500, "*1", ReservedLayerKeys.GroupControlWire)
+            Dim height As Double = text.TextFontHeight
+            Dim color As Drawing.Color = text.TextColor
+            page.Selection.Add(text)
+            WhenShown(Of TextProperty)(Sub(dialog) DirectCast(Control(dialog, "okButton"), Button).PerformClick())
+            Assert.True(_host.MainWindow.SdoWrapper.ShowProperty())
+            Assert.Equal(height, text.TextFontHeight)
+            Assert.Equal(color, text.TextColor)
+        End Sub
+
         <Fact>
         Public Sub TableEditOkWritesTheSystemNameBack()
             Dim doc As Document = NewDocumentWithUnits()
