@@ -56,6 +56,8 @@ Namespace DocumentTests
             If sizedUp Then
                 Assert.NotSame(normalSize, ts.MainTube.Master)
                 Assert.True(ts.MainTube.Master.GasPipeSize > normalSize.GasPipeSize)
+                ' The reducer cuts the drawn main tube (300, 700)-(300, 500) at its middle.
+                Assert.Equal(600.0, ts.Reducers.ItemAt(0).Shape.Pin.Y, 0)
             Else
                 Assert.Same(normalSize, ts.MainTube.Master)
             End If
