@@ -70,6 +70,10 @@ Namespace DocumentTests
             Assert.DoesNotContain(ErrorListTypeKeys.冷媒配管接続, keys)
             Assert.True(errorListChanged > 0)
             Assert.True(resultChanged > 0)
+
+            ' The system name stays on the page through later refreshes.
+            _host.AfterEdit()
+            Assert.True(ts.SdoPage.Shapes.Contains(ts.NameComment.Shape))
         End Sub
 
         <Fact>
