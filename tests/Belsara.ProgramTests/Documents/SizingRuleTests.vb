@@ -86,6 +86,22 @@ Namespace DocumentTests
             Assert.Equal(isError, found)
         End Sub
 
+        <Fact>
+        Public Sub OutdoorUnitWithoutAModelIsReportedAsUnconfirmed()
+            ' As placed from its division's node in the tree: the division but no model yet.
+            Dim ts As TubingSystem = _host.NewDocument().TubingSystems.ItemAt(0)
+            _host.AddOutdoorUnit(ts, 1, 300, 700).Master = Nothing
+            _host.AddIndoorUnit(ts, 5, 300, 300)
+
+            ts.ErrorCheck()
+
+            Dim found As Boolean = False
+            For Each e As ErrorListItem In ts.ErrorLists
+                If e.ErrorTypeKey = ErrorListTypeKeys.室外機品番未確定 Then found = True
+            Next
+            Assert.True(found)
+        End Sub
+
     End Class
 
 End Namespace
