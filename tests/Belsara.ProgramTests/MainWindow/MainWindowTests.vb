@@ -127,6 +127,31 @@ Namespace MainWindowTests
             Assert.True(host.MainWindow.popupSelectBranchMenuItem.Enabled)
         End Sub
 
+        ''' <summary>
+        ''' Edit ▸ Delete with a tube's length label selected without its tube is refused as a
+        ''' whole: the indoor unit selected with it stays in the system.
+        ''' </summary>
+        <Fact>
+        Public Sub DeleteRefusedForATubeLabelKeepsTheSelectedUnit()
+            Dim host As ProgramHost = ProgramHost.Instance
+            Dim ts As TubingSystem = host.NewDocument().TubingSystems.ItemAt(0)
+            host.BuildSampleSystem(ts)
+            host.AfterEdit()
+            Dim label As Comment = Nothing
+            For Each c As Comment In ts.Comments
+                If c.Status = CommentStatusKeys.Tube_LengthText AndAlso c.Shape.LayerKey = 102 Then label = c
+            Next
+            Dim iu As IndoorUnit = ts.IndoorUnits.ItemAt(0)
+            ' Delete walks the selection backwards, so the unit comes before the label.
+            ts.SdoPage.Selection.Add(label.Shape)
+            ts.SdoPage.Selection.Add(iu.Shape)
+
+            CallMember(host.MainWindow, "editDeleteMenuItem_Click", Nothing, EventArgs.Empty)
+
+            Assert.True(ts.SdoPage.Shapes.Contains(iu.Shape))
+            Assert.True(ts.IndoorUnits.Contains(iu.Key))
+        End Sub
+
     End Class
 
 End Namespace
