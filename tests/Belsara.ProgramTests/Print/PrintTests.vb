@@ -59,6 +59,29 @@ Namespace PrintTests
         End Sub
 
         ''' <summary>
+        ''' Under a 40 mm top margin the thirty indoor units of one outdoor unit still fit the page
+        ''' down to its bottom margin.
+        ''' </summary>
+        <Fact>
+        Public Sub EquipmentListFillsThePageDownToTheBottomMargin()
+            Dim host As ProgramHost = ProgramHost.Instance
+            Dim ts As TubingSystem = host.NewDocument().ActiveSystem
+            host.AddOutdoorUnit(ts, 1, 300, 700)
+            For i As Integer = 1 To 30
+                host.AddIndoorUnit(ts, 5, 30 * i, 300)
+            Next
+            host.AfterEdit()
+            Dim report As New PrintEquipmentList(host)
+            report.Margins = New Margins(10, 10, 40, 10)
+            Try
+                Assert.Equal(1, PreviewPages(report))
+            Finally
+                ' An empty document for the tests that print the active one.
+                host.NewDocument()
+            End Try
+        End Sub
+
+        ''' <summary>
         ''' The diagram of the sample systems (PA-P280UX with two PL-P56K) prints on one page and
         ''' draws the units' model labels.
         ''' </summary>
@@ -124,6 +147,24 @@ Namespace PrintTests
         Public Sub TotalTableDetailsPrintsItsPage()
             TwoSystemDocument()
             Assert.Equal(1, PreviewPages(New PrintTotalTableDetails(ProgramHost.Instance)))
+        End Sub
+
+        ''' <summary>
+        ''' On a short page (80 mm margins) the lists of both total tables for the sample systems
+        ''' stop at the bottom margin and go on, for the same systems, over more than two pages.
+        ''' </summary>
+        <Fact>
+        Public Sub TotalTablesContinueTheirListsOnTheNextPages()
+            Dim host As ProgramHost = ProgramHost.Instance
+            host.NewSampleDocument()
+            Try
+                For Each report As PrintDocumentBase In New PrintDocumentBase() {New PrintTotalTable(host), New PrintTotalTableDetails(host)}
+                    report.Margins = New Margins(80, 80, 80, 80)
+                    Assert.True(PreviewPages(report) > 2, report.ToString)
+                Next
+            Finally
+                host.NewDocument()
+            End Try
         End Sub
 
         <Fact>
@@ -221,7 +262,8 @@ Namespace PrintTests
 
         ''' <summary>
         ''' The error list moves an error that does not fit whole to the next page and goes on from
-        ''' there; with no error it prints the one "error not found." page.
+        ''' there, and a second run (the preview draws it again) prints the same pages; with no
+        ''' error it prints the one "error not found." page.
         ''' </summary>
         <Fact>
         Public Sub ErrorListRunsOverAsManyPagesAsItsErrorsNeed()
@@ -231,7 +273,10 @@ Namespace PrintTests
                 For i As Integer = 1 To 150
                     errors.Add(ErrorListTypeKeys.室外機接続台数, "error " & i.ToString & vbCrLf & "second line")
                 Next
-                Assert.True(PreviewPages(New PrintErrorList(ProgramHost.Instance)) >= 3)
+                Dim report As New PrintErrorList(ProgramHost.Instance)
+                Dim pages As Integer = PreviewPages(report)
+                Assert.True(pages >= 3)
+                Assert.Equal(pages, PreviewPages(report))
             Finally
                 errors.Clear()
             End Try
