@@ -151,7 +151,8 @@ Namespace PrintTests
 
         ''' <summary>
         ''' On a short page (80 mm margins) the lists of both total tables for the sample systems
-        ''' stop at the bottom margin and go on, for the same systems, over more than two pages.
+        ''' stop at the bottom margin and go on, for the same systems, over more than two pages; a
+        ''' second run after Reset (the preview draws it again) prints the same pages.
         ''' </summary>
         <Fact>
         Public Sub TotalTablesContinueTheirListsOnTheNextPages()
@@ -160,7 +161,10 @@ Namespace PrintTests
             Try
                 For Each report As PrintDocumentBase In New PrintDocumentBase() {New PrintTotalTable(host), New PrintTotalTableDetails(host)}
                     report.Margins = New Margins(80, 80, 80, 80)
-                    Assert.True(PreviewPages(report) > 2, report.ToString)
+                    Dim pages As Integer = PreviewPages(report)
+                    Assert.True(pages > 2, report.ToString)
+                    report.Reset()
+                    Assert.Equal(pages, PreviewPages(report))
                 Next
             Finally
                 host.NewDocument()
