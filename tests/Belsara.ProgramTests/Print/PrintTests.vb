@@ -59,6 +59,23 @@ Namespace PrintTests
         End Sub
 
         ''' <summary>
+        ''' Units placed from a division of the toolbox, whose model is not chosen yet (no Master),
+        ''' are listed without a model name.
+        ''' </summary>
+        <Fact>
+        Public Sub EquipmentListListsUnitsWithoutAModel()
+            Dim host As ProgramHost = ProgramHost.Instance
+            Dim ts As TubingSystem = host.NewDocument().ActiveSystem
+            host.AddOutdoorUnit(ts, 1, 300, 700).Master = Nothing
+            host.AddIndoorUnit(ts, 5, 300, 300).Master = Nothing
+            Try
+                Assert.Equal(1, PreviewPages(New PrintEquipmentList(host)))
+            Finally
+                host.NewDocument()
+            End Try
+        End Sub
+
+        ''' <summary>
         ''' Under a 40 mm top margin the thirty indoor units of one outdoor unit still fit the page
         ''' down to its bottom margin.
         ''' </summary>
