@@ -1,5 +1,6 @@
 Imports System.IO
 Imports Belsara.DocumentObjects
+Imports Belsara.DrawingObjects
 Imports Belsara.FixedDataObjects
 Imports Talvato.SpgGlobalModule
 Imports Xunit
@@ -27,6 +28,8 @@ Namespace DocumentTests
 
             _host.BuildSampleSystem(ts)
             _host.AfterEdit()
+            ' An EEE valve on the main tube goes along with the copy.
+            ts.Tubes.ItemAt(0).EEEValveConnected = True
             _host.CallMainWindow("editSystemCopyMenuItem_Click", Nothing, EventArgs.Empty)
 
             Assert.Equal(2, doc.TubingSystems.Count)
@@ -36,6 +39,7 @@ Namespace DocumentTests
             Assert.Equal(2, copy.IndoorUnits.Count)
             Assert.Equal(ts.Tubes.Count, copy.Tubes.Count)
             Assert.Same(ts.OutdoorUnits.ItemAt(0).Master, copy.OutdoorUnits.ItemAt(0).Master)
+            Assert.True(copy.Tubes(ts.Tubes.ItemAt(0).Key).EEEValveConnected)
         End Sub
 
         <Fact>
@@ -170,6 +174,9 @@ Namespace DocumentTests
                 Assert.Equal(1, iu.InItems.Count)
                 Assert.IsType(Of Tube)(iu.InItems(0))
             Next
+            ' Edit ▸ Copy system keeps the triple's direction.
+            _host.CallMainWindow("editSystemCopyMenuItem_Click", Nothing, EventArgs.Empty)
+            Assert.Equal(BranchDirectionKeys.Top, doc.TubingSystems.ItemAt(1).TripleBranches.ItemAt(0).Direction)
         End Sub
 
         <Fact>
@@ -255,6 +262,57 @@ Namespace DocumentTests
                     Assert.Equal(counts(i), ts.OutdoorUnits.Count & "/" & ts.IndoorUnits.Count & "/" & ts.Tubes.Count & "/" & ts.Branches.Count)
                     Assert.Equal("PA-P280UX", ts.OutdoorUnits.ItemAt(0).Master.ModelName)
                 Next
+            Finally
+                If File.Exists(path) Then File.Delete(path)
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub SavedDocumentWithUnitsWithoutModelAndControllersOfADeletedSystemOpensAndSavesAgain()
+            Dim doc As Document = _host.NewDocument()
+            Dim ts As TubingSystem = doc.TubingSystems.ItemAt(0)
+            _host.AddOutdoorUnit(ts, 21, 300, 700)
+            _host.AddIndoorUnit(ts, 14, 300, 300)
+            ' Controllers of a second system (Edit ▸ Copy system), which is then deleted (Edit ▸
+            ' Delete system).
+            _host.CallMainWindow("editSystemCopyMenuItem_Click", Nothing, EventArgs.Empty)
+            Dim removed As TubingSystem = doc.TubingSystems.ItemAt(1)
+            doc.IntelligentControllers.Add.TubingSystem = removed
+            doc.MultiControllers.Add.TubingSystem = removed
+            doc.SystemControllers.Add.TubingSystem = removed
+            doc.GateWays.Add.TubingSystem = removed
+            doc.ScheduleTimers.Add.TubingSystem = removed
+            doc.ComunicationAdapters.Add.TubingSystem = removed
+            _host.MainWindow.SdoWrapper.Pages.Remove(removed.SdoPage)
+            doc.TubingSystems.Remove(removed)
+            ' Beside the GH-P450T1 and PK-P56K, an outdoor and an indoor unit placed as a division
+            ' only, and an ice storage unit whose Property dialog offered no model.
+            Dim ou As OutdoorUnit = ts.OutdoorUnits.Add
+            ou.MasterDivision = FixedDatas.OutdoorUnits(21).Division
+            ou.Shape = _host.MainWindow.SdoWrapper.SpgAddSdoImageShape(ts.SdoPage.Shapes, New SdoPoint(700, 700), ou.MasterDivision.ImageKey, ObjectTypeKeys.室外機, ReservedLayerKeys.Unit)
+            ou.Shape.Tag = ou
+            Dim iu As IndoorUnit = ts.IndoorUnits.Add
+            iu.MasterDivision = FixedDatas.IndoorUnits(14).Division
+            iu.Shape = _host.MainWindow.SdoWrapper.SpgAddSdoImageShape(ts.SdoPage.Shapes, New SdoPoint(700, 300), "exclamation", ObjectTypeKeys.室内機, ReservedLayerKeys.Unit)
+            iu.Shape.Tag = iu
+            Dim ice As IceThermalStorageUnit = ts.IceThermalStorageUnits.Add
+            ice.Shape = _host.MainWindow.SdoWrapper.SpgAddSdoImageShape(ts.SdoPage.Shapes, New SdoPoint(900, 500), "iceunit", ObjectTypeKeys.氷蓄熱ユニット, ReservedLayerKeys.Unit)
+            ice.Shape.Tag = ice
+            Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "Belsara.ProgramTests." & Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
+            Try
+                doc.FilePath = path
+                Assert.True(doc.Save())
+
+                Dim opened As Document = _host.OpenDocument(path)
+
+                Assert.NotSame(doc, opened)
+                Dim ots As TubingSystem = opened.TubingSystems.ItemAt(0)
+                Assert.Null(ots.OutdoorUnits(ou.Key).Master)
+                Assert.Null(ots.IndoorUnits(iu.Key).Master)
+                Assert.Null(ots.IceThermalStorageUnits(ice.Key).Master)
+                Assert.Null(opened.IntelligentControllers.ItemAt(0).TubingSystem)
+                Assert.Null(opened.ScheduleTimers.ItemAt(0).TubingSystem)
+                Assert.True(opened.Save())
             Finally
                 If File.Exists(path) Then File.Delete(path)
             End Try
