@@ -92,8 +92,12 @@ Namespace DocumentTests
             Dim ts As TubingSystem = _host.NewDocument().TubingSystems.ItemAt(0)
             _host.AddOutdoorUnit(ts, 1, 300, 700).Master = Nothing
             _host.AddIndoorUnit(ts, 5, 300, 300)
+            _host.AddIndoorUnit(ts, 5, 500, 300).Master = Nothing
+            _host.AddTube(ts, 300, 700, 300, 500)
+            _host.AddTube(ts, 300, 500, 300, 300)
+            _host.AddTube(ts, 300, 500, 500, 500, 500, 300)
 
-            ts.ErrorCheck()
+            _host.AfterEdit()
 
             Dim found As Boolean = False
             For Each e As ErrorListItem In ts.ErrorLists
