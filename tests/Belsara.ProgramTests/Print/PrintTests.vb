@@ -8,6 +8,7 @@ Imports Belsara.DocumentObjects
 Imports Belsara.DrawingObjects
 Imports Belsara.PrintObjects
 Imports Belsara.ProgramTests.DocumentTests
+Imports Belsara.TextExportObjects
 Imports Talvato.SpgGlobalModule
 Imports Xunit
 
@@ -60,7 +61,8 @@ Namespace PrintTests
 
         ''' <summary>
         ''' Units placed from a division of the toolbox, whose model is not chosen yet (no Master),
-        ''' are listed without a model name.
+        ''' are listed without a model name; the calculation table and its text export leave them
+        ''' out, as the calculation does.
         ''' </summary>
         <Fact>
         Public Sub EquipmentListListsUnitsWithoutAModel()
@@ -68,9 +70,13 @@ Namespace PrintTests
             Dim ts As TubingSystem = host.NewDocument().ActiveSystem
             host.AddOutdoorUnit(ts, 1, 300, 700).Master = Nothing
             host.AddIndoorUnit(ts, 5, 300, 300).Master = Nothing
+            Dim csv As String = Path.Combine(Path.GetTempPath(), "Belsara.ProgramTests." & Guid.NewGuid().ToString("N") & ".csv")
             Try
                 Assert.Equal(1, PreviewPages(New PrintEquipmentList(host)))
+                Assert.Equal(1, PreviewPages(New PrintCalculationTable(host)))
+                Assert.True(New TextExportActualCapacity(host, csv).Export())
             Finally
+                File.Delete(csv)
                 host.NewDocument()
             End Try
         End Sub
