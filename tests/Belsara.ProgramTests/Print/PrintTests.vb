@@ -61,8 +61,8 @@ Namespace PrintTests
 
         ''' <summary>
         ''' Units placed from a division of the toolbox, whose model is not chosen yet (no Master),
-        ''' are listed without a model name; the calculation table and its text export leave them
-        ''' out, as the calculation does.
+        ''' are listed without a model name; the calculation table, its text export and the actual
+        ''' capacity dialog leave them out, as the calculation does.
         ''' </summary>
         <Fact>
         Public Sub EquipmentListListsUnitsWithoutAModel()
@@ -75,6 +75,8 @@ Namespace PrintTests
                 Assert.Equal(1, PreviewPages(New PrintEquipmentList(host)))
                 Assert.Equal(1, PreviewPages(New PrintCalculationTable(host)))
                 Assert.True(New TextExportActualCapacity(host, csv).Export())
+                ' Tools ▸ Actual capacity fills its grids for the active system when it is made.
+                Call New actualCapacity_Dialog(host).Dispose()
             Finally
                 File.Delete(csv)
                 host.NewDocument()
