@@ -43,14 +43,7 @@ Friend Class IndoorUnitProperty
 
         Me.InitializeForm()
 
-        AddHandler Me.orderTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
-        AddHandler Me.dbSummerTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
-        AddHandler Me.wbSummerTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
-        AddHandler Me.rhSummerTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
-        AddHandler Me.dbWinterTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
-        AddHandler Me.wbWinterTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
-        AddHandler Me.rhWinterTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
-        AddHandler Me.elevationTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        Me.AddKeyPressHandlers()
 
         ' テキストマネージャからテキストを取得し設定
         ownerRoot.TextManager.InitializeWindow(Me)
@@ -161,16 +154,9 @@ Friend Class IndoorUnitProperty
 
         Me.InitializeForm()
 
-        ' テキストマネージャからテキストを取得し設定
-        AddHandler Me.orderTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
-        AddHandler Me.dbSummerTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
-        AddHandler Me.wbSummerTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
-        AddHandler Me.rhSummerTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
-        AddHandler Me.dbWinterTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
-        AddHandler Me.wbWinterTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
-        AddHandler Me.rhWinterTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
-        AddHandler Me.elevationTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        Me.AddKeyPressHandlers()
 
+        ' テキストマネージャからテキストを取得し設定
         ownerRoot.TextManager.InitializeWindow(Me)
 
         Me.Location = Me._root.AppConfig.GetFormLocation(Me)
@@ -854,6 +840,18 @@ Friend Class IndoorUnitProperty
         Else
             senderTextBox.Text = ConvertValue.ToDouble(senderTextBox.Text).ToString("0.0")
         End If
+    End Sub
+
+    ''' <summary>Filters the keys typed into the order, temperature and elevation boxes.</summary>
+    Private Sub AddKeyPressHandlers()
+        AddHandler Me.orderTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        AddHandler Me.dbSummerTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        AddHandler Me.wbSummerTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        AddHandler Me.rhSummerTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        AddHandler Me.dbWinterTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        AddHandler Me.wbWinterTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        AddHandler Me.rhWinterTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
+        AddHandler Me.elevationTextBox.KeyPress, New KeyPressEventHandler(AddressOf textBox_KeyPress)
     End Sub
 
     ''' <summary>
