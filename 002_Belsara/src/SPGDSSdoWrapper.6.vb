@@ -133,7 +133,9 @@ Partial Friend Class SPGDSSdoWrapper
             End If
         End If
 
-        ' Tube labels on layer 102 are checked before anything is removed, so a refused
+        ' A label on layer 102 cannot be deleted on its own while its tube is still in the
+        ' system. Selecting it together with its tube's shape allows it. Cancelling refuses the
+        ' whole deletion; the labels are checked before anything is removed, so a refused
         ' deletion leaves the model untouched.
         For Each s As SdoShape In e.Shapes
             If s.ShapeType = SdoShapeTypes.テキスト AndAlso TypeOf (s.Tag) Is Comment AndAlso s.LayerKey = 102 Then
@@ -287,40 +289,9 @@ Partial Friend Class SPGDSSdoWrapper
                         Select Case c.Status
                             Case CommentStatusKeys.TS_Name
                                 _activeSystem.NameComment = Nothing
-                            Case CommentStatusKeys.Normal
-                                If s.LayerKey = 102 Then
-                                    If c.OwnerObject IsNot Nothing AndAlso TypeOf c.OwnerObject Is Tube Then
-                                        If _activeSystem.Tubes.Contains(DirectCast(c.OwnerObject, Tube).Key) Then
-                                            ' A label on layer 102 cannot be deleted on its own
-                                            ' while its tube is still in the system. Selecting
-                                            ' it together with its tube's shape allows it.
-                                            ' Cancelling refuses the whole deletion.
-                                            If Not e.Shapes.Contains(DirectCast(c.OwnerObject, Tube).Shape) Then
-                                                e.Cancel = True
-                                                Exit Sub
-                                            End If
-                                        End If
-                                    End If
-                                End If
-                            Case CommentStatusKeys.Tube_LengthText, _
-                             CommentStatusKeys.Tube_RenewalGaz, _
-                             CommentStatusKeys.Tube_RenewalLiquid, _
-                             CommentStatusKeys.Tube_RenewalDischarge
-                                If s.LayerKey = 102 Then
-                                    If c.OwnerObject IsNot Nothing AndAlso TypeOf c.OwnerObject Is Tube Then
-                                        If _activeSystem.Tubes.Contains(DirectCast(c.OwnerObject, Tube).Key) Then
-                                            ' Same rule as the plain label: length and renewal
-                                            ' labels go only together with their owning tube.
-                                            If Not e.Shapes.Contains(DirectCast(c.OwnerObject, Tube).Shape) Then
-                                                e.Cancel = True
-                                                Exit Sub
-                                            End If
-                                        End If
-                                    End If
-                                End If
                         End Select
-                        ' Reached only when the label was not refused above, so the model
-                        ' keeps the comment whenever its shape stays.
+                        ' Labels refused before the loop never get here, so the model keeps
+                        ' the comment whenever its shape stays.
                         If _activeSystem.Comments.Contains(c.Key) Then
                             _activeSystem.Comments.Remove(c.Key)
                         End If
