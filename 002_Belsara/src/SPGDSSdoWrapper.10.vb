@@ -53,6 +53,8 @@ Partial Friend Class SPGDSSdoWrapper
 
         '.Net対応
         Dim orgBackInput As New Bitmap(Properties.Resources.FloatingWindowBackground, If(_3wayInput = True, _pipeEditWidth3Way, _pipeEditWidth2Way), _pipeEditHeight)
+        ' The image shown until now is disposed once the new one replaces it.
+        Dim oldBackInput As Image = _pictBox.Image
         Dim tubshp As Tube
         Dim gazSiz As Integer, gazX As Integer
         Dim gazY As Integer, gazCy As Double
@@ -75,12 +77,14 @@ Partial Friend Class SPGDSSdoWrapper
             If _gazCombo.SelectedIndex < 0 AndAlso _liqCombo.SelectedIndex < 0 AndAlso _disCombo.SelectedIndex < 0 Then
                 newOrgImage.Dispose()
                 _pictBox.Image = orgBackInput
+                If oldBackInput IsNot Nothing Then oldBackInput.Dispose()
                 Exit Sub
             End If
         Else
             If _gazCombo.SelectedIndex < 0 AndAlso _liqCombo.SelectedIndex < 0 Then
                 newOrgImage.Dispose()
                 _pictBox.Image = orgBackInput
+                If oldBackInput IsNot Nothing Then oldBackInput.Dispose()
                 Exit Sub
             End If
         End If
@@ -225,6 +229,7 @@ Partial Friend Class SPGDSSdoWrapper
         ' shows it until the next change.
         newOrgImage.Dispose()
         _pictBox.Image = orgBackInput
+        If oldBackInput IsNot Nothing Then oldBackInput.Dispose()
 
         ' Refreshes run only after a real selection, in this order: model numbers, error-list
         ' flag, post-edit handling, then tube info in the main window.

@@ -73,7 +73,11 @@ Partial Friend Class SPGDSSdoWrapper
                 If _sdoActivePage.WindowClient.Controls.Contains(_pictBox) Then
                     _sdoActivePage.WindowClient.Controls.Remove(_pictBox)
                 End If
+                Dim oldImage = _pictBox.Image
+                Dim oldFont = If(_gpLabel IsNot Nothing, _gpLabel.Font, Nothing)
                 _pictBox.Dispose()
+                If oldImage IsNot Nothing Then oldImage.Dispose()
+                If oldFont IsNot Nothing Then oldFont.Dispose()
             End If
             _pictBox = New PictureBox
             _pictBox.Tag = shape
@@ -404,7 +408,7 @@ Partial Friend Class SPGDSSdoWrapper
                 stPoint.X = stPoint.X + 120
             Else
                 stPoint.X = stPoint.X + 5
-                If stPoint.X > _sdoActivePage.PaperSize.Width Then
+                If stPoint.X + 30 + _sdoActivePage.ScreenGraphics.GetWorldWidth(_pictBox.Width) > _sdoActivePage.PaperSize.Width Then
                     stPoint.X = stPoint.X - 5 - _sdoActivePage.ScreenGraphics.GetWorldWidth(_pictBox.Width) - 5
                 End If
                 stPoint.Y = stPoint.Y + 9
