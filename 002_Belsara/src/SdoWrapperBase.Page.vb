@@ -183,7 +183,7 @@ Partial Friend Class SdoWrapperBase
         SdoHeight = 200 * BlockCountY
 
         'ページのマージンを2倍にする
-        page.PaperMarginPixel = New Point(page.PaperMarginPixel.X * 2, page.PaperMarginPixel.Y * 2)
+        page.PaperMarginPixel = New Point(SdoConstants.PaperMarginPixel.X * 2, SdoConstants.PaperMarginPixel.Y * 2)
 
         'ページの最大サイズを設定
         page.PaperOriginalSize = New Size(SdoWidth, SdoHeight)
