@@ -313,7 +313,7 @@ jmpError:
     ''' </summary>
     Private Sub InitializeMenuText(ByVal menu As ToolStripMenuItem)
 
-        If menu.Tag IsNot Nothing Then
+        If Len(menu.Tag) > 0 Then
             menu.Text = GetText(CType(menu.Tag, TextResourceKeys))
 
             Dim t As Object
@@ -388,7 +388,7 @@ jmpError:
                 ElseIf TypeOf ctrl Is MenuStrip Then
                     With (CType(ctrl, MenuStrip))
                         .Text = GetText(CType(.Tag, TextResourceKeys))
-                        Dim mi As MenuItem
+                        Dim mi As ToolStripItem
                         For Each mi In .Items
                             mi.Text = GetText(CType(mi.Tag, TextResourceKeys))
                         Next
