@@ -158,6 +158,8 @@ Namespace Utilitys
 
       Loop While (di Is Nothing) AndAlso (count <= createTryCount)
 
+      If di Is Nothing Then ret = ""
+
       Return ret
 
     End Function
