@@ -114,7 +114,7 @@ Namespace Utilitys
                         temp = temp.Insert(i, "０")
                     Else
                         Dim c() As Char = temp.ToCharArray(i, 1)
-                        c(0) = Chr(Asc(c(0)) + 1)
+                        c(0) = ChrW(AscW(c(0)) + 1)
                         temp = temp.Remove(i, 1)
                         temp = temp.Insert(i, c(0).ToString)
                         Exit For
