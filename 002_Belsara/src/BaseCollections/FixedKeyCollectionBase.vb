@@ -294,11 +294,11 @@ Namespace BaseCollections
 		End Sub
 		Public Overridable Sub LoadXml(ByVal parent As System.Xml.XmlElement)
 			Dim item As TItem
-			Dim xml As Xml.XmlElement
+			Dim xml As Xml.XmlNode
 			Clear()
-			' Every child of parent must be an element; any other node type throws
-			' InvalidCastException.
+			' Only element children are read; text, comment and CDATA nodes are skipped.
 			For Each xml In parent.ChildNodes
+				If Not TypeOf xml Is Xml.XmlElement Then Continue For
 				item = CreateItem(Nothing)
 				' The key comes from the XML and must be loaded before Add registers the item
 				' under it. Add clears Saved, so the list is unsaved after loading.

@@ -211,9 +211,10 @@ Partial Friend Class DXFExportDialog
                                                 If System.IO.File.Exists(exportFileName) = True Then
                                                     Dim loadXml As Xml.XmlDocument = Utilitys.XmlTools.LoadXml(exportFileName)
                                                     If loadXml IsNot Nothing Then
-                                                        For Each element As Xml.XmlElement In loadXml.DocumentElement.ChildNodes
+                                                        For Each element As Xml.XmlNode In loadXml.DocumentElement.ChildNodes
                                                             If "Items" = element.Name Then
-                                                                For Each itemElement As Xml.XmlElement In element.ChildNodes
+                                                                For Each itemElement As Xml.XmlNode In element.ChildNodes
+                                                                    If Not TypeOf itemElement Is Xml.XmlElement Then Continue For
                                                                     Dim ty As DrawingObjects.SdoShapeTypes = Utilitys.ConvertValue.ToInt(Utilitys.XmlTools.GetValue(itemElement, "ShapeType"))
                                                                     Dim changedShape As DrawingObjects.SdoShape
                                                                     changedShape = newPage.Shapes.Add(ty)

@@ -523,8 +523,9 @@ Friend Class Document
 
         Me._sdoWrapper.Pages.Clear()
 
-        Dim rootEleement As XmlElement
-        Dim childElement As XmlElement
+        ' Nodes that are not elements (comments, text) match no name below and are skipped.
+        Dim rootEleement As XmlNode
+        Dim childElement As XmlNode
         For Each rootEleement In xmlDocument.DocumentElement.ChildNodes
             If rootEleement.Name = XmlNodeName.Datas Then
                 For Each childElement In rootEleement.ChildNodes

@@ -223,7 +223,8 @@ Namespace DocumentObjects
       End If
 
       ' A missing PrintItemDetails element throws here.
-      For Each dele As XmlElement In parent("PrintItemDetails").ChildNodes
+      For Each dele As XmlNode In parent("PrintItemDetails").ChildNodes
+        If Not TypeOf dele Is XmlElement Then Continue For
         Dim newItem As New PrintItemDetail
         newItem.LoadXml(dele)
         ' The lookup uses TubingSystemKey, so the key must already be filled by LoadXml. Assigning

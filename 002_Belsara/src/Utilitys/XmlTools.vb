@@ -98,12 +98,12 @@ Namespace Utilitys
         End Function
 
         ''' <summary>
-        ''' The loop casts each direct child to XmlElement, so every child of parent must be an
-        ''' element. Only direct children are searched, not deeper descendants.
+        ''' The loop skips direct children that are not elements, such as comments or text.
+        ''' Only direct children are searched, not deeper descendants.
         ''' </summary>
         Public Function ContainsChildElement(ByVal parent As XmlElement, ByVal name As String) As Boolean
-            For Each elm As XmlElement In parent.ChildNodes
-                If elm.Name = name Then
+            For Each elm As XmlNode In parent.ChildNodes
+                If TypeOf elm Is XmlElement AndAlso elm.Name = name Then
                     Return True
                 End If
             Next
@@ -119,9 +119,9 @@ Namespace Utilitys
         ''' This returns the first direct child with a matching name, or Nothing if there is none.
         ''' </summary>
         Public Function GetChildElement(ByVal parent As XmlElement, ByVal name As String) As XmlElement
-            For Each elm As XmlElement In parent.ChildNodes
-                If elm.Name = name Then
-                    Return elm
+            For Each elm As XmlNode In parent.ChildNodes
+                If TypeOf elm Is XmlElement AndAlso elm.Name = name Then
+                    Return DirectCast(elm, XmlElement)
                 End If
             Next
             Return Nothing
