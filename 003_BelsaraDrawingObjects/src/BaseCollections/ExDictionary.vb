@@ -78,8 +78,8 @@ Namespace BaseCollections
 		''' Keys must be unique. Dictionary.Add throws on a key that is already present.
 		''' </summary>
 		Public Overridable Sub Add(key As TKey, value As TValue)
-			_items.Add(key)
 			_keyItems.Add(key, value)
+			_items.Add(key)
 		End Sub
 
 		Default Public Overridable Property Item(key As TKey) As TValue
@@ -87,6 +87,7 @@ Namespace BaseCollections
 				Return _keyItems.Item(key)
 			End Get
 			Set(value As TValue)
+				If Not _keyItems.ContainsKey(key) Then _items.Add(key)
 				_keyItems.Item(key) = value
 			End Set
 		End Property
