@@ -127,9 +127,9 @@ Namespace BaseCollections
 
 #Region " Add "
 		Protected Overridable Sub Add(ByVal item As TItem)
-			items.Add(item)
 			' A key already in the dictionary throws ArgumentException.
 			keyItems.Add(item.Key, item)
+			items.Add(item)
 			_saved = False
 			OnChanged(New EventArgs)
 		End Sub
@@ -272,10 +272,11 @@ Namespace BaseCollections
 
 #Region " Clone / Import / LoadXml / AppendXml "
 		Public Overridable Function Clone() As TCollection
-			' MemberwiseClone copies the Changed handler list, so the clone also notifies the
-			' original's subscribers. CreateObjects gives the clone its own containers before
-			' items are copied in.
+			' MemberwiseClone copies the Changed handler list, which is cleared so the clone does
+			' not notify the original's subscribers. CreateObjects gives the clone its own
+			' containers before items are copied in.
 			Dim newList As TCollection = MemberwiseClone()
+			DirectCast(newList, FixedKeyCollectionBase(Of TCollection, TKey, TItem)).ChangedEvent = Nothing
 			newList.CreateObjects()
 			newList.Import(Me)
 			Return newList

@@ -128,9 +128,9 @@ Namespace BaseCollections
 		End Sub
 
 		Protected Overridable Overloads Sub Add(item As TItem)
-			_items.Add(item)
 			' The key must not be in the collection yet.
 			_keyItems.Add(item.Key, item)
+			_items.Add(item)
 			_saved = False
 
 			OnChanged(New EventArgs())
@@ -294,6 +294,7 @@ Namespace BaseCollections
 			Dim ret As TCollection
 
 			ret = CType(Me.MemberwiseClone, TCollection)
+			DirectCast(ret, FixedKeyCollectionBase(Of TCollection, TKey, TItem)).ChangedEvent = Nothing
 			' MemberwiseClone shares the list and dictionary with the original. New ones are
 			' created here before the import fills them.
 			ret.CreateObjects()
