@@ -445,7 +445,7 @@ Public Class DirectDXFStream
           data = reader.ReadLine                                          'グループコードの読込
           groupCode = Utilitys.ConvertValue.ToInt(data)
         End If
-        position = Convert.ToInt64((fileStream.Position * 128) / fileLength * 100)   '位置の計算
+        position = Convert.ToInt64(fileStream.Position / fileLength * 100)   '位置の計算
         If position <> beforeProgress Then
           beforeProgress = position
           RaiseEvent Progress(Me, New SdoProgressEventArgs(beforeProgress))
