@@ -191,6 +191,7 @@ Partial Public Class DirectDXFforPage
             End Select
             shape.PinType = SdoShapePinTypes.CenterTop
         End If
+        shape.Angle = SdoMath.Degrees(angle)
         shape.Refresh()
         _loadDataRangeRect.AddMaxMin(shape.RectRegion)
     End Sub
@@ -349,7 +350,7 @@ Partial Public Class DirectDXFforPage
         Dim specialCharacter As String = ""
         If multiTexts.Substring(position, 1) = "\" Then
             isSpecialCharacter = True
-            Select Case multiTexts.Substring(position + 1, 1)
+            Select Case Mid$(multiTexts, position + 2, 1)
                 Case "O", "o", "~", "S", "s"
                     position += 1
                 Case "\"
