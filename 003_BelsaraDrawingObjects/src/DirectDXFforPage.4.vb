@@ -62,11 +62,11 @@ Partial Public Class DirectDXFforPage
                 ' Append 2, 3 and so on until the name is free. For example, if "ROMAN" and
                 ' "ROMAN2" exist, the result is "ROMAN3". The counter starts at 2, so a plain
                 ' clash never gives "ROMAN1".
-                While nameList.ContainsKey(AddStyleOfText)
+                While nameList.ContainsKey(UCase(AddStyleOfText))
                     AddStyleOfText = originalName & CStr(nameIndex)
                     nameIndex = nameIndex + 1
                 End While
-                Call nameList.Add(AddStyleOfText, 0)
+                Call nameList.Add(UCase(AddStyleOfText), 0)
 
                 ' Add
                 .DirectDXF.Items.SelectedIndex = pStyleIndex
