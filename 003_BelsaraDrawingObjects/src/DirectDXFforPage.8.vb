@@ -148,9 +148,9 @@ Partial Public Class DirectDXFforPage
       Dim saveImageName As String = "Image" & CInt(imageShape.Key).ToString & ".png"
       Dim saveImagePath As String = System.IO.Path.Combine(saveImageDir, saveImageName)
 
-      Dim image As New Bitmap(imageShape.Image)
-      image.Save(saveImagePath, System.Drawing.Imaging.ImageFormat.Png)
-      image.Dispose()
+      Using image As New Bitmap(imageShape.Image)
+        image.Save(saveImagePath, System.Drawing.Imaging.ImageFormat.Png)
+      End Using
       ' The returned path is relative to the drawing, e.g. "plan.files\Image3.png", and is the
       ' name IMAGEDEF records.
       ret = System.IO.Path.Combine(fileTitleFiles, saveImageName)
