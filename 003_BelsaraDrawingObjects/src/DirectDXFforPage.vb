@@ -241,7 +241,7 @@ Partial Public Class DirectDXFforPage
                 ' Start after the section header item.
                 endSecPos += 1
 
-                For idex = endSecPos To directDXF.Items.Count
+                For idex = endSecPos To directDXF.Items.Count - 1
                     ' Share of the item list reached, e.g. item 50 of 200 reports 25.
                     RaiseEvent Progress(Me, New SdoProgressEventArgs(Convert.ToInt32((idex / directDXF.Items.Count) * 100)))
 
@@ -434,8 +434,8 @@ Partial Public Class DirectDXFforPage
                     If lineTypeName = "BYLAYER" Then
                         ' ブロック定義元のレイヤー線プロパティ
                         lineStyle = CType(layerObj.Tag, DirectDXFLayerDatas).LineStyle
-                    ElseIf _loadDataLineTypes.ContainsKey(blockLineType) Then
-                        lineStyle = _loadDataLineTypes(blockLineType)
+                    ElseIf _loadDataLineTypes.ContainsKey(lineTypeName) Then
+                        lineStyle = _loadDataLineTypes(lineTypeName)
                     Else
                         lineStyle = Drawing2D.DashStyle.Solid
                     End If
@@ -506,7 +506,7 @@ Partial Public Class DirectDXFforPage
                         color = CType(layerObj.Tag, DirectDXFLayerDatas).Color
                     Else
                         ' ブロック内のオブジェクトの色プロパティ
-                        color = directDXF.GetColor(blockColorIndex)
+                        color = directDXF.GetColor(colorIndex)
                     End If
                 Case DirectDXFConstants.DXFColorIndexEnum.Color_BYLAYER
                     ' ブロック自分のレイヤーのデータを使用する
@@ -549,7 +549,7 @@ Partial Public Class DirectDXFforPage
     Protected Function GetBlockLayerObj(ByVal items As DirectDXFStreamItems) As SdoLayer
         Dim blockLayerObj As SdoLayer = Nothing
         blockLayerObj = _layers.ItemOfText(items.GetValueData(8, 0))
-        If blockLayerObj Is Nothing Then blockLayerObj = _loadDataDefaultLayerObj
+        If blockLayerObj Is Nothing OrElse blockLayerObj.Tag Is Nothing Then blockLayerObj = _loadDataDefaultLayerObj
         Return blockLayerObj
     End Function
 
@@ -842,8 +842,8 @@ Partial Public Class DirectDXFforPage
             wScaleY = wScaleY * insertScaleY
 
             ' 座標、スケール、角度を変換　ブロック内の補正
-            wX = blockBaseX + wX * wScaleX
-            wY = blockBaseY + wY * wScaleY
+            wX = blockBaseX + wX * insertScaleX
+            wY = blockBaseY + wY * insertScaleY
 
             If insertAngle <> 0 Then
                 ' BLOCKの回転
