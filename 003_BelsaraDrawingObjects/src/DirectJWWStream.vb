@@ -132,13 +132,15 @@ Public Class DirectJWWStream
     ''' JWW図面の情報をロード
     ''' </summary>
     Protected Function ReadHeaderTop(ByVal fileNumber As Integer, ByRef header As DirectJWWHeader) As Boolean
-        ' The signature is the first 8 bytes. Without it the version is not read here, so the
-        ' check below sees whatever JwDataVersion already held.
+        ' The signature is the first 8 bytes. Without it the version is not read here, and
+        ' False is returned.
         Dim str As String = Space(8)
         Me.FileGetString(fileNumber, str)
         If str = "JwwData." Then
             Me.FileGetInteger(fileNumber, header.JwDataVersion)
             header.strMemo = Me.GetText(fileNumber)
+        Else
+            Return False
         End If
 
         ' Only versions 351, 420 and 600 or later are accepted. Any other value returns False,
@@ -425,7 +427,10 @@ Public Class DirectJWWStream
                 FileGetInteger(fileNumber, jwwDataFile.DrawData.ListData(n).Reffered)
                 FileGetInteger(fileNumber, jwwDataFile.DrawData.ListData(n).Time)
                 jwwDataFile.DrawData.ListData(n).Name = GetText(fileNumber)
-                Call ReadDataSet(fileNumber, jwwDataFile.Header.JwDataVersion, jwwDataFile.DrawData.ListData(n).DataSetList)
+                If Not ReadDataSet(fileNumber, jwwDataFile.Header.JwDataVersion, jwwDataFile.DrawData.ListData(n).DataSetList) Then
+                    isOk = False
+                    Exit Function
+                End If
 
                 ' Number sizes ListIndex below, so it is capped at the file length to keep a
                 ' corrupt value from growing that array without bound.
@@ -861,7 +866,7 @@ Public Class DirectJWWStream
     ''' 進捗状況変化でイベントを発生
     ''' </summary>
     Protected Sub SetProgressValue(ByVal fileNumber As Integer)
-        Dim value As Integer = Convert.ToInt64(Loc(fileNumber) * &H80 / _fileByteCount * 100)
+        Dim value As Integer = Convert.ToInt64(Loc(fileNumber) / _fileByteCount * 100)
         ' This is raised after every single field read, so Progress handlers run very often
         ' and on the thread doing the load.
         RaiseEvent Progress(Me, New SdoProgressEventArgs(value))
