@@ -963,7 +963,7 @@ Partial Public Class DirectJWWforPage
         Dim delFlg As Boolean = False
         Dim valueFlag As Integer
 
-        If textData.Text.Substring(position, 1) = "^" Then
+        If textData.Text.Substring(position, 1) = "^" AndAlso position + 1 < textData.Text.Length Then
             ' 制御文字開始を検出
             If _controlCharacter OrElse textData.Text.Substring(position + 1, 1) = "^" Then
                 Select Case textData.Text.Substring(position + 1, 1)
@@ -1033,7 +1033,7 @@ Partial Public Class DirectJWWforPage
                             position += 1
                         End If
                     Case "m"
-                        If textData.Text.Length = position + 1 Then
+                        If textData.Text.Length = position + 2 Then
                             delFlg = True
                         End If
                 End Select
@@ -1943,6 +1943,9 @@ Partial Public Class DirectJWWforPage
             DrawObject = objControl
 
             If TypeName(objControl) <> "PrintDocument" Then
+                If DrawGraphics IsNot Nothing Then
+                    DrawGraphics.Dispose()
+                End If
                 DrawGraphics = objControl.CreateGraphics()
                 DpiX = DrawGraphics.DpiX
                 DpiY = DrawGraphics.DpiY
