@@ -637,6 +637,7 @@ Public Class SdoRoot
 
     Protected _environmentColors As SdoEnvironmentColors            ' カラー
     Protected _paperHeaderFont As Font = Nothing                    ' 用紙のヘッダーフォント
+    Private _defaultPaperHeaderFont As Font = Nothing               ' 既定のヘッダーフォント
 
     Protected _maxUndoCount As Integer = 50                           ' アンドウバッファ数
     Protected _defaultTextFontHeight As Single = 150.0F
@@ -657,7 +658,8 @@ Public Class SdoRoot
         Me._environmentColors.PaperHeader = Color.Black
 
         ' ヘッダーのフォント
-        Me._paperHeaderFont = New Font("MS UI Gothic", 9)
+        Me._defaultPaperHeaderFont = New Font("MS UI Gothic", 9)
+        Me._paperHeaderFont = Me._defaultPaperHeaderFont
 
         Me._pages = New SdoPages(Me)
 
@@ -693,6 +695,10 @@ Public Class SdoRoot
         If disposing = True Then
             Me._pages.Dispose()
             Me._clipboardPage.Dispose()
+            If Not Me._defaultPaperHeaderFont Is Nothing Then
+                Me._defaultPaperHeaderFont.Dispose()
+                Me._defaultPaperHeaderFont = Nothing
+            End If
         End If
         Me._pages = Nothing
         Me._clipboardPage = Nothing
