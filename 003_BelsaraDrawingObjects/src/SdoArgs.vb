@@ -89,6 +89,7 @@ Public Class SdoShapeDrawArgs
     Me.StartingPointDraw = d.StartingPointDraw
     Me.FunctionPointsDraw = d.FunctionPointsDraw
     Me.PaperColorRightDarkMode = d.PaperColorRightDarkMode
+    Me.Monochrome = d.Monochrome
   End Sub
   ''' <summary>
   ''' Initializes a new instance of the <see cref="SdoShapeDrawArgs" /> class.
@@ -217,7 +218,7 @@ Public Class SdoShapeSelectionDrawArgs
   ''' <param name="editHandleLockedBrash">The edit handle locked brash.</param>
   Public Sub New(ByVal d As SdoShapeDrawArgs, ByVal shapeDrawArgs As SdoShapeDrawArgs, ByVal drawPenOfBase As Pen, ByVal drawPen As Pen, ByVal regionBrush As Brush, ByVal editHandleOuterPen As Pen, ByVal editHandlePinPen As Pen, ByVal editHandleMovePen As Pen, ByVal editHandleNormalPen As Pen, ByVal editHandleLockedBrash As Brush)
     Me.Graphics = d.Graphics
-    Me.ShapeDrawArgs = d
+    Me.ShapeDrawArgs = shapeDrawArgs
     ' The pens and brushes passed in belong to this instance from now on. Dispose disposes each
     ' one that is not Nothing.
     Me.DrawPen = drawPen
