@@ -41,10 +41,15 @@ Public MustInherit Class SdoDrawArgs
     Graphics = d.Graphics
     ' The pens and brushes are shared with d, so disposing either instance disposes them for
     ' both.
+    ConnectPointClearBrash.Dispose()
     ConnectPointClearBrash = d.ConnectPointClearBrash
+    ConnectPointDrawPen.Dispose()
     ConnectPointDrawPen = d.ConnectPointDrawPen
+    ConnectPointFillBrash.Dispose()
     ConnectPointFillBrash = d.ConnectPointFillBrash
+    LocationPointDrawPen.Dispose()
     LocationPointDrawPen = d.LocationPointDrawPen
+    LocationPointFillBrash.Dispose()
     LocationPointFillBrash = d.LocationPointFillBrash
   End Sub
 
