@@ -163,7 +163,8 @@ Public Structure SdoFunctionPoints
   Public Overloads Sub Add(ByVal type As SdoFunctionPointTypes, ByVal x As Double, ByVal y As Double, _
    Optional ByVal height As Double = 0, Optional ByVal pageLink As Boolean = False, Optional ByVal tag As String = "")
     AddAllocate()
-    ' Fields are written directly into slot Count of the buffer.
+    ' Slot Count is reset, then its fields are written directly into the buffer.
+    Item(Count) = New SdoFunctionPoint()
     With Item(Count)
       .Type = type
       .Location.X = x
