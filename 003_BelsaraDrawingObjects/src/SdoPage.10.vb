@@ -103,12 +103,12 @@ Partial Public Class SdoPage
 						shape.Import(deserialize, True)
 						Me._selection.Remove(shapeKey)
 						item.ShapeSerializeDatas = memory
-						item.ShapePrevKey = prevShapeKey
 						If Not prevKeys.ContainsKey(shape) Then
 							prevKeys.Add(shape, item.ShapePrevKey)
 						Else
 							prevKeys(shape) = item.ShapePrevKey
 						End If
+						item.ShapePrevKey = prevShapeKey
 						restoredShapes.Add(shape)
 				End Select
 			Else
@@ -229,12 +229,12 @@ Partial Public Class SdoPage
 						shape.Import(deserialize, True)
 						Me._selection.Remove(shapeKey)
 						item.ShapeSerializeDatas = memory
-						item.ShapePrevKey = prevShapeKey
 						If Not prevKeys.ContainsKey(shape) Then
 							prevKeys.Add(shape, item.ShapePrevKey)
 						Else
 							prevKeys(shape) = item.ShapePrevKey
 						End If
+						item.ShapePrevKey = prevShapeKey
 						restoredShapes.Add(shape)
 				End Select
 
