@@ -156,7 +156,9 @@ Partial Public Class SdoPage
         ' ActiveItem is reassigned only after the draw above. Moving it earlier would make the
         ' view-location import read from this page itself.
         _ownerCollection.ActiveItem = Me
-        _windowPanel.Visible = True
+        If Not _windowPanel Is Nothing Then
+            _windowPanel.Visible = True
+        End If
         RaiseEvent ActionModeChanged(Me, New EventArgs)
         RaiseEvent ZoomChanged(Me, New EventArgs)
         _activating = False
