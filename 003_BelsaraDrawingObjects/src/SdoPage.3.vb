@@ -282,16 +282,16 @@ Partial Public Class SdoPage
 
     ''' <summary>
     ''' Copies _zoom directly instead of calling SetZoom, so there is no redraw, no scroll-bar
-    ''' update and no ZoomChanged. Left and top are clamped using this page's scale before width
-    ''' and height are copied, which are not clamped.
+    ''' update and no ZoomChanged. Width and height, which are not clamped, are copied first, so
+    ''' left and top are clamped using the imported scale.
     ''' </summary>
     Public Sub ImportViewLocation(ByVal sourceItem As SdoPage)
         With sourceItem
             _zoom = ._zoom
-            ScreenViewWorldLeft = .ScreenGraphics.ViewWorldLeft
-            ScreenViewWorldTop = .ScreenGraphics.ViewWorldTop
             ScreenViewWorldWidth = .ScreenGraphics.ViewWorldWidth
             ScreenViewWorldHeight = .ScreenGraphics.ViewWorldHeight
+            ScreenViewWorldLeft = .ScreenGraphics.ViewWorldLeft
+            ScreenViewWorldTop = .ScreenGraphics.ViewWorldTop
         End With
     End Sub
 
@@ -531,7 +531,7 @@ Partial Public Class SdoPage
         Dim graphics As SdoGraphics = d.Graphics
         Dim lineColor As Color
         Dim gridOrigin As SdoPoint
-        Dim penWidth As Single = 1.0F
+        Dim penWidth As Single = CSng(_gridLineWidth)
         lineColor = If(d.Monochrome, SdoTools.ConvGrayScaleColor(_gridLineColor), _gridLineColor)
         pen = New Pen(lineColor, penWidth)
         pen.DashStyle = _gridLineStyle
@@ -595,6 +595,7 @@ Partial Public Class SdoPage
                 index -= 1
             Loop
         End If
+        pen.Dispose()
     End Sub
 
     ''' <summary>
