@@ -119,7 +119,7 @@ Partial Public Class SdoPage
                         If (shape.NonSnapFlags And SdoShapeNonSnapFlags.端点) = 0 Then
                             ' With two or more points, Step Count-1 visits only the first and
                             ' last index. For example, 5 points give indices 0 and 4.
-                            For idx = 0 To shape.WorkDatas.Count - 1 Step shape.WorkDatas.Count - 1
+                            For idx = 0 To shape.WorkDatas.Count - 1 Step Math.Max(1, shape.WorkDatas.Count - 1)
                                 ' Snapポイント追加(端点)
                                 connectPointSearchData.SearchPoint = shape.WorkDatas.Item(idx)
                                 connectPointSearchData.SearchPoint.Offset(moveX, moveY)

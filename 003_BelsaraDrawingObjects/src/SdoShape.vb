@@ -1686,7 +1686,7 @@ Public MustInherit Class SdoShape
                 With Me.WorkDatas
                     ' Splines and arcs test only their first and last points. With 10 points,
                     ' that is 0 and 9.
-                    For i = 0 To .Count - 1 Step .Count - 1
+                    For i = 0 To .Count - 1 Step Math.Max(1, .Count - 1)
                         If SdoTools.PointInRect(searchRect, .Item(i).X, .Item(i).Y) Then
                             foundPoint = .Item(i)
                             ret = True
@@ -2026,7 +2026,7 @@ Public MustInherit Class SdoShape
                 End With
             Case SdoShapeTypes.スプライン, SdoShapeTypes.円弧
                 With Me.WorkDatas
-                    For ii = 0 To .Count - 1 Step .Count - 1
+                    For ii = 0 To .Count - 1 Step Math.Max(1, .Count - 1)
                         If SdoTools.PointInRect(searchRect, .Item(ii).X, .Item(ii).Y) Then
                             If SdoTools.PointOnLine(.Item(ii), searchStartP, extendP) Then
                                 foundPoint = .Item(ii)
