@@ -970,6 +970,8 @@ Partial Public Class SdoPage
                         Else
                             _shapes.Remove(parentShape.Key, True)
                         End If
+                    Else
+                        _activeActionShapes.Remove(_activeActionShape, True)
                     End If
                 Else
                     _activeActionShapes.Remove(_activeActionShape, True)
