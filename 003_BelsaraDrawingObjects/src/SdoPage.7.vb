@@ -103,6 +103,7 @@ Partial Public Class SdoPage
                 Dim p As New Pen(Color.Black, 0.0F)
                 p.DashStyle = Drawing2D.DashStyle.Dot
                 Me._screenGraphics.DrawRectangle(p, Me._actionMouseMoveLocation.X, Me._actionMouseMoveLocation.Y, Me._actionMouseMoveLocation.X + text.TextFontHeight * 10, Me._actionMouseMoveLocation.Y + text.TextFontHeight)
+                p.Dispose()
                 Me._windowPictureBox.Refresh()
 
                 Dim buffer As SdoUndoBuffer = Me._undoBuffers.Create
@@ -200,13 +201,13 @@ Partial Public Class SdoPage
             Else
                 ' The first existing location point is removed, so a left click that misses
                 ' moves the location point instead of adding a second one.
+                Dim buffer1 As SdoUndoBuffer = Me._undoBuffers.Add
+                If Not buffer1 Is Nothing Then buffer1.AddShape(SdoUndoActionTypes.Edit, shape.Key, True)
+
                 Dim index As Integer = shape.FunctionPointFirstIndex(SdoFunctionPointTypes.LocationPoint)
                 If index >= 0 Then
                     shape.FunctionPoints.Remove(index)
                 End If
-
-                Dim buffer1 As SdoUndoBuffer = Me._undoBuffers.Add
-                If Not buffer1 Is Nothing Then buffer1.AddShape(SdoUndoActionTypes.Edit, shape.Key, True)
                 shape.FunctionPoints.Add(SdoFunctionPointTypes.LocationPoint, Me._actionMouseMoveLocation.X, Me._actionMouseMoveLocation.Y, 0, False, "")
                 shape.Refresh()
                 Me.Draw()
