@@ -336,10 +336,10 @@ Partial Public Class SdoPage
                         ' A zero side is replaced by one device unit, so the step computed from it
                         ' is never zero.
                         If firstPasteRectSize.Width = 0 Then
-                            firstPasteRectSize.Width = _screenGraphics.GetDeviceWidth(1)
+                            firstPasteRectSize.Width = _screenGraphics.GetWorldWidth(1)
                         End If
                         If firstPasteRectSize.Height = 0 Then
-                            firstPasteRectSize.Height = _screenGraphics.GetDeviceHeight(1)
+                            firstPasteRectSize.Height = _screenGraphics.GetWorldHeight(1)
                         End If
 
                         'X座標
