@@ -542,7 +542,7 @@ Public Class SdoPoints
     Next
     ' The closing segment runs from the last point back to the first; with one point it has zero
     ' length.
-    If (close) Then
+    If (close AndAlso (_count > 0)) Then
       lines.Add(New SdoLine((Me.Item(_count - 1)), (Me.Item(0))))
     End If
 
