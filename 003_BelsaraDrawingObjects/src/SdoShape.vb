@@ -409,7 +409,7 @@ Public MustInherit Class SdoShape
         End Get
         Set(ByVal value As Double)
             With Me
-                If .ShapeType = SdoShapeTypes.円弧 AndAlso .Vertexes.Count >= 1 Then
+                If .ShapeType = SdoShapeTypes.円弧 AndAlso .Vertexes.Count >= 2 Then
                     .Vertexes.Item(1) = SdoTools.GetCircleOnPoint(.Center, .Radius, value)
                 End If
             End With
@@ -832,6 +832,7 @@ Public MustInherit Class SdoShape
                 Dim path As New GraphicsPath
                 path.AddPolygon(devicePoints)
                 ret = New Region(path)
+                path.Dispose()
                 Dim i As Integer
                 Dim childPath As GraphicsPath
                 Dim childPoints As Point()
@@ -842,6 +843,7 @@ Public MustInherit Class SdoShape
                     childPoints = g.GetDevicePoints(Me.WorkDataChilds(i))
                     childPath.AddPolygon(childPoints)
                     ret.Xor(childPath)
+                    childPath.Dispose()
                 Next i
             End If
         End If
@@ -2570,6 +2572,7 @@ Exit_Proc:
                     OrElse Not .ParentAsync _
                     OrElse ignoreSync Then
                         ._angleRadians = -._angleRadians
+                        ._angle = SdoMath.RepairDegrees(-._angle)
                         Select Case ._pinType
                             Case SdoShapePinTypes.LeftTop
                                 ._pinType = SdoShapePinTypes.RightTop
@@ -2638,6 +2641,7 @@ Exit_Proc:
                     OrElse Not .ParentAsync _
                     OrElse ignoreSync Then
                         ._angleRadians = -._angleRadians
+                        ._angle = SdoMath.RepairDegrees(-._angle)
                         Select Case ._pinType
                             Case SdoShapePinTypes.LeftTop
                                 ._pinType = SdoShapePinTypes.LeftBottom
