@@ -159,6 +159,7 @@ Partial Public Class SdoShapeSelection
 			' ......................
 			' 実体化
 			retValue = currentShape
+			Exit For
 		Next
 		' .....................
 		' Return
@@ -365,8 +366,8 @@ Partial Public Class SdoShapeSelection
 			With currentShape
 				If .MoveLocked Then Continue For
 				Dim failed As Boolean = False
-				' Only root-level shapes are moved; a child moves with its parent.
-				If .ParentShapeKey = SdoShapeKeys.None Then
+				' Root-level shapes and independently selected children are moved; other children move with their parent.
+				If .ParentShapeKey = SdoShapeKeys.None OrElse IsIndependentSelect(currentShape) Then
 					' ....................
 					' 親座標はそのまま
 				Else
