@@ -1090,8 +1090,8 @@ Public Class SdoShapes
                                         End If
 
                                         workLineEnd += 1
-                                        pi1 += 1
                                     End If
+                                    pi1 += 1
                                 Next
                         End Select
                     End If
@@ -1557,7 +1557,6 @@ Public Class SdoShapes
                                                 pointArea(i0) = SdoTools.GetPolygonArea(pointDic(i0))
                                                 If pointArea(i0) > -0.00000001 AndAlso pointArea(i0) < +0.00000001 Then
                                                     pointDic(i0).Clear()
-                                                    Exit For
                                                 End If
                                             End If
                                         Next
@@ -2672,6 +2671,8 @@ Public Class SdoShapes
                     End If
                 End If
             Next
+            pen.Dispose()
+            brush.Dispose()
         End With
     End Sub
 
@@ -2734,10 +2735,14 @@ Public Class SdoShapes
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub RefreshSelectionByLayerChanged()
+        Dim removeShapes As List(Of SdoShape) = New List(Of SdoShape)
         For Each shape As SdoShape In Selection
-            If Me.Contains(shape) AndAlso shape.Layer.CanEdit Then
-                Selection.Remove(shape)
+            If Me.Contains(shape) AndAlso Not shape.Layer.CanEdit Then
+                removeShapes.Add(shape)
             End If
+        Next
+        For Each shape As SdoShape In removeShapes
+            Selection.Remove(shape)
         Next
     End Sub
 
