@@ -57,6 +57,7 @@ Public Class SdoStartingPointShape
 			g.DrawEllipse(pen, .Center.X - width, .Center.Y - width, .Center.X + width, .Center.Y + width)
 			width = 200
 			g.DrawEllipse(pen, .Center.X - width, .Center.Y - width, .Center.X + width, .Center.Y + width)
+			pen.Dispose()
 		End With
 	End Sub
 	'**************************************************************************************************
