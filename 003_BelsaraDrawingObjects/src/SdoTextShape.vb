@@ -263,7 +263,7 @@ Public Class SdoTextShape
 							textPos.Y = Me.Height
 						End If
 					Case Else
-						textPos.Y = Me.Height + Me.TextMarginTop
+						textPos.Y = Me.Height - Me.TextMarginTop
 				End Select
 				' Columns run right to left. Example: Width 100, TextMarginLeft 5 and
 				' TextFontHeight 20 put column 0 at X 75 and column 1 at X 55 from pos.
@@ -281,8 +281,11 @@ Public Class SdoTextShape
 					g.Device.DrawString(rowText, fnt, textBrush, 0.0F, 0.0F, sf)
 					g.Device.ResetTransform()
 				End If
+				sf.Dispose()
 			End If
 		Next
+		fnt.Dispose()
+		textBrush.Dispose()
 
 		' Drawn after the text so the leader lies on top. Color.Empty means no leader.
 		If Me.TextDrawerLineColor <> Color.Empty Then Me.DrawTextDrawerLine(d)
@@ -338,6 +341,7 @@ Public Class SdoTextShape
 					If Me.TextDrawerLineTipType = SdoTextDrawerLineTipTypes.FillArrow Then
 						Dim fillBrush As New SolidBrush(linePen.Color)
 						d.Graphics.FillPolygon(fillBrush, pts)
+						fillBrush.Dispose()
 						d.Graphics.DrawLine(linePen, pts.Item(1), pts.Item(2))
 					End If
 					d.Graphics.DrawLine(linePen, pts.Item(0), pts.Item(1))
@@ -642,7 +646,7 @@ Public Class SdoTextShape
 			Else
 				If Me.TextDrawerLineColor <> Color.Empty Then
 					With Me.TextDrawerLinePoints
-						If .Count >= 1 AndAlso SdoTools.LineInRect(searchRectOptimize, .Item(0), .Item(1)) Then ret = True
+						If .Count >= 2 AndAlso SdoTools.LineInRect(searchRectOptimize, .Item(0), .Item(1)) Then ret = True
 					End With
 				End If
 			End If
@@ -1045,7 +1049,7 @@ Public Class SdoTextShape
 		Me.TextDrawerLineWidth = XmlTools.GetAttributeValueSingle(parent, "TextDrawerLineWidth", provider)
 		Me.TextDrawerLineType = CType(XmlTools.GetAttributeValueByte(parent, "TextDrawerLineType"), SdoTextDrawerLineTypes)
 		Me.TextDrawerLineTipType = CType(XmlTools.GetAttributeValueByte(parent, "TextDrawerLineTipType"), SdoTextDrawerLineTipTypes)
-		Me.TextDrawerLineSize = XmlTools.GetAttributeValueShort(parent, "TextDrawerLineSize")
+		Me.TextDrawerLineSize = XmlTools.GetAttributeValueSingle(parent, "TextDrawerLineSize", provider)
 		Me.TextDrawerLineAngle = XmlTools.GetAttributeValueDouble(parent, "TextDrawerLineAngle", provider)
 		Me.TextDrawerLinePoints.Clear()
 		If XmlTools.ContainsChildElement(parent, "TextDrawerLinePoints") Then
