@@ -362,21 +362,21 @@ Namespace Utilitys
 			l = (max + min) \ 2
 			val = max - min
 			If Not val = 0 Then
-				If (max + min) <= 1 Then
-					s = val \ (max + min)
+				If (max + min) <= 255 Then
+					s = (val * 255) \ (max + min)
 				Else
-					s = val \ (2 - (max + min))
+					s = (val * 255) \ (510 - (max + min))
 				End If
 				If r = max Then
-					h = (g - b) \ val
+					h = (g - b)
 				ElseIf g = max Then
-					h = 2 + (b - r) \ val
+					h = 2 * val + (b - r)
 				ElseIf b = max Then
-					h = 4 + (r - g) \ val
+					h = 4 * val + (r - g)
 				End If
-				h *= 60
+				h = (h * 60) \ val
 				If h < 0 Then h += 360
-				h = (h * 360) \ 256
+				h = (h * 256) \ 360
 			End If
 			h = h And &HFF
 			s = s And &HFF
