@@ -142,7 +142,7 @@ Namespace Utilitys
 					Else
 						Dim sgl1 As Char()
 						sgl1 = crcNum.ToCharArray(k, 1)
-						sgl1(0) = Chr(Asc(sgl1(0)) + 1)
+						sgl1(0) = ChrW(AscW(sgl1(0)) + 1)
 						crcNum = crcNum.Remove(k, 1)
 						crcNum = crcNum.Insert(k, sgl1(0).ToString)
 						Exit For
