@@ -259,9 +259,9 @@ Public Structure SdoFunctionPoints
 
     Dim e As XmlElement
     For Each child As XmlNode In parent.ChildNodes
-      ' Every child node must be an element; elements not named Item are skipped.
-      e = DirectCast(child, XmlElement)
-      If (e.Name = "Item") Then
+      ' Nodes that are not elements, and elements not named Item, are skipped.
+      e = TryCast(child, XmlElement)
+      If (e IsNot Nothing AndAlso e.Name = "Item") Then
         Me.Add(New SdoFunctionPoint(e, provider))
       End If
     Next

@@ -558,10 +558,9 @@ Public Class SdoPoints
 
     Dim e As XmlElement
     For Each child As XmlNode In parent.ChildNodes
-      ' Every child node is cast to an element, so the parent must hold only elements. Elements
-      ' not named Item are skipped.
-      e = DirectCast(child, XmlElement)
-      If (e.Name = "Item") Then
+      ' Nodes that are not elements, and elements not named Item, are skipped.
+      e = TryCast(child, XmlElement)
+      If (e IsNot Nothing AndAlso e.Name = "Item") Then
         Me.Add(New SdoPoint(e, provider))
       End If
     Next

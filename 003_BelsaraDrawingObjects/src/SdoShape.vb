@@ -3615,19 +3615,19 @@ Exit_Proc:
         Me.VertexCornerType = CType(XmlTools.GetAttributeValueByte(parent, "VertexCornerType"), SdoVertexCornerTypes)
         Me.VertexCornerRadius = XmlTools.GetAttributeValueSingle(parent, "VertexCornerRadius", provider)
         Dim vcpElm As System.Xml.XmlElement
-        Dim vpElm As System.Xml.XmlElement
+        Dim vpElm As System.Xml.XmlNode
         ' Rings are rebuilt from each child element named Vertexes, in order, and other names
-        ' are skipped. With none, the count becomes 0 and the array is left as it was.
+        ' and nodes are skipped. With none, the count becomes 0 and the array is left as it was.
         Me.VertexesChildCount = 0
         If XmlTools.ContainsChildElement(parent, "VertexesChilds") Then
             vcpElm = parent("VertexesChilds")
             For Each vpElm In vcpElm.ChildNodes
-                If vpElm.Name <> "Vertexes" Then
+                If Not TypeOf vpElm Is System.Xml.XmlElement OrElse vpElm.Name <> "Vertexes" Then
                     Continue For
                 End If
                 ReDim Preserve Me.VertexesChilds(Me.VertexesChildCount)
                 Me.VertexesChilds(Me.VertexesChildCount) = New SdoPoints
-                Me.VertexesChilds(Me.VertexesChildCount).LoadXml(vpElm, provider)
+                Me.VertexesChilds(Me.VertexesChildCount).LoadXml(DirectCast(vpElm, System.Xml.XmlElement), provider)
                 Me.VertexesChildCount += 1
             Next
         End If

@@ -69,10 +69,11 @@ Public Class SdoShapeKeyCollection : Inherits List(Of SdoShapeKeys)
 
     Public Overridable Sub LoadXml(ByVal parent As XmlElement)
         Me.Clear()
-        Dim element As XmlElement
+        Dim element As XmlNode
         Dim key As SdoShapeKeys
-        ' Every child node must be an element; any other node type fails the cast.
+        ' Only element children are read; any other node type is skipped.
         For Each element In parent.ChildNodes
+            If Not TypeOf element Is XmlElement Then Continue For
             key = Utilitys.XmlTools.GetAttributeValueInteger(element, "Key")
             Me.Add(key)
         Next

@@ -3047,10 +3047,9 @@ Public Class SdoShapes
     ''' <remarks></remarks>
     Public Overridable Sub LoadXml(ByVal parent As XmlElement, ByVal provider As IFormatProvider)
         Me.Clear()
-        ' Every child node must be an element. The typed loop variable casts each node, so
-        ' text or comment nodes throw InvalidCastException.
-        For Each childNode As XmlElement In parent.ChildNodes
-            Me.Add(childNode, provider)
+        ' Only element children are read; text, comment and CDATA nodes are skipped.
+        For Each childNode As XmlNode In parent.ChildNodes
+            If TypeOf childNode Is XmlElement Then Me.Add(DirectCast(childNode, XmlElement), provider)
         Next
         Me.RefreshAll()
     End Sub

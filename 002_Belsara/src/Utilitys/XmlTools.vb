@@ -75,7 +75,7 @@ Namespace Utilitys
                 If createFolder Then
                     fldr = Path.GetDirectoryName(filePath)
                     ' CreateDirectory also creates any missing parent folders.
-                    If Directory.Exists(fldr) = False Then Directory.CreateDirectory(fldr)
+                    If String.IsNullOrEmpty(fldr) = False AndAlso Directory.Exists(fldr) = False Then Directory.CreateDirectory(fldr)
                 End If
                 document.Save(filePath)
             Catch ex As Exception

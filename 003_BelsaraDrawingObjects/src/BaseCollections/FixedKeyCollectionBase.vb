@@ -344,16 +344,16 @@ Namespace BaseCollections
 		End Sub
 
 		Public Overridable Sub LoadXml(ByVal parent As Xml.XmlElement)
-			Dim elem As XmlElement
+			Dim elem As XmlNode
 			Dim item As TItem
 
 			Me.Clear()
 			For Each elem In parent.ChildNodes
-				If elem.Name = "Item" Then
+				If TypeOf elem Is XmlElement AndAlso elem.Name = "Item" Then
 					' The item starts with the default key, which is 0 for Integer. Its LoadXml
 					' must set the real key before Add puts it into the dictionary.
 					item = CType(Me.CreateItem(Nothing), TItem)
-					item.LoadXml(elem)
+					item.LoadXml(DirectCast(elem, XmlElement))
 					Me.Add(item)
 				End If
 			Next

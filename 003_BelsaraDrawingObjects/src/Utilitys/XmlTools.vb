@@ -99,7 +99,7 @@ Namespace Utilitys
                 ' CreateDirectory also creates any missing parent folders.
                 If createFolder = True Then
                     Dim folder As String = Path.GetDirectoryName(filePath)
-                    If Directory.Exists(folder) = False Then
+                    If String.IsNullOrEmpty(folder) = False AndAlso Directory.Exists(folder) = False Then
                         Directory.CreateDirectory(folder)
                     End If
                 End If
@@ -124,13 +124,13 @@ Namespace Utilitys
         ''' <param name="name">子要素名。</param>
         ''' <returns>子要素に存在した場合、Trueを返します。</returns>
         Public Shared Function ContainsChildElement(parent As XmlElement, name As String) As Boolean
-            ' Every child node is cast to XmlElement, so a comment, text or CDATA child throws
-            ' InvalidCastException. Insignificant whitespace is dropped on Load while
+            ' Only element children are compared; comment, text and CDATA children are skipped.
+            ' Insignificant whitespace is dropped on Load while
             ' PreserveWhitespace is False, its default, so indented files still read.
-            For Each child As XmlElement In parent.ChildNodes
+            For Each child As XmlNode In parent.ChildNodes
                 ' Name includes any prefix and the match is case-sensitive, so ns:Size does not
                 ' match Size.
-                If child.Name = name Then
+                If TypeOf child Is XmlElement AndAlso child.Name = name Then
                     Return True
                 End If
             Next child
@@ -155,11 +155,11 @@ Namespace Utilitys
         ''' <param name="name">子要素名。</param>
         ''' <returns>子要素に存在した場合、その要素を返します。</returns>
         Public Shared Function GetChildElement(parent As XmlElement, name As String) As XmlElement
-            ' Same cast rule as ContainsChildElement; returns the first match, so later children
+            ' Same matching rule as ContainsChildElement; returns the first match, so later children
             ' with the same name are never seen.
-            For Each child As XmlElement In parent.ChildNodes
-                If child.Name = name Then
-                    Return child
+            For Each child As XmlNode In parent.ChildNodes
+                If TypeOf child Is XmlElement AndAlso child.Name = name Then
+                    Return DirectCast(child, XmlElement)
                 End If
             Next child
             Return Nothing
