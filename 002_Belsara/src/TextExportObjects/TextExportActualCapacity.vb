@@ -1061,7 +1061,7 @@ Namespace TextExportObjects
                     SetData(_row + 1, DActualCapacityColumnKeys.番号_図番, unit.DrawingNumber)
                     SetData(_row + 1, DActualCapacityColumnKeys.室名_品番, unit.Master.ModelName)
                     For chr As CoolHeatKeys = CoolHeatKeys.冷房 To CoolHeatKeys.暖房
-                        SetData(_row + chr, DActualCapacityColumnKeys.冷暖房, _root.TextManager.GetText(resourceKey1, resourceKey2, 11 + chr))
+                        SetData(_row + chr, DActualCapacityColumnKeys.冷暖房, _root.TextManager.GetText(TextResourceKeys.実能力計算結果確認, resourceKey2, 11 + chr))
                         str = "    " & _root.TextManager.GetText(TextResourceKeys.度) & "    " & _root.TextManager.GetText(TextResourceKeys.Percent)
                         SetData(_row + chr, DActualCapacityColumnKeys.空気条件による能力補正_空気条件, str)
                     Next
