@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Linq
 Imports System.Reflection
 Imports System.Threading
 Imports System.Windows.Forms
@@ -150,6 +151,59 @@ Namespace MainWindowTests
 
             Assert.True(ts.SdoPage.Shapes.Contains(iu.Shape))
             Assert.True(ts.IndoorUnits.Contains(iu.Key))
+        End Sub
+
+        ''' <summary>
+        ''' Edit ▸ System ▸ Copy makes the new page's background again; its margin stays that of
+        ''' a new page.
+        ''' </summary>
+        <Fact>
+        Public Sub SystemCopyKeepsThePageMargin()
+            Dim host As ProgramHost = ProgramHost.Instance
+            Dim source As TubingSystem = host.NewDocument().TubingSystems.ItemAt(0)
+            Dim margin As Drawing.Point = source.SdoPage.PaperMarginPixel
+
+            CallMember(host.MainWindow, "editSystemCopyMenuItem_Click", Nothing, EventArgs.Empty)
+            Dim copy As TubingSystem = host.ActiveDocument.TubingSystems.ItemAt(1)
+            Assert.Equal(margin, copy.SdoPage.PaperMarginPixel)
+        End Sub
+
+        Private Shared Function PipeEditor(ByVal wrapper As SPGDSSdoWrapper) As PictureBox
+            Return DirectCast(GetType(SPGDSSdoWrapper).GetProperty("_pictBox", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(wrapper), PictureBox)
+        End Function
+
+        ''' <summary>
+        ''' The diameter editor of a vertical tube near the paper's right edge opens to the left,
+        ''' within the paper; the editor's picture is released when a size is chosen and when the
+        ''' editor opens again.
+        ''' </summary>
+        <Fact>
+        Public Sub DiameterEditorStaysOnThePaperAndReleasesItsPictures()
+            Dim host As ProgramHost = ProgramHost.Instance
+            Dim ts As TubingSystem = host.NewDocument().TubingSystems.ItemAt(0)
+            Dim x As Double = ts.SdoPage.PaperSize.Width - 30
+            host.AddOutdoorUnit(ts, 1, x, 700)
+            host.AddIndoorUnit(ts, 5, x, 300)
+            Dim t As Tube = host.AddTube(ts, x, 700, x, 300)
+            host.AfterEdit()
+            Dim wrapper As SPGDSSdoWrapper = host.MainWindow.SdoWrapper
+            Try
+                wrapper.EditTubingDiameter(DirectCast(t.Shape, DrawingObjects.SdoShape))
+                Dim editor As PictureBox = PipeEditor(wrapper)
+                Dim right As Double = ts.SdoPage.ScreenGraphics.GetWorldPoint(New Drawing.Point(editor.Right, editor.Top)).X
+                Assert.True(right <= ts.SdoPage.PaperSize.Width, "editor ends at " & right)
+
+                Dim shown As Drawing.Image = editor.Image
+                Dim gas As ComboBox = editor.Controls.OfType(Of ComboBox)().First()
+                gas.SelectedIndex = (gas.SelectedIndex + 1) Mod gas.Items.Count
+                Assert.Throws(Of ArgumentException)(Function() shown.Width)
+                shown = editor.Image
+                wrapper.EditTubingDiameter(DirectCast(t.Shape, DrawingObjects.SdoShape))
+                Assert.Throws(Of ArgumentException)(Function() shown.Width)
+            Finally
+                wrapper.SdoWrapperActionMode = SPGDSSdoWrapper.SdoWrapperActionModeKeys.Normal
+                host.NewDocument()
+            End Try
         End Sub
 
     End Class
