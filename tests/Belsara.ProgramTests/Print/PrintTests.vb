@@ -1,5 +1,6 @@
 Imports System.Drawing.Printing
 Imports System.IO
+Imports System.Linq
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports Belsara
@@ -78,6 +79,40 @@ Namespace PrintTests
                 ' Tools ▸ Actual capacity fills its grids for the active system when it is made.
                 Call New actualCapacity_Dialog(host).Dispose()
             Finally
+                File.Delete(csv)
+                host.NewDocument()
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' The actual capacity text export of a system whose division is calculated by the
+        ''' calculation DLL and cancels the actual capacity labels the outdoor unit's rows with the
+        ''' same cooling and heating texts as the indoor units' rows.
+        ''' </summary>
+        <Fact>
+        Public Sub ActualCapacityExportLabelsCancelledOutdoorRowsAsIndoorRows()
+            Dim host As ProgramHost = ProgramHost.Instance
+            Dim doc As Document = host.NewDocument()
+            host.BuildSampleSystem(doc.ActiveSystem)
+            host.AfterEdit()
+            Dim division As FixedDataObjects.FixedOutdoorUnitDivision = doc.ActiveSystem.OutdoorUnitDivision
+            Dim csv As String = Path.Combine(Path.GetTempPath(), "Belsara.ProgramTests." & Guid.NewGuid().ToString("N") & ".csv")
+            Dim pattern As CalcPatternKeys = division.CalcPatternKey
+            division.CalcPatternKey = CalcPatternKeys.能力計算DLL
+            division.ActualCapacityCancel = True
+            Try
+                Assert.True(New TextExportActualCapacity(host, csv).Export())
+                Dim rows As String() = File.ReadAllLines(csv, Text.Encoding.Default)
+                ' The second row of a unit names its model; the first holds the cooling label.
+                Dim outdoor As Integer = Array.FindIndex(rows, Function(r) r.Split(","c).ElementAtOrDefault(1) = "PA-P280UX")
+                Dim indoor As Integer = Array.FindIndex(rows, Function(r) r.Split(","c).ElementAtOrDefault(1) = "PL-P56K")
+                Assert.True(outdoor > 0 AndAlso indoor > 0)
+                For i As Integer = -1 To 0
+                    Assert.Equal(rows(indoor + i).Split(","c)(2), rows(outdoor + i).Split(","c)(2))
+                Next
+            Finally
+                division.CalcPatternKey = pattern
+                division.ActualCapacityCancel = False
                 File.Delete(csv)
                 host.NewDocument()
             End Try
