@@ -261,6 +261,85 @@ Namespace DrawingLibrary
             End Try
         End Sub
 
+        <Fact>
+        Public Sub DxfBlocksLoadWithTheirInsertsStyleRotationAndScale()
+            ' Group code and value pairs; B1 holds BYBLOCK, BYLAYER and TEXT entities, B3 a scaled
+            ' insert of B2, and the last MTEXT ends in a backslash.
+            Dim pairs As String = "0|SECTION|2|TABLES|0|TABLE|2|LTYPE|0|LTYPE|2|DASHED|73|2|49|0.5|49|-0.25|0|ENDTAB|" &
+                "0|TABLE|2|LAYER|0|LAYER|2|0|62|7|6|CONTINUOUS|0|ENDTAB|0|ENDSEC|0|SECTION|2|BLOCKS|" &
+                "0|BLOCK|8|0|2|B1|10|0|20|0|0|LINE|8|0|6|BYBLOCK|62|0|10|0|20|0|11|10|21|0|" &
+                "0|CIRCLE|8|Tubing|10|0|20|0|40|1|0|TEXT|8|0|10|5|20|0|40|2.5|1|T|0|ENDBLK|" &
+                "0|BLOCK|8|0|2|B2|10|0|20|0|0|CIRCLE|8|0|10|0|20|0|40|1|0|ENDBLK|" &
+                "0|BLOCK|8|0|2|B3|10|0|20|0|0|INSERT|8|0|2|B2|10|10|20|0|41|2|42|2|0|ENDBLK|0|ENDSEC|" &
+                "0|SECTION|2|ENTITIES|0|INSERT|8|0|6|DASHED|62|1|2|B1|10|100|20|0|50|90|" &
+                "0|INSERT|8|0|2|B3|10|0|20|100|41|3|42|3|0|MTEXT|8|0|10|0|20|0|40|2.5|71|1|72|1|1|abc\|0|ENDSEC|0|EOF"
+            Dim dxfFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "mc_blocks_" & Guid.NewGuid().ToString("N") & ".dxf")
+            Try
+                IO.File.WriteAllText(dxfFile, pairs.Replace("|", vbCrLf) & vbCrLf)
+                Using root As New SdoRoot
+                    Dim page As SdoPage = NewPage(root)
+                    page.Layers.Add(5, "Tubing")
+                    Dim stream As New DirectDXFStream
+                    Dim progress As New List(Of Integer)
+                    AddHandler stream.Progress, Sub(s, e) progress.Add(e.Value)
+                    stream.LoadFile(dxfFile)
+                    Assert.InRange(progress.Max(), 0, 100)
+                    Dim loader As New DirectDXFforPage(page)
+                    loader.Load(stream)
+
+                    Dim line As SdoShape = page.Shapes.GetTopMostDrawShape(SdoShapeTypes.線分)
+                    Assert.Equal(Drawing2D.DashStyle.Dash, line.LineStyle)
+                    Assert.Equal(stream.GetColor(DirectDXFConstants.DXFColorIndexEnum.Color_Red), line.LineColor)
+                    stream.Dispose()
+                    Dim texts As New Dictionary(Of String, SdoShape)
+                    Dim circles As New Dictionary(Of Double, SdoShape)
+                    For Each shape As SdoShape In page.Shapes
+                        If shape.ShapeType = SdoShapeTypes.テキスト Then texts.Add(DirectCast(shape, SdoTextShape).Text, shape)
+                        If shape.ShapeType = SdoShapeTypes.円 Then circles.Add(Math.Round(shape.Radius, 6), shape)
+                    Next
+                    ' The TEXT turns with its insert, and the nested insert point is scaled by B3 only.
+                    Assert.Equal(90, texts("T").Angle, 6)
+                    Near(New SdoPoint(30, 100), circles(6).Center)
+                    Near(New SdoPoint(100, 0), circles(1).Center)
+                    Assert.True(texts.ContainsKey("abc\"))
+                End Using
+            Finally
+                If IO.File.Exists(dxfFile) Then IO.File.Delete(dxfFile)
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub JwwTextsLoseControlMarksAndBadFilesAreRefused()
+            Dim jwwFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "mc_texts_" & Guid.NewGuid().ToString("N") & ".jww")
+            Dim otherFile As String = IO.Path.ChangeExtension(jwwFile, ".bin")
+            Try
+                WriteJww(jwwFile, {"A^m", "B^"})
+                Using root As New SdoRoot
+                    Dim stream As New DirectJWWStream
+                    Dim progress As New List(Of Integer)
+                    AddHandler stream.Progress, Sub(s, e) progress.Add(e.Value)
+                    Assert.True(stream.LoadFile(jwwFile))
+                    Assert.InRange(progress.Max(), 0, 100)
+                    Dim page As SdoPage = NewPage(root)
+                    Assert.True(New DirectJWWforPage(page).Load(New Panel, stream))
+                    Dim texts As New List(Of String)
+                    For Each shape As SdoShape In page.Shapes
+                        If shape.ShapeType = SdoShapeTypes.テキスト Then texts.Add(DirectCast(shape, SdoTextShape).Text)
+                    Next
+                    Assert.Equal({"A", "B^"}, texts)
+
+                    ' The same reader then gets a blank file, and a drawing whose list holds an unknown class.
+                    IO.File.WriteAllBytes(otherFile, New Byte(19999) {})
+                    Assert.False(stream.LoadFile(otherFile))
+                    WriteJww(jwwFile, listClass:="CDataUnknown")
+                    Assert.False(stream.LoadFile(jwwFile))
+                End Using
+            Finally
+                If IO.File.Exists(jwwFile) Then IO.File.Delete(jwwFile)
+                If IO.File.Exists(otherFile) Then IO.File.Delete(otherFile)
+            End Try
+        End Sub
+
         Private Shared Sub Near(expected As SdoPoint, actual As SdoPoint)
             Assert.Equal(expected.X, actual.X, 6)
             Assert.Equal(expected.Y, actual.Y, 6)
@@ -268,9 +347,10 @@ Namespace DrawingLibrary
 
         ''' <summary>
         ''' A version 3.51 JWW file in the field order DirectJWWStream reads: an all-default header
-        ''' with scale 1, then one line (CDataSen) and one full circle (CDataEnko), and no lists.
+        ''' with scale 1, then one line (CDataSen), one full circle (CDataEnko), one text (CDataMoji) per
+        ''' entry of mojis, and no lists, or with listClass one list holding one element of that class.
         ''' </summary>
-        Private Shared Sub WriteJww(path As String)
+        Private Shared Sub WriteJww(path As String, Optional mojis As String() = Nothing, Optional listClass As String = Nothing)
             Using w As New IO.BinaryWriter(IO.File.Create(path))
                 Dim ints = Sub(n As Integer)
                                For k As Integer = 1 To n : w.Write(0I) : Next
@@ -319,12 +399,25 @@ Namespace DrawingLibrary
                                  w.Write(0I) : w.Write(CByte(1))
                                  For k As Integer = 1 To 5 : w.Write(CShort(0)) : Next
                              End Sub
-                w.Write(CShort(2))
+                If mojis Is Nothing Then mojis = New String() {}
+                w.Write(CShort(2 + mojis.Length))
                 prefix("CDataSen")
                 w.Write(10.0R) : w.Write(20.0R) : w.Write(110.0R) : w.Write(70.0R)
                 prefix("CDataEnko")
                 w.Write(50.0R) : w.Write(50.0R) : w.Write(25.0R) : w.Write(0.0R) : w.Write(2 * Math.PI) : w.Write(0.0R) : w.Write(1.0R) : w.Write(1I)
-                w.Write(CShort(0))
+                For Each moji As String In mojis
+                    prefix("CDataMoji")
+                    dbls(4) : ints(1) : w.Write(3.0R) : w.Write(3.0R) : dbls(2) : texts(1)
+                    w.Write(CByte(moji.Length)) : w.Write(System.Text.Encoding.ASCII.GetBytes(moji))
+                Next
+                If listClass Is Nothing Then
+                    w.Write(CShort(0))
+                Else
+                    w.Write(CShort(1)) : ints(1) : w.Write(CShort(9)) : w.Write(System.Text.Encoding.ASCII.GetBytes("CDataList"))
+                    w.Write(New Byte(14) {}) : ints(3) : texts(1)
+                    w.Write(CShort(1))
+                    prefix(listClass)
+                End If
             End Using
         End Sub
 
