@@ -83,6 +83,30 @@ Namespace DrawingLibrary
         End Sub
 
         <Fact>
+        Public Sub FunctionPointReplacedByCoordinatesSavesWithoutOldNote()
+            Using root As New SdoRoot
+                Dim page As SdoPage = NewPage(root)
+                Dim line As SdoLineShape = page.Shapes.AddLine(0, 0, 100, 0)
+                line.FunctionPoints.Clear()
+                line.FunctionPoints.Add(New SdoFunctionPoint(SdoFunctionPointTypes.ConnectPoint, New SdoPoint(0, 0), 0, False, "old", Nothing))
+                ' Connect points are re-placed as the program does: clear, then add by coordinates.
+                line.FunctionPoints.Clear()
+                line.FunctionPoints.Add(SdoFunctionPointTypes.ConnectPoint, 100, 0, 0, False, "")
+
+                Dim doc As XmlDocument = Utilitys.XmlTools.CreateXmlDocument()
+                Dim elem As XmlElement = doc.CreateElement("Page")
+                doc.AppendChild(elem)
+                page.AppendXml(elem)
+                Dim loaded As SdoPage = NewPage(root)
+                loaded.LoadXml(elem, Globalization.CultureInfo.InvariantCulture)
+
+                Dim point As SdoFunctionPoint = loaded.Shapes(line.Key).FunctionPoints.Item(0)
+                Assert.Equal(100, point.Location.X, 6)
+                Assert.Equal("", point.Note)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub DeletedShapeComesBackOnUndoAndGoesAgainOnRedo()
             Using root As New SdoRoot
                 Dim page As SdoPage = NewPage(root)
