@@ -364,6 +364,93 @@ Namespace DrawingLibrary
             End Try
         End Sub
 
+        <Fact>
+        Public Sub MirroredShapeAndLeaderSizeSurviveSaveAndLoad()
+            Using root As New SdoRoot
+                Dim page As SdoPage = NewPage(root)
+                Dim mirrored As SdoRectangleShape = page.Shapes.AddRectangle(0, 0, 100, 50)
+                mirrored.Angle = 30
+                mirrored.ReverseHorizon(mirrored.Pin.X)
+                mirrored.Refresh()
+                Dim flipped As SdoRectangleShape = page.Shapes.AddRectangle(200, 0, 300, 50)
+                flipped.Angle = 30
+                flipped.ReverseVertical(flipped.Pin.Y)
+                flipped.Refresh()
+                Dim text As SdoTextShape = page.Shapes.AddText(5, 5, "label")
+                text.TextDrawerLineSize = 12.5F
+                Assert.Equal(330, mirrored.Angle, 6)
+                Assert.Equal(330, flipped.Angle, 6)
+
+                Dim doc As XmlDocument = Utilitys.XmlTools.CreateXmlDocument()
+                Dim elem As XmlElement = doc.CreateElement("Page")
+                doc.AppendChild(elem)
+                page.AppendXml(elem)
+                Dim loaded As SdoPage = NewPage(root)
+                loaded.LoadXml(elem, Globalization.CultureInfo.InvariantCulture)
+
+                For Each shape As SdoShape In {mirrored, flipped}
+                    Dim copy As SdoShape = loaded.Shapes(shape.Key)
+                    For i As Integer = 0 To shape.WorkDatas.Count - 1
+                        Near(shape.WorkDatas(i), copy.WorkDatas(i))
+                    Next
+                Next
+                Assert.Equal(12.5F, DirectCast(loaded.Shapes(text.Key), SdoTextShape).TextDrawerLineSize)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ClickInsideOutlineWithRepeatedVertexCreatesRegion()
+            Using root As New SdoRoot
+                Dim page As SdoPage = NewWindowPage(root)
+                page.Layers.Add(5, "Walls")
+                Dim outline As SdoPolylineShape = page.Shapes.AddPolyline(5)
+                outline.Vertexes.Add(0, 0)
+                outline.Vertexes.Add(100, 0)
+                outline.Vertexes.Add(100, 0)
+                outline.Vertexes.Add(100, 80)
+                outline.Vertexes.Add(0, 80)
+                outline.Closed = True
+                outline.Refresh()
+                page.ActiveRegionFindLayerKeys = {5}
+                page.ActionMode = SdoActionModes.領域
+
+                Click(page, New SdoPoint(40, 30))
+
+                Dim region As SdoShape = page.Shapes.GetTopMostDrawShape(SdoShapeTypes.領域)
+                Assert.NotNull(region)
+                Dim area As SdoRectRegion = region.RectRegion
+                Near(New SdoPoint(0, 0), New SdoPoint(area.X1, area.Y1))
+                Near(New SdoPoint(100, 80), New SdoPoint(area.X2, area.Y2))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub DraggedSelectionMovesChildOfSelectedGroupOnce()
+            Using root As New SdoRoot
+                Dim page As SdoPage = NewWindowPage(root)
+                Dim child As SdoRectangleShape = page.Shapes.AddRectangle(0, 0, 20, 20)
+                page.Shapes.AddGroup(New SdoShapeCollection From {child, page.Shapes.AddRectangle(30, 0, 50, 20)})
+                child.ParentAsync = True
+                Dim other As SdoRectangleShape = page.Shapes.AddRectangle(200, 0, 260, 40)
+                page.SelectAll()
+                Dim childPin As SdoPoint = child.Pin
+                Dim otherPin As SdoPoint = other.Pin
+
+                ' Dragged by its left edge, off the handles; the group's child moves with the group, once.
+                Dim grip As New SdoPoint(200, 10)
+                Mouse(page, "OnMouseMove", MouseButtons.None, grip)
+                Mouse(page, "OnMouseDown", MouseButtons.Left, grip)
+                Dim target As New SdoPoint(250, 50)
+                Mouse(page, "OnMouseMove", MouseButtons.Left, target)
+                Mouse(page, "OnMouseUp", MouseButtons.Left, target)
+
+                Dim dx As Double = other.Pin.X - otherPin.X
+                Assert.True(dx > 0)
+                Assert.Equal(dx, child.Pin.X - childPin.X, 6)
+                Assert.Equal(other.Pin.Y - otherPin.Y, child.Pin.Y - childPin.Y, 6)
+            End Using
+        End Sub
+
         Private Shared Sub Near(expected As SdoPoint, actual As SdoPoint)
             Assert.Equal(expected.X, actual.X, 6)
             Assert.Equal(expected.Y, actual.Y, 6)
