@@ -248,71 +248,51 @@ Namespace DocumentTests
                 For Each ts As TubingSystem In doc.TubingSystems
                     Assert.Equal(0, ts.LinkSystemNumber)
                     names.Add(ts.Text)
-                    counts.Add(ts.OutdoorUnits.Count & "/" & ts.IndoorUnits.Count & "/" & ts.Tubes.Count & "/" & ts.Branches.Count)
+                    counts.Add(ts.OutdoorUnits.Count & "/" & ts.IndoorUnits.Count & "/" & ts.Tubes.Count & "/" & ts.Branches.Count & "/" & ts.Tubes.ItemAt(0).Shape.Vertexes.Count)
                 Next
 
-                Dim opened As Document = _host.OpenDocument(path)
-
-                Assert.NotSame(doc, opened)
-                Assert.True(opened.Saved)
-                Assert.Equal(names.Count, opened.TubingSystems.Count)
-                For i As Integer = 0 To names.Count - 1
-                    Dim ts As TubingSystem = opened.TubingSystems.ItemAt(i)
-                    Assert.Equal(names(i), ts.Text)
-                    Assert.Equal(counts(i), ts.OutdoorUnits.Count & "/" & ts.IndoorUnits.Count & "/" & ts.Tubes.Count & "/" & ts.Branches.Count)
-                    Assert.Equal("PA-P280UX", ts.OutdoorUnits.ItemAt(0).Master.ModelName)
-                Next
-            Finally
-                If File.Exists(path) Then File.Delete(path)
-            End Try
-        End Sub
-
-        <Fact>
-        Public Sub SavedDocumentWithCommentsBesideItsElementsOpens()
-            Dim doc As Document = _host.NewSampleDocument()
-            Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "Belsara.ProgramTests." & Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
-            Try
-                doc.FilePath = path
-                Assert.True(doc.Save())
-                ' A comment as the first child of every element of the saved file.
-                Dim xml As New Xml.XmlDocument()
-                xml.Load(path)
-                For Each e As Xml.XmlElement In xml.SelectNodes("//*")
-                    e.PrependChild(xml.CreateComment("note"))
-                Next
-                xml.Save(path)
-                ' A failed open tells so in a message box; it is closed and counted.
-                Dim messages As Integer = 0
-                Dim closer As New Windows.Forms.Timer With {.Interval = 50}
-                AddHandler closer.Tick,
-                    Sub()
-                        For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms
-                            If f IsNot _host.MainWindow AndAlso f.Visible AndAlso f.Modal Then
-                                messages += 1
-                                f.Close()
-                                Return
-                            End If
+                ' Then the same file with a comment as the first child of every element; a failed
+                ' open would tell so in a message box, which is closed and counted.
+                For Each commented As Boolean In {False, True}
+                    If commented Then
+                        Dim xml As New Xml.XmlDocument()
+                        xml.Load(path)
+                        For Each e As Xml.XmlElement In xml.SelectNodes("//*")
+                            e.PrependChild(xml.CreateComment("note"))
                         Next
-                    End Sub
-                closer.Start()
+                        xml.Save(path)
+                    End If
+                    Dim messages As Integer = 0
+                    Dim closer As New Windows.Forms.Timer With {.Interval = 50}
+                    AddHandler closer.Tick,
+                        Sub()
+                            For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms
+                                If f IsNot _host.MainWindow AndAlso f.Visible AndAlso f.Modal Then
+                                    messages += 1
+                                    f.Close()
+                                    Return
+                                End If
+                            Next
+                        End Sub
+                    closer.Start()
+                    Dim opened As Document
+                    Try
+                        opened = _host.OpenDocument(path)
+                    Finally
+                        closer.Dispose()
+                    End Try
 
-                Dim opened As Document
-                Try
-                    opened = _host.OpenDocument(path)
-                Finally
-                    closer.Dispose()
-                End Try
-
-                Assert.Equal(0, messages)
-                Assert.NotSame(doc, opened)
-                Assert.Equal(path, opened.FilePath)
-                Assert.Equal(doc.TubingSystems.Count, opened.TubingSystems.Count)
-                For i As Integer = 0 To doc.TubingSystems.Count - 1
-                    Dim ts As TubingSystem = doc.TubingSystems.ItemAt(i)
-                    Dim ots As TubingSystem = opened.TubingSystems.ItemAt(i)
-                    Assert.Equal(ts.Text, ots.Text)
-                    Assert.Equal(ts.OutdoorUnits.Count & "/" & ts.IndoorUnits.Count & "/" & ts.Tubes.Count, ots.OutdoorUnits.Count & "/" & ots.IndoorUnits.Count & "/" & ots.Tubes.Count)
-                    Assert.Equal(ts.Tubes.ItemAt(0).Shape.Vertexes.Count, ots.Tubes.ItemAt(0).Shape.Vertexes.Count)
+                    Assert.Equal(0, messages)
+                    Assert.NotSame(doc, opened)
+                    ' Saved compares with the file's text, which the comments change.
+                    If Not commented Then Assert.True(opened.Saved)
+                    Assert.Equal(names.Count, opened.TubingSystems.Count)
+                    For i As Integer = 0 To names.Count - 1
+                        Dim ts As TubingSystem = opened.TubingSystems.ItemAt(i)
+                        Assert.Equal(names(i), ts.Text)
+                        Assert.Equal(counts(i), ts.OutdoorUnits.Count & "/" & ts.IndoorUnits.Count & "/" & ts.Tubes.Count & "/" & ts.Branches.Count & "/" & ts.Tubes.ItemAt(0).Shape.Vertexes.Count)
+                        Assert.Equal("PA-P280UX", ts.OutdoorUnits.ItemAt(0).Master.ModelName)
+                    Next
                 Next
             Finally
                 If File.Exists(path) Then File.Delete(path)

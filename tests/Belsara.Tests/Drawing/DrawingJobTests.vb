@@ -19,7 +19,7 @@ Namespace DrawingLibrary
         End Function
 
         ''' <summary>A page shown in a panel, as SdoWrapperBase.AddSdoPage hosts it.</summary>
-        Private Shared Function NewWindowPage(root As SdoRoot) As SdoPage
+        Friend Shared Function NewWindowPage(root As SdoRoot) As SdoPage
             Dim page As SdoPage = root.Pages.Add()
             Dim panel As New Panel With {.Size = New Size(640, 480)}
             page.OwnerContainer = panel
@@ -27,13 +27,13 @@ Namespace DrawingLibrary
             Return page
         End Function
 
-        Private Shared Sub Mouse(page As SdoPage, method As String, button As MouseButtons, world As SdoPoint)
+        Friend Shared Sub Mouse(page As SdoPage, method As String, button As MouseButtons, world As SdoPoint)
             Dim p As Point = page.ScreenGraphics.GetDevicePoint(world)
             Dim args As New MouseEventArgs(button, 1, p.X, p.Y, 0)
             GetType(Control).GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(page.WindowClient, New Object() {args})
         End Sub
 
-        Private Shared Sub Click(page As SdoPage, world As SdoPoint)
+        Friend Shared Sub Click(page As SdoPage, world As SdoPoint)
             Mouse(page, "OnMouseMove", MouseButtons.None, world)
             Mouse(page, "OnMouseDown", MouseButtons.Left, world)
             Mouse(page, "OnMouseUp", MouseButtons.Left, world)

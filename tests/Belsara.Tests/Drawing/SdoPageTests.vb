@@ -1,5 +1,4 @@
 Imports System.Drawing
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports Belsara.DrawingObjects
 Imports Xunit
@@ -11,19 +10,6 @@ Namespace DrawingLibrary
     ''' paste drag that lays out copies, driven through the page's mouse handlers.
     ''' </summary>
     Public Class SdoPageTests
-
-        Private Shared Function NewWindowPage(root As SdoRoot) As SdoPage
-            Dim page As SdoPage = root.Pages.Add()
-            page.OwnerContainer = New Panel With {.Size = New Size(640, 480)}
-            page.Activate()
-            Return page
-        End Function
-
-        Private Shared Sub Mouse(page As SdoPage, method As String, button As MouseButtons, world As SdoPoint)
-            Dim p As Point = page.ScreenGraphics.GetDevicePoint(world)
-            Dim args As New MouseEventArgs(button, 1, p.X, p.Y, 0)
-            GetType(Control).GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(page.WindowClient, New Object() {args})
-        End Sub
 
         <Fact>
         Public Sub PageWithoutWindowBecomesActive()
@@ -58,7 +44,7 @@ Namespace DrawingLibrary
         <Fact>
         Public Sub MovedLocationPointComesBackOnUndo()
             Using root As New SdoRoot
-                Dim page As SdoPage = NewWindowPage(root)
+                Dim page As SdoPage = DrawingJobTests.NewWindowPage(root)
                 Dim polyline As SdoPolylineShape = page.Shapes.AddPolyline()
                 polyline.Vertexes.Add(0, 0)
                 polyline.Vertexes.Add(200, 0)
@@ -68,9 +54,7 @@ Namespace DrawingLibrary
                 page.SetActionMode(SdoActionModes.所在ポイント, Nothing)
 
                 Dim target As New SdoPoint(150, 0)
-                Mouse(page, "OnMouseMove", MouseButtons.None, target)
-                Mouse(page, "OnMouseDown", MouseButtons.Left, target)
-                Mouse(page, "OnMouseUp", MouseButtons.Left, target)
+                DrawingJobTests.Click(page, target)
                 Dim moved As SdoFunctionPoint = polyline.FunctionPoints.Item(polyline.FunctionPointFirstIndex(SdoFunctionPointTypes.LocationPoint))
                 Assert.NotEqual(40, moved.Location.X, 6)
 
@@ -85,7 +69,7 @@ Namespace DrawingLibrary
         <Fact>
         Public Sub PasteDragOfAVerticalLineLaysOutCopiesWhenZoomedOut()
             Using root As New SdoRoot
-                Dim page As SdoPage = NewWindowPage(root)
+                Dim page As SdoPage = DrawingJobTests.NewWindowPage(root)
                 page.Shapes.AddLine(0, 0, 0, 100).Select()
                 page.Copy()
                 page.SetZoom(20)
@@ -93,10 +77,10 @@ Namespace DrawingLibrary
 
                 Dim start As New SdoPoint(100, 100)
                 Dim drop As New SdoPoint(400, 100)
-                Mouse(page, "OnMouseMove", MouseButtons.None, start)
-                Mouse(page, "OnMouseDown", MouseButtons.Left, start)
-                Mouse(page, "OnMouseMove", MouseButtons.Left, drop)
-                Mouse(page, "OnMouseUp", MouseButtons.Left, drop)
+                DrawingJobTests.Mouse(page, "OnMouseMove", MouseButtons.None, start)
+                DrawingJobTests.Mouse(page, "OnMouseDown", MouseButtons.Left, start)
+                DrawingJobTests.Mouse(page, "OnMouseMove", MouseButtons.Left, drop)
+                DrawingJobTests.Mouse(page, "OnMouseUp", MouseButtons.Left, drop)
 
                 Assert.True(page.Shapes.Count > 2)
             End Using
