@@ -214,7 +214,7 @@ Namespace DrawingLibrary
 
         <Fact>
         Public Sub PageExportedToDxfReadsBackItsEntities()
-            Dim template As String = FindRepoFile("002_Belsara/src/MasterData/ACLT2000.dxf")
+            Dim template As String = FindRepoFile("Belsara/src/MasterData/ACLT2000.dxf")
             Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "h2_export_" & Guid.NewGuid().ToString("N") & ".dxf")
             Try
                 Using root As New SdoRoot
