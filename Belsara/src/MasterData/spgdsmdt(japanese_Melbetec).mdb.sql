@@ -351,7 +351,7 @@ INSERT INTO [Tubing Size] ([Key], [Order], [Mark], [TubeType], [GasPipeSize], [L
 INSERT INTO [Tubing Size] ([Key], [Order], [Mark], [TubeType], [GasPipeSize], [LiquidPipeSize], [DischargePipeSize], [SizeUpCoef], [AddCharge1], [AddCharge2], [AddCharge3], [AddCharge4], [AddCharge5], [SizeUpID1], [SizeUpID2], [SizeUpID3], [SizeUpID4], [SizeUpID5], [SizeUpID6]) VALUES (10, 10, 'J', 1, 38.1, 19.05, 0, 1, 0.27, 0.27, 0.27, 0.27, 0.27, 11, 11, 11, 11, 11, 11);
 INSERT INTO [Tubing Size] ([Key], [Order], [Mark], [TubeType], [GasPipeSize], [LiquidPipeSize], [DischargePipeSize], [SizeUpCoef], [AddCharge1], [AddCharge2], [AddCharge3], [AddCharge4], [AddCharge5], [SizeUpID1], [SizeUpID2], [SizeUpID3], [SizeUpID4], [SizeUpID5], [SizeUpID6]) VALUES (11, 11, 'K', 1, 41.28, 19.05, 0, 1, 0.27, 0.27, 0.27, 0.27, 0.27, 0, 0, 0, 0, 0, 0);
 
--- SetBranchSize (TubingSystem.28) takes the first row of the division's group whose Capacity and
+-- SetBranchSize (TubingSystem.ChargeAndBranchSize) takes the first row of the division's group whose Capacity and
 -- MaxGasPipeSize hold the branch; InOut 0 fits branches on either side.
 CREATE TABLE [Branch] (
   [Key] LONG NOT NULL DEFAULT 0,
