@@ -1046,7 +1046,7 @@ INSERT INTO [Notes] ([Key], [Note]) VALUES (1, '注記|1. 冷媒配管の管径�
 INSERT INTO [Notes] ([Key], [Note]) VALUES (2, '注記|1. 操作配線は無極性２芯線を使用してください。');
 INSERT INTO [Notes] ([Key], [Note]) VALUES (3, '注記|1. 電源配線の太さは電気設備技術基準および内線規程に従ってください。');
 
--- The controller tooltip (SPGDSSdoWrapper.12) reads column 3 counted from 0, so DivisionName stands there.
+-- The controller tooltip (SPGDSSdoWrapper.ToolTipAndTypes) reads column 3 counted from 0, so DivisionName stands there.
 CREATE TABLE [For Printing Diagram] (
   [Key] LONG NOT NULL DEFAULT 0,
   [Order] LONG NOT NULL DEFAULT 0,
