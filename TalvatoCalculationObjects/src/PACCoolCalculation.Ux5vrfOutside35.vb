@@ -255,17 +255,17 @@ Partial Public Class PACCoolCalculation
         End If
         _beforeRevisionCapacityRatio = _resultBase2.CapacityRatio
         ' Scales by the indoor/outdoor capacity percentage, e.g. 0.95 × 120 / 100 = 1.14.
-        Dim resultXXXX As Decimal = (_beforeRevisionCapacityRatio * _parent.CoolCapacityRatioIndoorAndOutdoorUnits) / 100
+        Dim scaledCapacityRatio As Decimal = (_beforeRevisionCapacityRatio * _parent.CoolCapacityRatioIndoorAndOutdoorUnits) / 100
 
         ' With indoor units above 100% and cool indoor air, the capacity ratio is limited to
         ' the 30 °C value, e.g. 1.14 capped to 1.05; a non-positive calcSubCapaRaito skips the
         ' cap.
         If _parent.CoolCapacityRatioIndoorAndOutdoorUnits > 100 AndAlso _parent.InsideTemperature.CoolWB < _defaultInsideTemperature.CoolWB Then
             If (calcSubCapaRaito > 0) Then
-                If resultXXXX >= calcSubCapaRaito Then
+                If scaledCapacityRatio >= calcSubCapaRaito Then
                     _resultBase2.CapacityRatio = calcSubCapaRaito
                 Else
-                    _resultBase2.CapacityRatio = resultXXXX
+                    _resultBase2.CapacityRatio = scaledCapacityRatio
                 End If
             End If
         End If
@@ -327,7 +327,7 @@ Partial Public Class PACCoolCalculation
 
             ' When the capacity reached the cap, the input ratio is set to the 30 °C input
             ' ratio; otherwise it is held at no more than that value.
-            If resultXXXX >= calcSubCapaRaito Then calSubInputRatio = calcSubInputRaito
+            If scaledCapacityRatio >= calcSubCapaRaito Then calSubInputRatio = calcSubInputRaito
 
             If calSubInputRatio <= calcSubInputRaito Then
                 _resultBase2.InputRatio = calSubInputRatio
