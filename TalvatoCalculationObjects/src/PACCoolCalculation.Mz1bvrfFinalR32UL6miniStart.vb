@@ -133,7 +133,6 @@ Partial Public Class PACCoolCalculation
 
             '温度差Tc/Te計算  0.0000
             If .DeltaTc <> 0 And .DeltaTe <> 0 Then
-                'バグNo.66441 20241024 ADD START-----------------------------------
                 Dim iCompressionRatio As Decimal
                 ' Snapshot of the ratio, so the flowchart recalculation below runs only when
                 ' the under-130% routine returned a different value.
@@ -155,7 +154,6 @@ Partial Public Class PACCoolCalculation
 
                 '高圧飽和温度	(改めて計算)
                 If .CompressionRatio <> iCompressionRatio Then
-                    'バグNo.66441 20241024 ADD END-----------------------------------
                     '①=EE44
                     .HighPressureSaturationTemperature = Flowchart_HighPressureSaturationTemperature(_parent.OutsideTemperature.CoolDB, _
                                                                                                      _parent.InsideTemperature.CoolWB, _
@@ -235,7 +233,6 @@ Partial Public Class PACCoolCalculation
             '2系統か判定
             If preHighPressure >= _parent.MaxPressure Then
                 '圧縮機圧力比再計算
-                'バグNo.66441 20241024 ADD START--------------------------------------------------------------
                 .CompressionRatio = Calculation_CompressionRatioUnder130Percent(_parent.OutsideTemperature.CoolDB,
                                                                                 _parent.InsideTemperature.CoolWB,
                                                                                 .DeltaTc,
@@ -321,7 +318,6 @@ Partial Public Class PACCoolCalculation
 
                 Else
                     .CapacityRatio = uncorrCapacityRatio1       '(実能力比(In Case Correction,RM1))
-                    '615765.067_アウトドアユニットの能力が高すぎる問題18930 ADD END    88222 Revise 20190609
                 End If
 
             End If
@@ -410,13 +406,11 @@ Partial Public Class PACCoolCalculation
                 ' value; otherwise the smaller of the two is kept.
                 If uncorrCapacityRatio1 >= calcSubCapaRaito Then
                     uncorrCapacityRatio2 = calcSubInputRaito
-                    '615765.067_アウトドアユニットの能力が高すぎる問題18930 ADD START    88222 Revise 20190609
                 End If
                 '--------------------------------------------------------------------
                 If uncorrCapacityRatio2 <= calcSubInputRaito Then
                     '入力比を確定
                     .InputRatio = uncorrCapacityRatio2
-                    '615765.067_アウトドアユニットの能力が高すぎる問題18930 END    88222 Revise 20190609
                 Else
                     '入力比を確定
                     .InputRatio = calcSubInputRaito
@@ -429,7 +423,6 @@ Partial Public Class PACCoolCalculation
             ''*********************************************************
             'COP						=IF(EM46=0,0,DF20287/EM46)
             If _resultBase1.OutsideInput * .InputRatio <> 0 Then
-                'V4 FixBug#80832 20250829
                 .COP = (_parent.WholeOutdoorUnits.CoolRatedCapacity * _beforeRevisionCapacityRatio) / (_resultBase1.OutsideInput * .InputRatio)
             End If
         End With
@@ -594,9 +587,7 @@ Partial Public Class PACCoolCalculation
             '	デフォルト外気温度でデフォルト室内温度の１系統運転
             For Each out_unit In _parent.OutdoorUnits
                 '外気風量計算S40 =FLOOR(HQ54*(0.00000012*HR54^2+0.0000259333333333333*HR54+1.00023333333333),0.1)
-                'V4 FixBug#80464 20250523 CHG START---------------------------------------------------------------------
                 Dim volumeWindQuantity As Decimal = Formula_VolumeWindQuantity(out_unit.CoolFanRPM, out_unit.CoolFanCount, out_unit.HorsePower, _parent.CalculationMode)
-                'V4 FixBug#80464 20250523 CHG E N D --------------------------------------------------------------------
                 outsideVolumeWindQuantity.Add(fanCount, volumeWindQuantity)
                 '外気風量計算集計 =SUM(HS54:HS59)
                 .OutsideVolumeWindQuantity += volumeWindQuantity
@@ -670,9 +661,7 @@ Partial Public Class PACCoolCalculation
 
             For Each out_unit In _parent.OutdoorUnits
                 '送風機入力計算   自動計算0.0000=IF(BP39="2-3-4",FLOOR(HN54#REF!*(0.00000000000489624+0.0000396069439093382*AA407+0.965905272829492),0.01),FLOOR(HN54#REF!*(0.0000000000163986+0.0000394477795274075*AA407+0.966816659818184),0.01))
-                'V4 FixBug#80464 20250523 CHG START---------------------------------------------------------------------
                 Dim fanInputChild As Decimal = Formula_FanInput(out_unit.CoolFanRPM, out_unit.CoolFanCount, out_unit.HorsePower, _parent.CalculationMode)
-                'V4 FixBug#80464 20250523 CHG E N D --------------------------------------------------------------------
                 fanInput.Add(fanCount, fanInputChild)
                 '送風機入力計算				=SUM(HW54:HW59)
                 .FanInput += fanInputChild
@@ -719,12 +708,10 @@ Partial Public Class PACCoolCalculation
         '高圧
         _preHighPressure = Formula_HighPressure(_preHighPressureSaturationTemperature)
 
-        'ALTER START 20180427
         'Range("BZ60")
         '=$CV$7-('初回～②段目計算'!DE56-19)*DZ48	
         _preLowPressureSaturationTemperature = _parent.InsideTemperature.CoolWB - (19 - _resultBase1.LowPressureSaturationTemperature) * _preCapacityRatioQi
 
-        'ALTER END
 
         '低圧
         _preLowPressure = Formula_LowPressure(_preLowPressureSaturationTemperature)

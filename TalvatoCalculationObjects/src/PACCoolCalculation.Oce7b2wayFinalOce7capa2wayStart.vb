@@ -215,10 +215,7 @@ Partial Public Class PACCoolCalculation
             .DeltaTe = Me._parent.InsideTemperature.CoolWB - .LowPressureSaturationTemperature
 
             ' 3.42　
-            ' 2018/04/30 修正対応 ->
             .DeltaTcDivideDeltaTe = If(.DeltaTe = 0, Decimal.Zero, .DeltaTc / .DeltaTe)
-            ' <- 2018/04/30 修正対応
-            ' 2019/06/07 修正対応 ->
             ' 高圧異常時は圧縮比の再設定を行う
             If saveHighPressureF2WAY >= Me._parent.MaxPressure Then
                 ' When that high pressure reached MaxPressure, the compression ratio is
@@ -235,7 +232,6 @@ Partial Public Class PACCoolCalculation
                             Me._parent.WholeOutdoorUnits.CoolRatedCapacity * Me._forCalcCapacityRatio)
 
             End If
-            ' <- 2019/06/07 修正対応
 
             ' 3.7　流路図（5.3AFKJP02）（凝縮飽和温度(HighPressureChangeTemperature.Ratio2point1.F2WAY)）
             ' 3.3　圧縮比(CompressionRatio.Ratio2point1.F2WAY)
@@ -276,9 +272,7 @@ Partial Public Class PACCoolCalculation
                 ' 内外温度比初期
                 If Me._parent.InsideTemperature.CoolWB >= Me._defaultInsideTemperature.CoolWB Then
                     ' 内外温度比初期Base1.1より大きい場合
-                    ' 2018/06/13 修正対応(1次修正) ->
                     .CapacityRatio = .DeltaTe / Me._resultBase1.DeltaTe * Me._forCalcCapacityRatio
-                    ' <- 2018/06/13 修正対応(1次修正)
                 Else
                     ' Load above 1 with inside WB below default: ΔTe ratio only, not
                     ' multiplied by load.

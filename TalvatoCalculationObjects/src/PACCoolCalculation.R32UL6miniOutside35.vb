@@ -131,7 +131,6 @@ Partial Public Class PACCoolCalculation
             .LowPressure = Formula_LowPressure(.LowPressureSaturationTemperature)
             .CompressionRatio = (.HighPressure + 0.1D) / (.LowPressure + 0.1D)
 
-            '***** 修正 2013/02/13 START *****'
             ' 再計算（2013/02/13 作業No.46)
             .DeltaTe = _parent.InsideTemperature.CoolWB - .LowPressureSaturationTemperature
             ' Rebuilt after the low-side temperature moved. A zero DeltaTe gives a zero ratio,
@@ -150,7 +149,6 @@ Partial Public Class PACCoolCalculation
                 .HighPressureSaturationTemperature = Flowchart_HighPressureSaturationTemperature(_defaultOutsideTemperature.CoolDB, _parent.InsideTemperature.CoolWB, .DeltaTc, .DeltaTe, .HighPressureSaturationTemperature, .LowPressureSaturationTemperature, .CompressionRatio)
                 If .HighPressureSaturationTemperature <> preHighPressureSaturationTemperature Then .DeltaTc = .HighPressureSaturationTemperature - _defaultOutsideTemperature.CoolDB
             End If
-            '***** 修正 2013/02/13  END  *****'
 
             If .DeltaTcDivideDeltaTe <> 0 Then
                 .DeltaTe = .DeltaTc / .DeltaTcDivideDeltaTe
@@ -180,7 +178,6 @@ Partial Public Class PACCoolCalculation
         ''Revision  2016/04/07
         If _parent.CoolCapacityRatioIndoorAndOutdoorUnits > 100 AndAlso _
            _parent.InsideTemperature.CoolWB < _defaultInsideTemperature.CoolWB AndAlso calcSubCapaRaito > 0 Then
-            '*****  修正 2013/02/13 START  *****'
 
             If capaRatio >= calcSubCapaRaito Then
                 ' The capacity ratio is capped at calcSubCapaRaito.
@@ -190,7 +187,6 @@ Partial Public Class PACCoolCalculation
             End If
 
             ' 再計算（2013/02/13 作業No.46)
-            '*****  修正 2013/02/13  END  ***** 
         End If
 
         Dim capaRatio2 As Decimal
@@ -256,13 +252,9 @@ Partial Public Class PACCoolCalculation
                 ' calcSubInputRaito. In every case the result here is at most
                 ' calcSubInputRaito.
                 Dim iptInveter = .InputRatio
-                '*****  修正 2013/02/13 START  *****'
-                '/*** No.46 Start ***/ 
                 If capaRatio >= calcSubCapaRaito Then
                     iptInveter = calcSubInputRaito
                 End If
-                '/*** No.46 Start ***/
-                '*****  修正 2013/02/13  END  *****'
 
                 If iptInveter <= calcSubInputRaito Then
                     .InputRatio = iptInveter

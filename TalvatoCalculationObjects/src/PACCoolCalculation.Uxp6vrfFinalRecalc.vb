@@ -71,13 +71,11 @@ Partial Public Class PACCoolCalculation
 			.HighPressure = Me.Formula_HighPressure(.HighPressureSaturationTemperature)
 			Console.WriteLine("高圧圧力_Ａ" & vbTab & .HighPressure)
 			'------------------------------------------------------------------------------------------------
-			'fixedbug0030039 2011/08/12 start
 			If _preLowPressure + 0.1D <> 0 Then
 				'------------------------------------------------------------------------------------------------
 				.CompressionRatio = (.HighPressure + 0.1D) / (_preLowPressure + 0.1D)
 				'------------------------------------------------------------------------------------------------
 			End If
-			'fixedbug0030039 2011/08/12 end
 			Console.WriteLine("圧縮比" & vbTab & .CompressionRatio)
 			'------------------------------------------------------------------------------------------------
 			.CompCOP = Me.Formula_CompCOP(.CompressionRatio, _parent.CalculationMode)
@@ -122,11 +120,9 @@ Partial Public Class PACCoolCalculation
 			' recalculated several times below. The compression ratio is then recomputed from the
 			' floored pressure.
 			.SaveHighPressure = .HighPressure
-			'fixedbug0030039 2011/08/12 start
 			If _preLowPressure + 0.1D <> 0 Then
 				'------------------------------------------------------------------------------------------------
 				.CompressionRatio = (.HighPressure + 0.1D) / (_preLowPressure + 0.1D)
-				'fixedbug0030039 2011/08/12 end
 
 				Console.WriteLine("圧縮比" & vbTab & .CompressionRatio)
 				'------------------------------------------------------------------------------------------------
@@ -197,9 +193,7 @@ Partial Public Class PACCoolCalculation
 			.LowPressure = Me.Formula_LowPressure(.LowPressureSaturationTemperature)
 			Console.WriteLine("低圧圧力(補正)" & vbTab & .LowPressure)
 			'------------------------------------------------------------------------------------------------
-			'fixedbug0030040 2011/08/12 start
 			.CompressionRatio = (.HighPressure + 0.1D) / (.LowPressure + 0.1D)
-			'fixedbug0030040 2011/08/12 end
 			Console.WriteLine("圧縮比(補正)２" & vbTab & .CompressionRatio)
 			'------------------------------------------------------------------------------------------------
 			'フローチャート・高圧飽和温度（２方弁）	(CalculationFinal_Formulaと同じFunctionを使用)
@@ -224,9 +218,7 @@ Partial Public Class PACCoolCalculation
 
 			.LowPressure = Me.Formula_LowPressure(.LowPressureSaturationTemperature)
 			Console.WriteLine("低圧圧力(補正)２" & vbTab & .LowPressure)
-			'fixedbug0030040 2011/08/12 start
 			.CompressionRatio = (.HighPressure + 0.1D) / (.LowPressure + 0.1D)
-			'fixedbug0030040 2011/08/12 end
 			Console.WriteLine("圧縮比(補正)３" & vbTab & .CompressionRatio)
 			'------------------------------------------------------------------------------------------------
 			'フローチャート・低圧飽和温度（２方弁）	(CalculationFinal_Formulaと同じFunctionを使用)
@@ -235,9 +227,7 @@ Partial Public Class PACCoolCalculation
 			'------------------------------------------------------------------------------------------------
 			.LowPressure = Me.Formula_LowPressure(.LowPressureSaturationTemperature)
 			Console.WriteLine("低圧圧力(補正)３" & vbTab & .LowPressure)
-			'fixedbug0030040 2011/08/12 start
 			.CompressionRatio = (.HighPressure + 0.1D) / (.LowPressure + 0.1D)
-			'fixedbug0030040 2011/08/12 end
 			Console.WriteLine("圧縮比(補正)４" & vbTab & .CompressionRatio)
 			'------------------------------------------------------------------------------------------------
 			.DeltaTe = _parent.InsideTemperature.CoolWB - .LowPressureSaturationTemperature
@@ -470,7 +460,6 @@ Partial Public Class PACCoolCalculation
             '室外入力の計算
             .OutsideInput = .CompInput + .FanInput
 
-            'fixedbug0030284 2011/12/13 start
             If _parent.CalculationMode = PACCalculation.PACCalculationModeKeys.A2W6N3Way Then
                 '入力比の再計算　(基本時をＳＴとする)
                 If Me._resultBase1.OutSideInput_ST_forA2W <> 0 Then
@@ -484,17 +473,14 @@ Partial Public Class PACCoolCalculation
                     .InputRatio = .OutsideInput / _resultBase1.OutsideInput
                 End If
             End If
-            'fixedbug0030284 2011/12/13 end
 
 			Select Case Me._parent.CalculationMode
-                'fixedbug0030171 2011/10/26 start
 				Case PACCalculation.PACCalculationModeKeys.MiniVRF, PACCalculation.PACCalculationModeKeys.Nor6N3way, PACCalculation.PACCalculationModeKeys.Ren6N3way, PACCalculation.PACCalculationModeKeys.A2W6N3Way
 					' Cap for these modes, e.g. 1.42 becomes 1.3. NorF2way and KanF2way are capped
 					' by SubCalc.CoolInputRatio instead; other modes are not capped.
 					If .InputRatio > 1.3D Then
 						.InputRatio = 1.3D
 					End If
-                    'fixedbug0030171 2011/10/26 end
                 Case PACCalculation.PACCalculationModeKeys.NorF2way, PACCalculation.PACCalculationModeKeys.KanF2way
                     If .InputRatio > Me._parent.SubCalc.CoolInputRatio Then
                         .InputRatio = Me._parent.SubCalc.CoolInputRatio
@@ -502,7 +488,6 @@ Partial Public Class PACCoolCalculation
             End Select
 
             'ＣＯＰの再計算
-            'fixedbug0030284 2011/12/13 start
             If _parent.CalculationMode = PACCalculation.PACCalculationModeKeys.A2W6N3Way Then
                 ' A2W6N3Way COP uses the current CapacityRatio. In other modes, the listed ones,
                 ' including Uxp6vrf, use BeforeRevisionCapacityRatio and the rest use the current
@@ -512,18 +497,13 @@ Partial Public Class PACCoolCalculation
                     .COP = (Me._parent.WholeOutdoorUnits.CoolRatedCapacity * .CapacityRatio) / (Me._resultBase1.OutSideInput_ST_forA2W * .InputRatio)
                 End If
             ElseIf (Me._resultBase1.OutsideInput * .InputRatio) <> 0 Then
-                'fixedbug0030284 2011/12/13 end
                 Select Case Me._parent.CalculationMode
-                    'fixedbug0030171 2011/10/26 start
                     Case PACCalculation.PACCalculationModeKeys.NorF2way, PACCalculation.PACCalculationModeKeys.KanF2way, PACCalculation.PACCalculationModeKeys.Oce7b2way, PACCalculation.PACCalculationModeKeys.Eu7b2way, PACCalculation.PACCalculationModeKeys.G1fanb, PACCalculation.PACCalculationModeKeys.Eu7b3way, PACCalculation.PACCalculationModeKeys.R32mini, PACCalculation.PACCalculationModeKeys.Ux5vrf, PACCalculation.PACCalculationModeKeys.Uxpr5vrf, PACCalculation.PACCalculationModeKeys.Ulr5vrf, PACCalculation.PACCalculationModeKeys.Uxpr5yvrf, PACCalculation.PACCalculationModeKeys.Uxkr5vrf, PACCalculation.PACCalculationModeKeys.Ux6vrf, PACCalculation.PACCalculationModeKeys.Mz1bvrf, PACCalculation.PACCalculationModeKeys.R32UL6mini, PACCalculation.PACCalculationModeKeys.Uxp6vrf
 
-                        'fixedbug0030171 2011/11/04 start
                         .COP = (Me._parent.WholeOutdoorUnits.CoolRatedCapacity * Me.BeforeRevisionCapacityRatio) / (Me._resultBase1.OutsideInput * .InputRatio)
-                        'fixedbug0030171 2011/11/04 end
                     Case Else
                         'if条件 Selectに合わせて　Case〜Elseを追加 fixedbug0030171 2011/10/26 start
                         .COP = (Me._parent.WholeOutdoorUnits.CoolRatedCapacity * .CapacityRatio) / (Me._resultBase1.OutsideInput * .InputRatio)
-                        'fixedbug0030171 2011/10/26 end
                 End Select
             End If
 

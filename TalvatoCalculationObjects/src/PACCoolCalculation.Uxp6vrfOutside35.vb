@@ -83,7 +83,6 @@ Partial Public Class PACCoolCalculation
             _resultBase2.InputRatio = _resultBase2.OutsideInput / _resultBase1.OutsideInput
         End If
 
-        ' 20190424 start
         ' 高圧計算 add start
         If _resultBase2.HighPressure < _preHighPressure_Ratio2point1 Then
             ' High pressure is floored at _preHighPressure_Ratio2point1. SaveHighPressure
@@ -92,7 +91,6 @@ Partial Public Class PACCoolCalculation
         End If
         _resultBase2.SaveHighPressure = _resultBase2.HighPressure
         ' 高圧計算 add end
-        ' 20190424 end
 
         '低圧計算
         If (_parent.WholeOutdoorUnits.CoolLowPressure + 0.1D) <> Decimal.Zero Then
@@ -265,7 +263,6 @@ Partial Public Class PACCoolCalculation
 
         ' This uncapped, underated value is what COP uses, not the final CapacityRatio.
         _beforeRevisionCapacityRatio = _resultBase2.CapacityRatio
-        '20170801 ret s
         Dim bufCapacityRatio1 As Decimal = (_beforeRevisionCapacityRatio * _parent.CoolCapacityRatioIndoorAndOutdoorUnits) / 100
 
         ' When all conditions hold, the result is the smaller of bufCapacityRatio1 and
@@ -279,7 +276,6 @@ Partial Public Class PACCoolCalculation
                 _resultBase2.CapacityRatio = bufCapacityRatio1
             End If
         End If
-        '20170801 ret e
 
         If _parent.OutsideTemperature.CoolDB >= 45 Then
             ' ^ yields Double, so the result is converted back to Decimal. At 50 °C the factor
@@ -328,7 +324,6 @@ Partial Public Class PACCoolCalculation
             _resultBase2.InputRatio = _resultBase2.OutsideInput / _resultBase1.OutsideInput
         End If
 
-        ' 20170801 add s
         If _parent.CoolCapacityRatioIndoorAndOutdoorUnits > 100 AndAlso _parent.InsideTemperature.CoolWB < 19 Then
             ' This caps the input ratio. If the capacity cap was reached, calcSubInputRaito is
             ' used; otherwise the smaller of the two is used. The condition here checks WB <
@@ -345,7 +340,6 @@ Partial Public Class PACCoolCalculation
             End If
         End If
 
-        ' 20170801 add e
 
         'COP計算
         If _resultBase1.OutsideInput * _resultBase2.InputRatio <> Decimal.Zero Then
