@@ -109,7 +109,6 @@ Partial Public Class PACHeatCalculation
 
             .CompressionRatio = (Me._parent.WholeOutdoorUnits.HeatHighPressure + 0.1D) / (.LowPressure + 0.1D)
 
-            'SRQ 104 20211117 新規追加
             .RefrigerantRatioCapacity = Formula_RefrigerantRatioCapacity(.LowPressure)
 
             'SRQ 104 20211117 上記で計算を行った後に行わないとインスタンス変数の値が上書きされる（計算結果が変わる)処理があり、処理順を移動
@@ -456,7 +455,6 @@ Partial Public Class PACHeatCalculation
                 .OutsideInput_Collect2 = _resultBase1.OutsideInput
             End If
 
-            '改善：#992&#1430&#1449&#1450&#1451&#1471
             If _ratedCalcInput <> 0 Then
                 .InputRatio = .OutsideInput_Collect2 / _ratedCalcInput
             End If

@@ -72,10 +72,8 @@ Partial Public Class PACHeatCalculation
             result.LowPressure = LPcalc_miniVRF(result.OutsideTemperatureEnthalpy, result.SaveLowPressureSaturationEnthalpy, result.SigmaDeltaE, _resultBase2.RefrigerantRatioCapacity)
         End If
         '温度レファレンスをLowPressureから計算するため、LowPressureSaturationTemperatureを求める
-        '2014/12/18 追加 START
         result.LowPressureSaturationTemperature = Formula_LowPressureSaturationTemperature(result.LowPressure)
         result.LowPressureSaturationEnthalpy = Formula_LowPressureSaturationEnthalpy(result.LowPressureSaturationTemperature)
-        '2014/12/18 追加 END
 
         Dim _capaRatioQx As Decimal = 0
         ' Qx is computed only when this pass's saved enthalpy is below the preparation pass's;
@@ -303,18 +301,15 @@ Partial Public Class PACHeatCalculation
         If _parent.InsideTemperature.HeatDB <> _defaultInsideTemperature.HeatDB Then
             'for　a4-FINAL
             Me.CalculationPreparation_Oce7capa2way_Final()
-            '2015/9/8 追加 End
         End If
 
 
         CalculationFinal_Oce7capa2way(False)
 
-        '2015/10/13 Mod Start
         '値を戻す
         Me._inputRatio = _result.InputRatio
         Me._capacityRatio = _result.CapacityRatio
 
-        '2015/10/13 Mod End
         Me._COP = _result.COP
 
 
@@ -449,7 +444,6 @@ Partial Public Class PACHeatCalculation
         _preDeltaE = (_resultBase1.OutsideTemperatureEnthalpy - _preLowPressureSaturationEnthalpy) * _forCalcCapacityRatio
         _preLowPressureSaturationEnthalpy = _resultBase1.OutsideTemperatureEnthalpy - _preDeltaE
         _preLowPressureSaturationTemperature = Formula_LowPressureSaturationTemperatureFromEnthalpy(_preLowPressureSaturationEnthalpy)
-        'MOD
         wkSALKON = _preLowPressureSaturationTemperature
         _preLowPressureSaturationEnthalpy = 0.000295465097800582 * (wkSALKON ^ 3) + 0.02372061 * (wkSALKON ^ 2) + 1.733412246 * wkSALKON + 9.41350948
         ' ここまで
