@@ -153,7 +153,7 @@ Partial Public Class PACHeatCalculation
                 ' temperature.
                 result.FanInput = Formula_FanInput(result.OutdoorUnit.HeatFanRPM, result.OutdoorUnit.HeatFanCount, result.OutdoorUnit.HorsePower, _parent.CalculationMode)
 
-                .FanInput += CDec(result.FanInput)
+                .FanInput += result.FanInput
 
             Next
 
@@ -444,7 +444,7 @@ Partial Public Class PACHeatCalculation
             If (_preCapacityRatioQi <> 0) Then
                 ' ΔTc grows or shrinks with MaxHz over Qi, e.g. 25 × 0.9 / 1 + 20 = 42.5. With
                 ' Qi at zero, the previous value is kept.
-                .HighPressureSaturationTemperature = (.DeltaTc * (CDec(.CapacityRatioMaxHz) / _preCapacityRatioQi)) + _defaultInsideTemperature.HeatDB
+                .HighPressureSaturationTemperature = (.DeltaTc * (.CapacityRatioMaxHz / _preCapacityRatioQi)) + _defaultInsideTemperature.HeatDB
             End If
 
             debugConsole("高圧飽和温度" & vbTab & .HighPressureSaturationTemperature)
@@ -534,7 +534,7 @@ Partial Public Class PACHeatCalculation
 
                 result.FanInput = Formula_FanInput(result.OutdoorUnit.HeatFanRPM, result.OutdoorUnit.HeatFanCount, result.OutdoorUnit.HorsePower, _parent.CalculationMode)
 
-                .FanInput += CDec(result.FanInput)
+                .FanInput += result.FanInput
 
             Next
 

@@ -65,7 +65,7 @@ Partial Public Class PACHeatCalculation
             '	低圧飽和温度の飽和エンタルピー
             ' ************************************************************
             Dim calc1 As Decimal = Decimal.Zero
-            Dim junc1 As Decimal = CDec(.LowPressureSaturationTemperature)
+            Dim junc1 As Decimal = .LowPressureSaturationTemperature
             ' The saturation-enthalpy polynomial is evaluated in Double and converted back, so
             ' it carries Double rounding. At 0 °C it gives 9.41350948, and at 10 °C about
             ' 29.415. CDec throws OverflowException if the Double result is not finite or is
@@ -95,7 +95,7 @@ Partial Public Class PACHeatCalculation
             ' ************************************************************
             '	低圧飽和温度の飽和エンタルピー
             ' ************************************************************
-            junc1 = CDec(.LowPressureSaturationTemperature)
+            junc1 = .LowPressureSaturationTemperature
             ' The second pass re-evaluates at the temperature just derived. The
             ' DeltaE_Revision left in the result comes from this pass.
             calc1 = CDec(0.000295465097800582 * Math.Pow(CDbl(junc1), 3) + 0.02372061 * Math.Pow(CDbl(junc1), 2) + 1.733412246 * CDbl(junc1) + 9.41350948)
@@ -262,7 +262,7 @@ Partial Public Class PACHeatCalculation
         Me._preLowPressureSaturationTemperature = Formula_LowPressureSaturationTemperature(Me._preLowPressure)
 
         Dim calc1 As Decimal = Decimal.Zero
-        Dim junc1 As Decimal = CDec(Me._preLowPressureSaturationTemperature)
+        Dim junc1 As Decimal = Me._preLowPressureSaturationTemperature
         calc1 = CDec(0.000295465 * Math.Pow(CDbl(junc1), 3) + 0.02372061 * Math.Pow(CDbl(junc1), 2) + 1.733412246 * CDbl(junc1) + 9.41350948)
         Me._preLowPressureSaturationEnthalpy = calc1
 
@@ -277,7 +277,7 @@ Partial Public Class PACHeatCalculation
         ' is then re-evaluated at that temperature so the two agree.
         Me._preLowPressureSaturationTemperature = Formula_LowPressureSaturationTemperatureFromEnthalpy(Me._preLowPressureSaturationEnthalpy)
 
-        junc1 = CDec(Me._preLowPressureSaturationTemperature)
+        junc1 = Me._preLowPressureSaturationTemperature
         calc1 = CDec(0.000295465097800582 * Math.Pow(CDbl(junc1), 3) + 0.02372061 * Math.Pow(CDbl(junc1), 2) + 1.733412246 * CDbl(junc1) + 9.41350948)
         Me._preLowPressureSaturationEnthalpy = calc1
 
@@ -649,7 +649,7 @@ Partial Public Class PACHeatCalculation
         Me._preLowPressureSaturationTemperature = Formula_LowPressureSaturationTemperature(Me._preLowPressure)
 
         Dim calc1 As Decimal = Decimal.Zero
-        Dim junc1 As Decimal = CDec(Me._preLowPressureSaturationTemperature)
+        Dim junc1 As Decimal = Me._preLowPressureSaturationTemperature
         calc1 = CDec(0.000295465097800582 * Math.Pow(CDbl(junc1), 3) + 0.02372061 * Math.Pow(CDbl(junc1), 2) + 1.733412246 * CDbl(junc1) + 9.41350948)
         Me._preLowPressureSaturationEnthalpy = calc1
 
@@ -659,7 +659,7 @@ Partial Public Class PACHeatCalculation
 
         Me._preLowPressureSaturationTemperature = Formula_LowPressureSaturationTemperatureFromEnthalpy(Me._preLowPressureSaturationEnthalpy)
 
-        junc1 = CDec(Me._preLowPressureSaturationTemperature)
+        junc1 = Me._preLowPressureSaturationTemperature
         calc1 = CDec(0.000295465097800582 * Math.Pow(CDbl(junc1), 3) + 0.02372061 * Math.Pow(CDbl(junc1), 2) + 1.733412246 * CDbl(junc1) + 9.41350948)
         Me._preLowPressureSaturationEnthalpy = calc1
 
