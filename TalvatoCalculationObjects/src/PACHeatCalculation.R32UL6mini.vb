@@ -318,12 +318,10 @@ Partial Public Class PACHeatCalculation
         debugConsole("低圧飽和温度(準備)" & vbTab & _preLowPressureSaturationTemperature)
 
         ' 計算低圧飽和E
-        Dim darefunc As Decimal = 0
         Dim saturationTemperature As Decimal = _preLowPressureSaturationTemperature
         ' VB's ^ works on Double, so the cubic is evaluated in Double and converted back to
         ' Decimal.
-        darefunc = CDec(0.000295465097800582 * CDbl(saturationTemperature) ^ 3 + 0.02372061 * CDbl(saturationTemperature) ^ 2 + 1.733412246 * CDbl(saturationTemperature) + 9.41350948)
-        _preLowPressureSaturationEnthalpy = darefunc
+        _preLowPressureSaturationEnthalpy = CDec(0.000295465097800582 * CDbl(saturationTemperature) ^ 3 + 0.02372061 * CDbl(saturationTemperature) ^ 2 + 1.733412246 * CDbl(saturationTemperature) + 9.41350948)
         debugConsole("低圧飽温飽和E(準備)" & vbTab & _preLowPressureSaturationEnthalpy)
         ' Puts back the enthalpy saved on entry, so the polynomial result above appears only in
         ' the trace. The Base2 ΔE step reads the entry value, not the one computed here.
