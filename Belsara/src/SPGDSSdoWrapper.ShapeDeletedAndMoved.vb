@@ -222,12 +222,10 @@ Partial Friend Class SPGDSSdoWrapper
                             _activeSystem.SolenoidValves.Remove(sv.Key)
                         End If
                     ElseIf TypeOf (s.Tag) Is CompoundSolenoidValve Then
-                        '#3380 Add Start
                         Dim csv As CompoundSolenoidValve = DirectCast(s.Tag, CompoundSolenoidValve)
                         If _activeSystem.CompoundSolenoidValves.Contains(csv.Key) Then
                             _activeSystem.CompoundSolenoidValves.Remove(csv.Key)
                         End If
-                        '#3380 Add Stop
                     ElseIf TypeOf (s.Tag) Is TripleBranch Then
                         Dim t As TripleBranch = DirectCast(s.Tag, TripleBranch)
                         If _activeSystem.TripleBranches.Contains(t.Key) Then
@@ -275,13 +273,11 @@ Partial Friend Class SPGDSSdoWrapper
                         If _activeSystem.PowerSwitches.Contains(ps.Key) Then
                             _activeSystem.PowerSwitches.Remove(ps.Key)
                         End If
-                        '2014/09/01追加
                     ElseIf TypeOf (s.Tag) Is CleanlessPipingKit Then
                         Dim cpk As CleanlessPipingKit = DirectCast(s.Tag, CleanlessPipingKit)
                         If _activeSystem.CleanlessPipingKits.Contains(cpk.Key) Then
                             _activeSystem.CleanlessPipingKits.Remove(cpk.Key)
                         End If
-                        '2014/09/01追加終わり
                     End If
                 Case SdoShapeTypes.テキスト
                     If TypeOf (s.Tag) Is Comment Then

@@ -255,8 +255,6 @@ Partial Friend Class SPGDSSdoWrapper
         Dim activeLayerKey As ReservedLayerKeys
         Dim newInputMode As InputModeTypes = InputModeTypes.None
         Dim shapeType As ObjectTypeKeys = ObjectTypeKeys.None
-        '改善　000023　№No.062-5(4) (2012/03/21)
-        '改善　000010　№No.058-16  2013/11/14
         activeLayerKey = ReservedLayerKeys.Unit
         Dim maxCount As Integer
         If TypeOf (baseObject) Is FixedOutdoorUnitDivision Then

@@ -67,7 +67,6 @@ Friend Class ControllerProperty
         End If
         Me._controller = controller
 
-' Add Start 2009/02/23
         If Me._controllerType = ObjectTypeKeys.マルチコントローラ Then
             ' Same guard for the zone, whose spinner accepts 1 to 4 only.
             If _mc.ZoneNumber > 0 Then
@@ -79,7 +78,6 @@ Friend Class ControllerProperty
             Me.zoneLabel.Visible = False
             Me.zoneUpDown.Visible = False
         End If
-' Add End
     End Sub
 
     Private Sub ok_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ok_Button.Click

@@ -206,7 +206,6 @@ Friend Class PrintItemEditSdoWrapper
     Private Sub _sdoActivePage_ShapeMoving(ByVal sender As Object, ByVal e As SdoCancelShapesEventArgs) Handles _sdoActivePage.ShapeMoving
 
         '-- ガス管弁キットのポイントずれ軽減
-        '%P80 Start
 
         Dim blockalignment As Boolean = False
         ' If the selection holds a 室外機, 室内機 or 氷蓄熱ユニット, the whole selection moves by one offset
@@ -325,7 +324,6 @@ Friend Class PrintItemEditSdoWrapper
 
 
     End Sub
-    '%P80 End
 
 
     Private Sub _sdoActivePage_ShapeSelected(sender As Object, e As EventArgs) Handles _sdoActivePage.ShapeSelected

@@ -410,7 +410,6 @@ Partial Friend Class actualCapacity_Dialog
                         _item.Data = Me._root.TextManager.GetText(R, LBS, 76).Replace("|", Constants.vbCrLf) & Constants.vbCrLf & Me._root.TextManager.GetText(R, LBS, 80)
                         .Cols(iColumn).Width = 65
                     Case AActualCapacityHeaderColumns.水配管長さor室配管長さ
-                        '2011.6.1 追加
                         _item.Data = Me._root.TextManager.GetText(R, LBS, 53).Replace("|", Constants.vbCrLf) & Constants.vbCrLf & Me._root.TextManager.GetText(R, LBS, 55).Replace("|", Constants.vbCrLf)
                         .Cols(iColumn).Width = 79
                     Case AActualCapacityHeaderColumns.補正能力_kW

@@ -680,7 +680,6 @@ Namespace DialogObjects
                     .Item(Me._indoorWR, CInt(IndoorUnitCols.品番)) = iu.Master.Text
                     DirectCast(.Cols(CInt(IndoorUnitCols.品番)), C1.Win.C1FlexGrid.Column).DataType = GetType(String)
                     '#(16873) second_lookのontrolのAdd処理部分を共通化(2014/03/28)
-                    '-------------------------STR
                     .Item(Me._indoorWR, CInt(IndoorUnitCols.リモコン種類)) = FixedDatas.RemoteControllers(0)
                     ' Shows the name matching the unit's remote controller key; if no key matches,
                     ' the first entry written just above stays.
@@ -690,7 +689,6 @@ Namespace DialogObjects
                             Exit For
                         End If
                     Next i
-                    '-------------------------END
                     .Item(Me._indoorWR, CInt(IndoorUnitCols.リモコン台数)) = iu.RemoteControllerCount.ToString
                     .Cols(CInt(IndoorUnitCols.リモコン台数)).EditMask = "&&"
                     If iu.Timer Then
@@ -817,14 +815,12 @@ Namespace DialogObjects
                     ' None.
                     iu.RemoteControllerKey = RemoteControllerKeys.None
                     '#(16873) second_lookのontrolのAdd処理部分を共通化(2014/03/28)
-                    '-------------------STR
                     For i As Integer = 0 To FixedDatas.RemoteControllers.Count - 1
                         If .Item(iuIndex, CInt(IndoorUnitCols.リモコン種類)).ToString = FixedDatas.RemoteControllers(i) Then
                             iu.RemoteControllerKey = CType(FixedDatas.RemoteControllers.Keys(i), RemoteControllerKeys)
                             Exit For
                         End If
                     Next i
-                    '-----------------------END
                     iu.RemoteControllerCount = CType(.Item(iuIndex, CInt(IndoorUnitCols.リモコン台数)), Integer)
                     iu.Timer = CType(.Item(iuIndex, CInt(IndoorUnitCols.ウィークリータイマー)), Boolean)
                     iu.RelayBoard = CType(.Item(iuIndex, CInt(IndoorUnitCols.リレー中継基板)), Boolean)

@@ -163,7 +163,6 @@ Namespace DocumentObjects
         Protected _subjectNote As String = ""
         Protected _gasTypeName As String = ""
         Protected _blockCount As Integer = 10
-        '2015/10/14追加
         Public Property ManagerMode As Boolean = False
 #End Region
 

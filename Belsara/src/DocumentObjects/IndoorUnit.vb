@@ -159,7 +159,6 @@ Namespace DocumentObjects
                 Me._roomName = value
             End Set
         End Property
-        ' 2007.08.29 ADD...
         Public Property Extension() As Boolean
             Get
                 Return Me._extension
@@ -168,8 +167,6 @@ Namespace DocumentObjects
                 Me._extension = value
             End Set
         End Property
-        ' ...ここまで
-        ' 2013.02.06 Add...
         Public Property DrawingNumber() As String
             Get
                 Return Me._drawingNumber
@@ -178,7 +175,6 @@ Namespace DocumentObjects
                 Me._drawingNumber = value
             End Set
         End Property
-        ' ...ここまで
         Public Property Temperature() As Temperature
             Get
                 Return Me._temperature

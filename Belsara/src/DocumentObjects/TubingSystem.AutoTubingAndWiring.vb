@@ -497,7 +497,6 @@ Partial Friend Class TubingSystem
         Dim ouLocation As UnitLocation = UnitLocation.None, iuLocation As UnitLocation = UnitLocation.None
 
         '代表室外の切片&共通室内の切片
-        '2017-10-30 不具合一覧No.43対応
         '蓄熱室外、室内が存在する場合
         If o2RectList IsNot Nothing AndAlso o2RectList.Count > 0 Then
             '右下点から出力が基本

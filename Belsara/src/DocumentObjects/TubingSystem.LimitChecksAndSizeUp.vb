@@ -391,7 +391,6 @@ Partial Class TubingSystem
             Case Else 'あとは主管のみ
                 If _mainTube Is Nothing = False Then
 
-                    '2016.07.13 追加
                     Dim baseTube As FixedTube = _mainTube.BaseMaster
 
                     ' Resetting to 0 first makes every call start from the same index rather than
@@ -400,7 +399,6 @@ Partial Class TubingSystem
                     _mainTube.ChangeSizeUpIndex(True)
                     CType(_mainTube.Shape, SdoShape).LineWidth = 5
 
-                    '2016.07.13 追加
                     If Me.OutdoorUnitDivision IsNot Nothing AndAlso Me.OutdoorUnitDivision.Type = EnergyTypes.GHP Then
 
                         For Each _tube As Tube In _tubes
