@@ -267,13 +267,13 @@ Namespace DocumentObjects
                     End Select
                 End If
 
-                Dim aunier As TubingLengthCheckItem
+                Dim checkItem As TubingLengthCheckItem
                 ' Only item properties change inside this loop. Adding or removing keys here would
                 ' break the enumeration.
                 For Each item As KeyValuePair(Of TubingLengthCheckItemKeys, TubingLengthCheckItem) In _lengthCheckItems
-                    aunier = _lengthCheckItems(item.Key)
+                    checkItem = _lengthCheckItems(item.Key)
 
-                    Select Case aunier.ItemType
+                    Select Case checkItem.ItemType
 
                         Case TubingLengthCheckItemKeys.メイン配管長
                             ' For this group, the main length is the longest Tube among the first
@@ -305,7 +305,7 @@ Namespace DocumentObjects
 
                                     Next
 
-                                    aunier.Value = tubeLENmain
+                                    checkItem.Value = tubeLENmain
 
                                 End If
 
@@ -345,7 +345,7 @@ Namespace DocumentObjects
 
                                     '追加:2012.07.23▲
 
-                                    aunier.Value = tubeLENmain
+                                    checkItem.Value = tubeLENmain
 
                                 End If
 
@@ -454,18 +454,18 @@ Namespace DocumentObjects
                                     End If
 
 
-                                    aunier.Value = dWTotalLength
+                                    checkItem.Value = dWTotalLength
                                 End If
                             End If
 
                             ' Uses the division's main length limit when it is positive, otherwise
                             ' the fixed table value.
                             If OutdoorUnitDivision.MaxMainTubeLength > 0 Then
-                                aunier.MaxValue = OutdoorUnitDivision.MaxMainTubeLength
+                                checkItem.MaxValue = OutdoorUnitDivision.MaxMainTubeLength
                             Else
 
 
-                                aunier.MaxValue = CDbl(FixedDatas.LimitValues(LimitValueKeys.Ｗマルチメイン配管長の最大))
+                                checkItem.MaxValue = CDbl(FixedDatas.LimitValues(LimitValueKeys.Ｗマルチメイン配管長の最大))
                             End If
 
                         Case TubingLengthCheckItemKeys.最大配管長, TubingLengthCheckItemKeys.最大配管相当長
@@ -484,11 +484,11 @@ Namespace DocumentObjects
 
                             Next
 
-                            aunier.Value = brMax
+                            checkItem.Value = brMax
 
                             ' Equivalent length is the longest run times _measureCoefficient, with
                             ' 0 treated as 1. Example: 45 with a coefficient of 2 gives 90.
-                            If aunier.ItemType = TubingLengthCheckItemKeys.最大配管相当長 Then
+                            If checkItem.ItemType = TubingLengthCheckItemKeys.最大配管相当長 Then
 
                                 '計測係数に設定する値(管1本の計測しているため本数を取得する)
                                 Dim measureCoefficient As Double = _measureCoefficient
@@ -496,11 +496,11 @@ Namespace DocumentObjects
                                     measureCoefficient = 1
                                 End If
 
-                                aunier.Value *= measureCoefficient
+                                checkItem.Value *= measureCoefficient
 
-                                aunier.MaxValue = Me.OutdoorUnits.Typical.Master.MaxEquivLength
+                                checkItem.MaxValue = Me.OutdoorUnits.Typical.Master.MaxEquivLength
                             Else
-                                aunier.MaxValue = Me.OutdoorUnits.Typical.Master.MaxTubeLength
+                                checkItem.MaxValue = Me.OutdoorUnits.Typical.Master.MaxTubeLength
                             End If
 
                             ' If any tube is size-upped, MaxTubeLength2 replaces the limit for
@@ -509,7 +509,7 @@ Namespace DocumentObjects
 
                                 For Each sizeTube As Tube In _tubes
                                     If sizeTube.SizeUpped Then
-                                        aunier.MaxValue = Me.OutdoorUnits.Typical.Master.MaxTubeLength2
+                                        checkItem.MaxValue = Me.OutdoorUnits.Typical.Master.MaxTubeLength2
                                         Exit For
                                     End If
                                 Next
@@ -531,14 +531,14 @@ Namespace DocumentObjects
                                         shortest = br
                                     End If
                                 Next
-                                aunier.Value = longest - shortest
+                                checkItem.Value = longest - shortest
                             End If
-                            aunier.MaxValue = OutdoorUnitDivision.MaxFirstBranchLongestShortest
+                            checkItem.MaxValue = OutdoorUnitDivision.MaxFirstBranchLongestShortest
                             ' br0 keeps the first-branch spread for the 室内間高低差 limit at 659 in
                             ' this same loop. That item is added after this one. When 第一分岐から最長最短
                             ' is absent, br0 stays 0, so 35 - br0 / 2 starts from 35 and is capped
                             ' to 15.
-                            br0 = aunier.Value
+                            br0 = checkItem.Value
 
                         Case TubingLengthCheckItemKeys.第一分岐から室内機最大
                             '分岐管が存在しない場合計算しない(F10対応)　何もしない,elseを記述するよりメンテナンスしやすくなる
@@ -550,13 +550,13 @@ Namespace DocumentObjects
                                         longest = br
                                     End If
                                 Next
-                                aunier.Value = longest
+                                checkItem.Value = longest
                             End If
 
                             If Me.OutdoorUnits.Typical.Master.MaxBranchToIndoor > 0 Then
-                                aunier.MaxValue = Me.OutdoorUnits.Typical.Master.MaxBranchToIndoor
+                                checkItem.MaxValue = Me.OutdoorUnits.Typical.Master.MaxBranchToIndoor
                             Else
-                                aunier.MaxValue = OutdoorUnitDivision.MaxBranchToIndoor
+                                checkItem.MaxValue = OutdoorUnitDivision.MaxBranchToIndoor
                             End If
 
 
@@ -596,20 +596,20 @@ Namespace DocumentObjects
                                 End If
                             Next
 
-                            aunier.Value = dWLength
+                            checkItem.Value = dWLength
 
                             ' 第二分岐から室内機 uses the master's value with no fallback. When it is 0,
                             ' the item is dropped at the end.
-                            If aunier.ItemType = TubingLengthCheckItemKeys.分岐から室内機 Then
+                            If checkItem.ItemType = TubingLengthCheckItemKeys.分岐から室内機 Then
 
                                 If Me.OutdoorUnits.Typical.Master.MaxBranchToIndoor > 0 Then
-                                    aunier.MaxValue = Me.OutdoorUnits.Typical.Master.MaxBranchToIndoor
+                                    checkItem.MaxValue = Me.OutdoorUnits.Typical.Master.MaxBranchToIndoor
                                 Else
-                                    aunier.MaxValue = OutdoorUnitDivision.MaxBranchToIndoor
+                                    checkItem.MaxValue = OutdoorUnitDivision.MaxBranchToIndoor
                                 End If
 
                             Else
-                                aunier.MaxValue = _
+                                checkItem.MaxValue = _
                                     Me.OutdoorUnits.Typical.Master.MaxUpper2ndBranchToIndoorUnit
 
 
@@ -652,31 +652,31 @@ Namespace DocumentObjects
 
                             If indoorElevation = 0 Then indoorElevation = _elevation
 
-                            aunier.Value = indoorElevation
+                            checkItem.Value = indoorElevation
 
 
-                            If aunier.Value >= 0 Then
+                            If checkItem.Value >= 0 Then
                                 '0以上の場合マスタのMaxElevationを参照する
 
-                                aunier.MaxValue = _outdoorUnits.Typical.Master.MaxElevation
+                                checkItem.MaxValue = _outdoorUnits.Typical.Master.MaxElevation
 
                                 If Me.OutdoorUnitDivision.PasswordManegement Then
                                     ' PasswordManegement adds 50 as a second limit.
-                                    aunier.MaxValue2 = 50
+                                    checkItem.MaxValue2 = 50
                                 End If
 
                             Else
-                                aunier.MaxValue = _outdoorUnits.Typical.Master.MinElevation
+                                checkItem.MaxValue = _outdoorUnits.Typical.Master.MinElevation
 
                                 'エラーメッセージを変える → コンスタントテキスト
-                                aunier.Mark = _root.TextManager.GetText(TextResourceKeys.配管長チェック_室外室内最大高低差, 3)
+                                checkItem.Mark = _root.TextManager.GetText(TextResourceKeys.配管長チェック_室外室内最大高低差, 3)
                             End If
                         Case TubingLengthCheckItemKeys.室内間高低差
                             '判定方法に基づいた式を適用する。条件は「室内機ユニットが2台以上使用できる場合」
-                            Dim bread1 As Boolean = False
+                            Dim lengthRuleApplied As Boolean = False
                             ' Starts from 0, so if no rule below applies the item stays limitless.
                             ' It is still kept by the exemption at 1096.
-                            aunier.MaxValue = 0
+                            checkItem.MaxValue = 0
 
                             Select Case OutdoorUnitDivision.GroupKey
                                 Case OutdoorUnitGroupKeys.PAC_E形グリーンマルチ, _
@@ -696,45 +696,45 @@ Namespace DocumentObjects
                                             OutdoorUnitGroupKeys.PAC_ULR5_2WAY, _
                                             OutdoorUnitGroupKeys.PAC_ULR5_2WAY_リニューアル
                                     If tubeTotalLength > 500 Then
-                                        bread1 = True
+                                        lengthRuleApplied = True
 
                                         ' The limit shrinks linearly above 500 of total length and
                                         ' meets 15 at exactly 500. Example: a total of 600 gives
                                         ' 15 * (2 - 1.2) = 12. At 1000 or more it reaches 0 and is
                                         ' held there.
-                                        aunier.MaxValue = 15 * (2 - tubeTotalLength / 500)
-                                        aunier.MaxValue = Math.Round(aunier.MaxValue, 2, MidpointRounding.AwayFromZero)
+                                        checkItem.MaxValue = 15 * (2 - tubeTotalLength / 500)
+                                        checkItem.MaxValue = Math.Round(checkItem.MaxValue, 2, MidpointRounding.AwayFromZero)
 
-                                        If aunier.MaxValue < 0 Then
-                                            aunier.MaxValue = 0
+                                        If checkItem.MaxValue < 0 Then
+                                            checkItem.MaxValue = 0
                                         End If
 
                                     End If
 
                             End Select
 
-                            ' bread1 stays False when the group is not in the list above, or the
+                            ' lengthRuleApplied stays False when the group is not in the list above, or the
                             ' total length is 500 or less. In that case the limit comes from the
                             ' master's MaxElevationMode. With any other mode, MaxValue stays at
                             ' the 0 set at 619.
-                            If bread1 = False Then
+                            If lengthRuleApplied = False Then
 
                                 Select Case _outdoorUnits.Typical.Master.MaxElevationMode
 
                                     Case MaxElevationModeKeys.直接
-                                        aunier.MaxValue = _outdoorUnits.Typical.Master.MaxIndoorUnitsElevation
+                                        checkItem.MaxValue = _outdoorUnits.Typical.Master.MaxIndoorUnitsElevation
                                     Case MaxElevationModeKeys.計算
                                         ' Limit is 35 minus half the first-branch spread, rounded
                                         ' to 2 places and held between 0 and 15. Example: br0 = 30
                                         ' gives 20, capped to 15. br0 = 50 gives 10. br0 = 80
                                         ' gives -5, raised to 0.
-                                        aunier.MaxValue = 35 - br0 / 2
-                                        aunier.MaxValue = Math.Round(aunier.MaxValue, 2, MidpointRounding.AwayFromZero)
+                                        checkItem.MaxValue = 35 - br0 / 2
+                                        checkItem.MaxValue = Math.Round(checkItem.MaxValue, 2, MidpointRounding.AwayFromZero)
 
-                                        If aunier.MaxValue < 0 Then
-                                            aunier.MaxValue = 0
-                                        ElseIf aunier.MaxValue > 15 Then
-                                            aunier.MaxValue = 15
+                                        If checkItem.MaxValue < 0 Then
+                                            checkItem.MaxValue = 0
+                                        ElseIf checkItem.MaxValue > 15 Then
+                                            checkItem.MaxValue = 15
 
                                         End If
                                 End Select
@@ -769,21 +769,21 @@ Namespace DocumentObjects
                                 Next
                             Next
 
-                            aunier.Value = maxIndoorElevationDiff
+                            checkItem.Value = maxIndoorElevationDiff
 
                             If OutdoorUnitDivision IsNot Nothing AndAlso OutdoorUnitDivision.PasswordManegement Then
 
                             ElseIf IsIndoorUnitVerticalInterval30m(OutdoorUnitDivision) = False Then
 
 
-                                ' Exit Select leaves only the Select on aunier.ItemType. The loop
+                                ' Exit Select leaves only the Select on checkItem.ItemType. The loop
                                 ' goes on with the next item, and the first-branch-based limit
                                 ' below is skipped. With PasswordManegement set, the empty branch
                                 ' lets the code fall through to it.
                                 Exit Select
                             End If
 
-                            If (bread1 = False) AndAlso (_lengthCheckItems.ContainsKey(TubingLengthCheckItemKeys.第一分岐から最長最短)) Then
+                            If (lengthRuleApplied = False) AndAlso (_lengthCheckItems.ContainsKey(TubingLengthCheckItemKeys.第一分岐から最長最短)) Then
 
                                 Dim br3 As Double = _lengthCheckItems(TubingLengthCheckItemKeys.第一分岐から最長最短).Value
 
@@ -808,18 +808,18 @@ Namespace DocumentObjects
                                     End If
                                 End If
 
-                                aunier.MaxValue = Math.Round(result, 2, MidpointRounding.AwayFromZero)
+                                checkItem.MaxValue = Math.Round(result, 2, MidpointRounding.AwayFromZero)
 
                                 ' When the first limit ends up above 15, 15 is also kept as the
                                 ' second limit.
-                                If aunier.MaxValue > 15 Then
-                                    aunier.MaxValue2 = 15
+                                If checkItem.MaxValue > 15 Then
+                                    checkItem.MaxValue2 = 15
                                 End If
                             End If
 
 
                         Case TubingLengthCheckItemKeys.各室外機から第一分岐最大
-                            aunier.MaxValue = 10
+                            checkItem.MaxValue = 10
                             ' Starts at Double.MinValue, and the loop always runs at least once
                             ' because outdoor units exist here. The limit is fixed at 10.
                             Dim br As Double = Double.MinValue
@@ -832,26 +832,26 @@ Namespace DocumentObjects
                                 End If
                             Next
 
-                            aunier.Value = br
+                            checkItem.Value = br
 
                         Case TubingLengthCheckItemKeys.総和長
-                            aunier.Value = tubeTotalLength
+                            checkItem.Value = tubeTotalLength
 
                             '20120815追加：セットの場合、セットに設定された総長の制限値を使用する
                             If SetOutdoorUnit IsNot Nothing AndAlso SetOutdoorUnit.MaxTotalTubeLength > 0 Then
 
-                                aunier.MaxValue = SetOutdoorUnit.MaxTotalTubeLength
+                                checkItem.MaxValue = SetOutdoorUnit.MaxTotalTubeLength
                             Else
                                 'タイピカル.マスタの最大配管総長
-                                aunier.MaxValue = Me.OutdoorUnits.Typical.Master.MaxTotalTubeLength
+                                checkItem.MaxValue = Me.OutdoorUnits.Typical.Master.MaxTotalTubeLength
                             End If
 
                         Case TubingLengthCheckItemKeys.限界濃度
-                            aunier.Value = CalcLimitDensity()
-                            aunier.MaxValue = ConvertValue.ToDouble(FixedDatas.LimitValues(LimitValueKeys.限界濃度_上限))
+                            checkItem.Value = CalcLimitDensity()
+                            checkItem.MaxValue = ConvertValue.ToDouble(FixedDatas.LimitValues(LimitValueKeys.限界濃度_上限))
                         Case TubingLengthCheckItemKeys.限界濃度_最下階
-                            aunier.Value = CalcBottomLimitDensity()
-                            aunier.MaxValue = ConvertValue.ToDouble(FixedDatas.LimitValues(LimitValueKeys.限界濃度_上限2))
+                            checkItem.Value = CalcBottomLimitDensity()
+                            checkItem.MaxValue = ConvertValue.ToDouble(FixedDatas.LimitValues(LimitValueKeys.限界濃度_上限2))
                         Case TubingLengthCheckItemKeys.最大冷媒量
                             ' The count is at least 1 here, since the method exits when there are
                             ' no outdoor units. Clamping to 4 keeps the index br10 - 1 within 0 to
@@ -863,7 +863,7 @@ Namespace DocumentObjects
                                 br10 = 4
                             End If
 
-                            aunier.MaxValue = 0
+                            checkItem.MaxValue = 0
 
                             If Me.SetOutdoorUnit IsNot Nothing Then
 
@@ -872,23 +872,23 @@ Namespace DocumentObjects
                                 ' does the same with the typical master and this division.
                                 If Me.SetOutdoorUnit.MaxRefrigerantAmount(br10 - 1) > 0 Then
 
-                                    aunier.MaxValue = Me.SetOutdoorUnit.MaxRefrigerantAmount(br10 - 1)
+                                    checkItem.MaxValue = Me.SetOutdoorUnit.MaxRefrigerantAmount(br10 - 1)
                                 Else
-                                    aunier.MaxValue = Me.SetOutdoorUnit.Division.MaxRefrigerantAmount(br10 - 1)
+                                    checkItem.MaxValue = Me.SetOutdoorUnit.Division.MaxRefrigerantAmount(br10 - 1)
                                 End If
 
                             Else
                                 If Me.OutdoorUnits.Typical.Master.MaxRefrigerantAmount(br10 - 1) > 0 Then
 
-                                    aunier.MaxValue = Me.OutdoorUnits.Typical.Master.MaxRefrigerantAmount(br10 - 1)
+                                    checkItem.MaxValue = Me.OutdoorUnits.Typical.Master.MaxRefrigerantAmount(br10 - 1)
                                 Else
-                                    aunier.MaxValue = OutdoorUnitDivision.MaxRefrigerantAmount(br10 - 1)
+                                    checkItem.MaxValue = OutdoorUnitDivision.MaxRefrigerantAmount(br10 - 1)
                                 End If
                             End If
 
                             ' The value is computed after the limits. The second argument is 0
                             ' here, while the kit path passes 1 or 2 for each kit.
-                            aunier.Value = GetRefrigerantAmount(False, 0)
+                            checkItem.Value = GetRefrigerantAmount(False, 0)
                         Case TubingLengthCheckItemKeys.室外接続配管最長最短
                             '追加
                             Dim br9 As Double = Double.MinValue
@@ -909,13 +909,13 @@ Namespace DocumentObjects
                             Next
 
                             ' Example: connected lengths of 12 and 5 give a spread of 7.
-                            aunier.Value = br9 - br10
+                            checkItem.Value = br9 - br10
 
 
-                            aunier.MaxValue = OutdoorUnitDivision.MaxOutdoorPipingLongestShortest
+                            checkItem.MaxValue = OutdoorUnitDivision.MaxOutdoorPipingLongestShortest
 
-                            If aunier.MaxValue = 0 AndAlso Me.SetOutdoorUnit IsNot Nothing AndAlso SetOutdoorUnit.Division.MaxOutdoorPipingLongestShortest > 0 Then
-                                aunier.MaxValue = SetOutdoorUnit.Division.MaxOutdoorPipingLongestShortest
+                            If checkItem.MaxValue = 0 AndAlso Me.SetOutdoorUnit IsNot Nothing AndAlso SetOutdoorUnit.Division.MaxOutdoorPipingLongestShortest > 0 Then
+                                checkItem.MaxValue = SetOutdoorUnit.Division.MaxOutdoorPipingLongestShortest
                             End If
 
 
@@ -973,9 +973,9 @@ Namespace DocumentObjects
 
                     For Each item As KeyValuePair(Of TubingLengthCheckItemKeys, TubingLengthCheckItem) In dWLengthCheckItem
 
-                        Dim aunier As TubingLengthCheckItem = dWLengthCheckItem(item.Key)
+                        Dim checkItem As TubingLengthCheckItem = dWLengthCheckItem(item.Key)
 
-                        Select Case aunier.ItemType
+                        Select Case checkItem.ItemType
 
                             Case TubingLengthCheckItemKeys.最大配管長, TubingLengthCheckItemKeys.最大配管相当長
 
@@ -1001,9 +1001,9 @@ Namespace DocumentObjects
 
                                 Next
 
-                                aunier.Value = br
+                                checkItem.Value = br
 
-                                If aunier.ItemType = TubingLengthCheckItemKeys.最大配管相当長 Then
+                                If checkItem.ItemType = TubingLengthCheckItemKeys.最大配管相当長 Then
 
                                     '計測係数に設定する値(管1本の計測しているため本数を取得する)
                                     Dim measureCoefficient As Double = _measureCoefficient
@@ -1012,18 +1012,18 @@ Namespace DocumentObjects
                                     End If
 
 
-                                    aunier.Value *= measureCoefficient
+                                    checkItem.Value *= measureCoefficient
 
-                                    aunier.MaxValue = Me.OutdoorUnits.Typical.Master.MaxEquivLength
+                                    checkItem.MaxValue = Me.OutdoorUnits.Typical.Master.MaxEquivLength
                                 Else
-                                    aunier.MaxValue = Me.OutdoorUnits.Typical.Master.MaxTubeLength
+                                    checkItem.MaxValue = Me.OutdoorUnits.Typical.Master.MaxTubeLength
                                 End If
 
                                 If Me.OutdoorUnits.Typical.Master.MaxTubeLength2 > 0 Then
 
                                     For Each item2 As Tube In dWTanks
                                         If item2.SizeUpped Then
-                                            aunier.MaxValue = Me.OutdoorUnits.Typical.Master.MaxTubeLength2
+                                            checkItem.MaxValue = Me.OutdoorUnits.Typical.Master.MaxTubeLength2
                                             Exit For
                                         End If
                                     Next
@@ -1032,7 +1032,7 @@ Namespace DocumentObjects
 
                             Case TubingLengthCheckItemKeys.各室外機から第一分岐最大
 
-                                aunier.MaxValue = 10
+                                checkItem.MaxValue = 10
                                 Dim br As Double = 0
 
                                 ' Starts from 0 rather than Double.MinValue, so a kit with no
@@ -1046,7 +1046,7 @@ Namespace DocumentObjects
                                     End If
                                 Next
 
-                                aunier.Value = br
+                                checkItem.Value = br
 
 
                             Case TubingLengthCheckItemKeys.室外室内高低差
@@ -1080,36 +1080,36 @@ Namespace DocumentObjects
 
                                 If indoorElevation = 0 Then indoorElevation = _elevation
 
-                                aunier.Value = indoorElevation
+                                checkItem.Value = indoorElevation
 
 
-                                If aunier.Value >= 0 Then
+                                If checkItem.Value >= 0 Then
                                     '0以上の場合マスタのMaxElevationを参照する
 
-                                    aunier.MaxValue = _outdoorUnits.Typical.Master.MaxElevation
+                                    checkItem.MaxValue = _outdoorUnits.Typical.Master.MaxElevation
 
                                     If Me.OutdoorUnitDivision.PasswordManegement Then
-                                        aunier.MaxValue2 = 50
+                                        checkItem.MaxValue2 = 50
                                     End If
 
                                 Else
-                                    aunier.MaxValue = _outdoorUnits.Typical.Master.MinElevation
+                                    checkItem.MaxValue = _outdoorUnits.Typical.Master.MinElevation
 
                                     'エラーメッセージを変える → コンスタントテキスト
-                                    aunier.Mark = _root.TextManager.GetText(TextResourceKeys.配管長チェック_室外室内最大高低差, 3)
+                                    checkItem.Mark = _root.TextManager.GetText(TextResourceKeys.配管長チェック_室外室内最大高低差, 3)
                                 End If
 
                             Case TubingLengthCheckItemKeys.限界濃度
-                                aunier.Value = CalcLimitDensity()
-                                aunier.MaxValue = ConvertValue.ToDouble(FixedDatas.LimitValues(LimitValueKeys.限界濃度_上限))
+                                checkItem.Value = CalcLimitDensity()
+                                checkItem.MaxValue = ConvertValue.ToDouble(FixedDatas.LimitValues(LimitValueKeys.限界濃度_上限))
                             Case TubingLengthCheckItemKeys.限界濃度_最下階
-                                aunier.Value = CalcBottomLimitDensity()
-                                aunier.MaxValue = ConvertValue.ToDouble(FixedDatas.LimitValues(LimitValueKeys.限界濃度_上限2))
+                                checkItem.Value = CalcBottomLimitDensity()
+                                checkItem.MaxValue = ConvertValue.ToDouble(FixedDatas.LimitValues(LimitValueKeys.限界濃度_上限2))
                             Case TubingLengthCheckItemKeys.最大冷媒量
                                 '最大冷媒量はキット単位とし、キットごとに冷媒量を計算する
-                                aunier.MaxValue = CDbl(Me.SetOutdoorUnit.Division.MaxRefrigerantAmount(3) / 2)
+                                checkItem.MaxValue = CDbl(Me.SetOutdoorUnit.Division.MaxRefrigerantAmount(3) / 2)
 
-                                aunier.Value = Me.GetRefrigerantAmount(False, flgEq1600Btn)
+                                checkItem.Value = Me.GetRefrigerantAmount(False, flgEq1600Btn)
                         End Select
                     Next
 
@@ -1134,7 +1134,7 @@ Namespace DocumentObjects
             ' In the kit path this key is never in _lengthCheckItems, so this block only acts on
             ' the normal path.
             If _lengthCheckItems.ContainsKey(TubingLengthCheckItemKeys.第一分岐から最長最短) Then
-                Dim aunier As TubingLengthCheckItem = _lengthCheckItems(TubingLengthCheckItemKeys.第一分岐から最長最短)
+                Dim checkItem As TubingLengthCheckItem = _lengthCheckItems(TubingLengthCheckItemKeys.第一分岐から最長最短)
 
                 '室内機同士の高低差がある場合に処理を行う
 
@@ -1150,18 +1150,18 @@ Namespace DocumentObjects
 
                         Case Is <= 15
 
-                            aunier.MaxValue = 50
+                            checkItem.MaxValue = 50
 
                         Case Is > 30
                             '30m超過の場合
-                            aunier.MaxValue = 30
+                            checkItem.MaxValue = 30
 
                         Case Else
                             '15<高低差<=30の場合
                             '小数点2位まで
                             Dim lng As Double = 70 - (4 / 3) * tubeVerticalIntervalNum
 
-                            aunier.MaxValue = Math.Round(lng, 2, MidpointRounding.AwayFromZero)
+                            checkItem.MaxValue = Math.Round(lng, 2, MidpointRounding.AwayFromZero)
 
                     End Select
 
