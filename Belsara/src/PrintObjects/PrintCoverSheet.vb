@@ -101,16 +101,16 @@ Namespace PrintObjects
                 ' The size of one M in each font is the line height and character width unit for
                 ' all spacing below.
                 _textSize = .MeasureString("M", _normalFont)
-                Dim mullin1 As Single = _textSize.Height
-                Dim yahanci1 As Single = _textSize.Width
+                Dim lineHeight As Single = _textSize.Height
+                Dim charWidth As Single = _textSize.Width
 
                 _textSize = .MeasureString("M", _titleFont)
 
-                Dim mullin1_large As Single = _textSize.Height
-                Dim yahanci1_large As Single = _textSize.Width
+                Dim titleLineHeight As Single = _textSize.Height
+                Dim titleCharWidth As Single = _textSize.Width
 
                 ' Layout starts one title line below the top of the drawing area.
-                _currentY = _drawArea.Top + mullin1_large
+                _currentY = _drawArea.Top + titleLineHeight
 
 
                 '送り先
@@ -125,13 +125,13 @@ Namespace PrintObjects
 
                     ' The underline sits one title line below the text top plus a tenth of a
                     ' normal line, and spans the measured text width.
-                    e.Graphics.DrawLine(_linePen, _drawArea.Left, _currentY + mullin1_large + mullin1 * 0.1!, _drawArea.Left + _textSize.Width, _currentY + mullin1_large + mullin1 * 0.1!)
+                    e.Graphics.DrawLine(_linePen, _drawArea.Left, _currentY + titleLineHeight + lineHeight * 0.1!, _drawArea.Left + _textSize.Width, _currentY + titleLineHeight + lineHeight * 0.1!)
 
                 End If
 
                 ' This advance happens even without a recipient, so the subject stays at the same
                 ' height either way.
-                _currentY += mullin1_large * 5
+                _currentY += titleLineHeight * 5
 
                 '件名
                 targetText = _root.TextManager.GetFormattedText(50103, _
@@ -145,8 +145,8 @@ Namespace PrintObjects
 
                 ' The box is padded by one M width on each side, starts half a normal line above
                 ' the text, and is 1.5 text heights tall.
-                e.Graphics.DrawRectangle(_linePen, _drawArea.Left + (_drawArea.Width * 0.5!) - (_textSize.Width * 0.5!) - yahanci1, _currentY - mullin1 * 0.5!, _textSize.Width + yahanci1 * 2, _textSize.Height * 1.5!)
-                _currentY += mullin1_large * 2
+                e.Graphics.DrawRectangle(_linePen, _drawArea.Left + (_drawArea.Width * 0.5!) - (_textSize.Width * 0.5!) - charWidth, _currentY - lineHeight * 0.5!, _textSize.Width + charWidth * 2, _textSize.Height * 1.5!)
+                _currentY += titleLineHeight * 2
 
                 '図面の目録
                 targetText = _root.TextManager.GetText(TextResourceKeys.印刷_表紙, TestResourceOffsetKeys.Base, 2)
@@ -155,7 +155,7 @@ Namespace PrintObjects
 
                 e.Graphics.DrawString(targetText, _titleFont, Brushes.Black, _drawArea.Left + (_drawArea.Width * 0.5!) - (_textSize.Width * 0.5!), _currentY)
 
-                _currentY += mullin1_large * 3
+                _currentY += titleLineHeight * 3
 
                 ' Names follow ascending key order; an empty list prints only the heading.
                 For Each docName As String In Me._documentNames.Values
@@ -168,7 +168,7 @@ Namespace PrintObjects
 
                     e.Graphics.DrawString(targetText, _titleFont, Brushes.Black, _drawArea.Left + (_drawArea.Width * 0.5!) - (_textSize.Width * 0.5!), _currentY)
 
-                    _currentY += mullin1_large
+                    _currentY += titleLineHeight
 
                 Next docName
 
@@ -176,7 +176,7 @@ Namespace PrintObjects
                 '作成日 -------------------------------------------------------------------------
                 If _document.PrintSetting.DateClassKey <> DateClassKeys.None Then
 
-                    _currentY = _drawArea.Bottom - (mullin1_large * 10)
+                    _currentY = _drawArea.Bottom - (titleLineHeight * 10)
 
                     targetText = _root.TextManager.GetFormattedText(50106, _
                                                                 {Me._document.PrintSetting.DateValue.Year.ToString(), _
@@ -194,7 +194,7 @@ Namespace PrintObjects
                 End If
 
                 '社名等
-                _currentY = _drawArea.Bottom - (mullin1_large * 6)
+                _currentY = _drawArea.Bottom - (titleLineHeight * 6)
 
                 ' The company name is anchored six title lines above the bottom edge, independent
                 ' of the content above it.
