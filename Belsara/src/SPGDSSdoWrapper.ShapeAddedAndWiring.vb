@@ -37,21 +37,21 @@ Partial Friend Class SPGDSSdoWrapper
                                         '室内機か室内機統括?
                                         Select Case Talvato.SpgGlobalModule.GetObjectType(con_or_ind.Tag)
                                             Case ObjectTypeKeys.室内機, ObjectTypeKeys.室外機
-                                                Dim studs As Boolean = False
+                                                Dim onExpectedSide As Boolean = False
                                                 '距離が近いか？
                                                 If Talvato.SpgGlobalModule.GetObjectType(con_or_ind.Tag) = ObjectTypeKeys.室外機 Then
                                                     ' Outdoor units qualify only when the segment Y is
                                                     ' below the pin Y, indoor units only when it is
                                                     ' above.
-                                                    studs = plShape.Vertexes(i).Y < con_or_ind.Pin.Y
+                                                    onExpectedSide = plShape.Vertexes(i).Y < con_or_ind.Pin.Y
                                                 Else
-                                                    studs = plShape.Vertexes(i).Y > con_or_ind.Pin.Y
+                                                    onExpectedSide = plShape.Vertexes(i).Y > con_or_ind.Pin.Y
                                                 End If
                                                 Dim sub_dist As Double = SdoTools.GetDistanceLineAndPoint(plShape.Vertexes(i), plShape.Vertexes(i + 1), con_or_ind.Pin)
                                                 ' Example: a segment at Y=100 and an indoor pin at
                                                 ' Y=40 that lies within the segment's X span gives a
                                                 ' distance of 60, which qualifies.
-                                                If studs And sub_dist <= 90 Then
+                                                If onExpectedSide And sub_dist <= 90 Then
                                                     'ガイド線と制御線がほぼ一直線(90㎜以内)
                                                     'ある程度近い?
                                                     Dim check_pt As New SdoPoint(con_or_ind.Pin.X, plShape.Vertexes(i).Y)

@@ -573,13 +573,13 @@ Partial Class TubingSystem
                 For Each Item As Object In TypedObj.OutItems
                     ' A branch outlet tube connected to an ice thermal storage unit is not
                     ' followed, so indoor units behind it are not collected.
-                    Dim helf As Boolean = False
+                    Dim leadsToIceStorage As Boolean = False
                     If TypeOf Item Is Tube Then
                         If CType(Item, Tube).IsConnectIceThermalStorageUnit Then
-                            helf = True
+                            leadsToIceStorage = True
                         End If
                     End If
-                    If Not helf Then
+                    If Not leadsToIceStorage Then
                         result.AddRange(GetBottomConnectedIndoorUnits(Item))
                     End If
                 Next
