@@ -882,7 +882,7 @@ Friend Class IndoorUnitProperty
         End If
         Dim bytelen As Integer
         Dim tmpstr As String
-        tmpstr = CStr(Me.drawingNumberTextBox.Text) & e.KeyChar
+        tmpstr = Me.drawingNumberTextBox.Text & e.KeyChar
         bytelen = System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(tmpstr)
         If bytelen > 16 Then
             e.Handled = True
@@ -912,7 +912,7 @@ Friend Class IndoorUnitProperty
         End If
         Dim bytelen As Integer
         Dim tmpstr As String
-        tmpstr = CStr(Me.roomNameTextBox.Text) & e.KeyChar
+        tmpstr = Me.roomNameTextBox.Text & e.KeyChar
         bytelen = System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(tmpstr)
         If bytelen > 32 Then
             e.Handled = True

@@ -330,10 +330,10 @@ Namespace PrintObjects
         ''' <summary>出力モード</summary>
         Public Property OutputMode() As OutputModes
             Get
-                Return CType(Me._outputMode, OutputModes)
+                Return Me._outputMode
             End Get
             Set(ByVal Value As OutputModes)
-                Me._outputMode = CType(Value, OutputModes)
+                Me._outputMode = Value
             End Set
         End Property
 
