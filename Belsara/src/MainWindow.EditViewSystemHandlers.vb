@@ -310,11 +310,11 @@ Partial Friend Class MainWindow
 	Private Sub editInputLineMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editInputLineMenuItem.Click
 		Select Case _sdoWrapper.InputMode
 			Case InputModeTypes.冷媒配管
-				_sdoActivePage.ActiveLayerKey = 1
+				_sdoActivePage.ActiveLayerKey = ReservedLayerKeys.RefrigerantTubing
 			Case InputModeTypes.操作配線
-				_sdoActivePage.ActiveLayerKey = 2
+				_sdoActivePage.ActiveLayerKey = ReservedLayerKeys.ControlWiring
 			Case InputModeTypes.電源配線
-				_sdoActivePage.ActiveLayerKey = 4
+				_sdoActivePage.ActiveLayerKey = ReservedLayerKeys.PowerSupplyWiring
 		End Select
 		' Units placed since the view was chosen get their connection points for the line's ends.
 		If _activeSystem IsNot Nothing Then _activeSystem.RefreshUnitFunctionPoints(_sdoWrapper.InputMode)

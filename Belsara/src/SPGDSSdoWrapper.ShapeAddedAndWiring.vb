@@ -33,7 +33,7 @@ Partial Friend Class SPGDSSdoWrapper
                                 con_or_ind_found = False
                                 '室内機と室外機の中で一番近い物を探す
                                 For Each con_or_ind As SdoShape In _sdoActivePage.Shapes
-                                    If con_or_ind.LayerKey = 10 And con_or_ind.ShapeType = SdoShapeTypes.イメージ Then
+                                    If con_or_ind.LayerKey = ReservedLayerKeys.Unit And con_or_ind.ShapeType = SdoShapeTypes.イメージ Then
                                         '室内機か室内機統括?
                                         Select Case Talvato.SpgGlobalModule.GetObjectType(con_or_ind.Tag)
                                             Case ObjectTypeKeys.室内機, ObjectTypeKeys.室外機
@@ -63,7 +63,7 @@ Partial Friend Class SPGDSSdoWrapper
                                                         '制御線のオートルーティングを行っている線と操作線が重なっているか?
                                                         Dim ol_found As Boolean = False
                                                         For Each sub_shape As SdoShape In _sdoActivePage.Shapes
-                                                            If sub_shape.LayerKey = 2 AndAlso sub_shape.ShapeType = SdoShapeTypes.直角ポリライン Then
+                                                            If sub_shape.LayerKey = ReservedLayerKeys.ControlWiring AndAlso sub_shape.ShapeType = SdoShapeTypes.直角ポリライン Then
                                                                 Dim sub_plShape As SdoPolylineShape = CType(sub_shape, SdoPolylineShape)
 
                                                                 For sub_i As Integer = 0 To sub_plShape.Vertexes.Count - 2
@@ -157,10 +157,10 @@ Partial Friend Class SPGDSSdoWrapper
         For Each shape As SdoShape In e.Shapes
             ' Only groups on layer 10 set refreshGroup here, and only polylines on layer 1 set
             ' refreshBranch.
-            If shape.LayerKey = 10 AndAlso shape.ShapeType = SdoShapeTypes.イメージ Then
+            If shape.LayerKey = ReservedLayerKeys.Unit AndAlso shape.ShapeType = SdoShapeTypes.イメージ Then
                 '配管、操作線、電源線が追加される場合があった為、室内外機、マルチコントローラ等が追加された場合のみ処理を行う
                 refreshGroup = True
-            ElseIf shape.LayerKey = 1 AndAlso shape.ShapeType = SdoShapeTypes.直角ポリライン Then
+            ElseIf shape.LayerKey = ReservedLayerKeys.RefrigerantTubing AndAlso shape.ShapeType = SdoShapeTypes.直角ポリライン Then
                 refreshBranch = True
             End If
         Next
@@ -170,8 +170,8 @@ Partial Friend Class SPGDSSdoWrapper
             _sdoActivePage.Selection.Clear()
             '配置されたもの全て選択
             For Each shape As SdoShape In e.Shapes
-                If (shape.LayerKey = 10 Or
-                    shape.LayerKey = 12) AndAlso
+                If (shape.LayerKey = ReservedLayerKeys.Unit Or
+                    shape.LayerKey = ReservedLayerKeys.Branch) AndAlso
                     shape.ShapeType = Belsara.DrawingObjects.SdoShapeTypes.イメージ Then
 
                     ' objTypeKey keeps the type of the first matching group only. Later groups in

@@ -900,11 +900,11 @@ Partial Friend Class SPGDSSdoWrapper
                         ' existing layer key.
                         Select Case _inputMode
                             Case InputModeTypes.冷媒配管
-                                oShape.LayerKey = 110
+                                oShape.LayerKey = ReservedLayerKeys.FreeText_RefrigerantTubing
                             Case InputModeTypes.操作配線
-                                oShape.LayerKey = 111
+                                oShape.LayerKey = ReservedLayerKeys.FreeText_ControlWiring
                             Case InputModeTypes.電源配線
-                                oShape.LayerKey = 112
+                                oShape.LayerKey = ReservedLayerKeys.FreeText_PowerSupplyWiring
                         End Select
 
 

@@ -22,7 +22,7 @@ Partial Friend Class SPGDSSdoWrapper
         For Each s As SdoShape In e.Shapes
             ' Symbol shapes on layer key 10 mark a change that needs a toolbox refresh. Tube
             ' shapes on layer key 1 mark a branch refresh.
-            If s.LayerKey = 10 AndAlso s.ShapeType = SdoShapeTypes.イメージ Then
+            If s.LayerKey = ReservedLayerKeys.Unit AndAlso s.ShapeType = SdoShapeTypes.イメージ Then
                 toolBoxRefresh = True
                 If TypeOf s.Tag Is OutdoorUnit Then
                     ' Deleting any outdoor unit drops the unit set, even one outside the set.
@@ -30,7 +30,7 @@ Partial Friend Class SPGDSSdoWrapper
                         _activeSystem.SetOutdoorUnit = Nothing
                     End If
                 End If
-            ElseIf s.LayerKey = 1 AndAlso s.ShapeType = SdoShapeTypes.直角ポリライン Then
+            ElseIf s.LayerKey = ReservedLayerKeys.RefrigerantTubing AndAlso s.ShapeType = SdoShapeTypes.直角ポリライン Then
                 branchRefresh = True
             ElseIf TypeOf (s.Tag) Is Reducer Then
                 Dim r As Reducer = DirectCast(s.Tag, Reducer)
@@ -306,9 +306,9 @@ Partial Friend Class SPGDSSdoWrapper
         Dim equipmentMoved As Boolean = False
         Dim tubeMoved As Boolean = False
         For Each shape As SdoShape In e.Shapes
-            If shape.LayerKey = 10 AndAlso shape.ShapeType = SdoShapeTypes.イメージ Then
+            If shape.LayerKey = ReservedLayerKeys.Unit AndAlso shape.ShapeType = SdoShapeTypes.イメージ Then
                 equipmentMoved = True
-            ElseIf shape.LayerKey = 1 AndAlso shape.ShapeType = SdoShapeTypes.直角ポリライン Then
+            ElseIf shape.LayerKey = ReservedLayerKeys.RefrigerantTubing AndAlso shape.ShapeType = SdoShapeTypes.直角ポリライン Then
                 tubeMoved = True
             End If
         Next

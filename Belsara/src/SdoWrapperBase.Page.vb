@@ -209,7 +209,7 @@ Partial Friend Class SdoWrapperBase
                 End If
 
                 With Shape
-                    .LayerKey = 255 'ReservedLayerKeys.Grid
+                    .LayerKey = ReservedLayerKeys.Grid
                     .Closed = False
                     .LineColor = SpgDrawingConfig.PageCenterColor
                     '頂点の更新
@@ -252,7 +252,7 @@ Partial Friend Class SdoWrapperBase
                         Shape = CType(page.Shapes.Add(SdoShapeTypes.線分, key, -1), SdoLineShape)
 
                         With Shape
-                            .LayerKey = 255 'ReservedLayerKeys.Grid
+                            .LayerKey = ReservedLayerKeys.Grid
                             .Closed = False
                             .LineColor = If(b = 0, SpgDrawingConfig.GridColor, SpgDrawingConfig.GridLightColor)
                             '頂点の更新

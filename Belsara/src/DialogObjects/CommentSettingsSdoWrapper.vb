@@ -88,7 +88,7 @@ Namespace DialogObjects
                     End If
 
                     With shape2
-                        .LayerKey = 255
+                        .LayerKey = ReservedLayerKeys.Grid
                         .Closed = False
                         .LineColor = SpgDrawingConfig.PageCenterColor
                         .Vertexes.Clear()
@@ -128,7 +128,7 @@ Namespace DialogObjects
                             shape2 = CType(page.Shapes.Add(SdoShapeTypes.線分, i2, -1), SdoLineShape)
 
                             With shape2
-                                .LayerKey = 255
+                                .LayerKey = ReservedLayerKeys.Grid
                                 .Closed = False
                                 .LineColor = If(j = 0, SpgDrawingConfig.GridColor, SpgDrawingConfig.GridLightColor)
                                 .Vertexes.Clear()
