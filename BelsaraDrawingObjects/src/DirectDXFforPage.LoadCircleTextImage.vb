@@ -58,12 +58,12 @@ Partial Public Class DirectDXFforPage
         text = text.Replace("%%d", "°")
         text = text.Replace("%%p", "±")
 
-        Dim places As Boolean = False
+        Dim overline As Boolean = False
         If InStr(text, "%%o") <> 0 Then
             text = text.Replace("%%o", "")
-            places = True
+            overline = True
         Else
-            places = False
+            overline = False
         End If
 
         text = text.Replace("%%u", "")

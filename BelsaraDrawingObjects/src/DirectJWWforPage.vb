@@ -874,7 +874,7 @@ Partial Public Class DirectJWWforPage
             Dim p As Double
             Dim pointIndex As Integer
 
-            Dim rtate As Double
+            Dim radius As Double
             Dim sinKatamukiKaku As Double = System.Math.Sin(circleData.KatamukiKaku)
             Dim cosKatamukiKaku As Double = System.Math.Cos(circleData.KatamukiKaku)
             Dim centerX As Double
@@ -896,10 +896,10 @@ Partial Public Class DirectJWWforPage
                 Dim rx As Double
                 Dim ry As Double
 
-                rtate = circleData.Hankei * header.Scale(0)
+                radius = circleData.Hankei * header.Scale(0)
 
-                rx = rtate * Math.Cos(r)
-                ry = rtate * circleData.Henpeiritsu * System.Math.Sin(r)
+                rx = radius * Math.Cos(r)
+                ry = radius * circleData.Henpeiritsu * System.Math.Sin(r)
 
                 centerX = circleData.StartX * header.Scale(0)
                 centerY = circleData.StartY * header.Scale(0)
