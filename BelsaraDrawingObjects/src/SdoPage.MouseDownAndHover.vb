@@ -708,7 +708,7 @@ Partial Public Class SdoPage
     ''' </summary>
     Protected Sub DrawMeasureLine(ByVal startPoint As SdoPoint, ByVal endPoint As SdoPoint)
         Dim g As SdoGraphics = Me._mouseActionDrawArgs.Graphics
-        Dim heisa As Double = SdoMath.Radians(90)
+        Dim rightAngle As Double = SdoMath.Radians(90)
         Dim p As New Pen(Color.Blue, 3.0F)
         Dim sp, ep As System.Drawing.Point
         sp = g.GetDevicePoint(startPoint)
@@ -719,16 +719,16 @@ Partial Public Class SdoPage
         Dim angle As Double = SdoTools.GetLineAngle(pt1, pt2)
 
         Dim pt As New SdoPoint((sp.X + 16), sp.Y)
-        Dim pt0 As SdoPoint = SdoTools.GetRotationPoint(pt, New SdoPoint(sp), angle + heisa)
+        Dim pt0 As SdoPoint = SdoTools.GetRotationPoint(pt, New SdoPoint(sp), angle + rightAngle)
 
         pt = New SdoPoint((sp.X + 16), sp.Y)
-        Dim pt3 As SdoPoint = SdoTools.GetRotationPoint(pt, New SdoPoint(sp), angle - heisa)
+        Dim pt3 As SdoPoint = SdoTools.GetRotationPoint(pt, New SdoPoint(sp), angle - rightAngle)
 
         pt = New SdoPoint((ep.X + 16), ep.Y)
-        Dim pt4 As SdoPoint = SdoTools.GetRotationPoint(pt, New SdoPoint(ep), angle + heisa)
+        Dim pt4 As SdoPoint = SdoTools.GetRotationPoint(pt, New SdoPoint(ep), angle + rightAngle)
 
         pt = New SdoPoint((ep.X + 16), ep.Y)
-        Dim pt5 As SdoPoint = SdoTools.GetRotationPoint(pt, New SdoPoint(ep), angle - heisa)
+        Dim pt5 As SdoPoint = SdoTools.GetRotationPoint(pt, New SdoPoint(ep), angle - rightAngle)
 
         Dim p1 As Point = pt0.ToPoint
         Dim p2 As Point = pt3.ToPoint
