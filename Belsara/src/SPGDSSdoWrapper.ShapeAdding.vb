@@ -768,10 +768,10 @@ Partial Friend Class SPGDSSdoWrapper
                         '拡張長獲得によるレデューサー自動追加の場合
                         'ペースト、コピペ、インポートの場合
                         If h1.InItems.Count > 0 AndAlso TypeOf h1.InItems(0) Is Tube Then
-                            Dim num As Tube = h1.InItems(0)
-                            If num.SizeUpedByDeltaL Then
+                            Dim inTube As Tube = h1.InItems(0)
+                            If inTube.SizeUpedByDeltaL Then
                                 oUnit.IsDeltaLSizeUpped = True
-                                oUnit.UndoBufLength_IN = num.Length
+                                oUnit.UndoBufLength_IN = inTube.Length
                                 If h1.OutItems.Count > 0 AndAlso TypeOf h1.OutItems(0) Is Tube Then
                                     oUnit.UndoBufLength_OUT = CType(h1.OutItems(0), Tube).Length
                                     _forDeltaLUndoReducer = oUnit
@@ -780,9 +780,9 @@ Partial Friend Class SPGDSSdoWrapper
                                 ' undo is what applies after this paste.
                                 _sdoActivePage.UndoBuffers.Clear()
                             End If
-                            If num.SizeUpedByMain50 Then
+                            If inTube.SizeUpedByMain50 Then
                                 oUnit.IsMain50SizeUpped = True
-                                oUnit.UndoBufLength_IN = num.Length
+                                oUnit.UndoBufLength_IN = inTube.Length
                                 If h1.OutItems.Count > 0 AndAlso TypeOf h1.OutItems(0) Is Tube Then
                                     oUnit.UndoBufLength_OUT = CType(h1.OutItems(0), Tube).Length
                                     _forMainUndoReducer = oUnit

@@ -247,7 +247,7 @@ Partial Friend Class SPGDSSdoWrapper
     ''' <remarks>新規作成呼び出し</remarks>
     Public Sub StartUserShapeMode(baseObject As Object)
         ' Image key of the shape to place. If it stays empty, nothing is placed.
-        Dim dummy As String = ""
+        Dim imageKey As String = ""
         Dim addCtrlKey As Boolean = True
         Dim isEnableButton As Boolean = True
         Dim gridWidth As Double = 200
@@ -262,7 +262,7 @@ Partial Friend Class SPGDSSdoWrapper
             Dim division As FixedOutdoorUnitDivision = DirectCast(baseObject, FixedOutdoorUnitDivision)
             ' A set division leaves the key empty, so nothing is placed for it.
             If division.SetFlg = False Then
-                dummy = division.ImageKey
+                imageKey = division.ImageKey
                 shapeType = ObjectTypeKeys.室外機
             End If
             '追加可能かチェック
@@ -283,7 +283,7 @@ Partial Friend Class SPGDSSdoWrapper
             End If
         ElseIf TypeOf (baseObject) Is FixedOutdoorUnit Then
             Dim unit As FixedOutdoorUnit = DirectCast(baseObject, FixedOutdoorUnit)
-            dummy = unit.ImageKey
+            imageKey = unit.ImageKey
             shapeType = ObjectTypeKeys.室外機
             '追加可能かチェック
             If Me._activeSystem.OutdoorUnits.Count > 0 Then
@@ -306,7 +306,7 @@ Partial Friend Class SPGDSSdoWrapper
             End If
 
         ElseIf TypeOf (baseObject) Is FixedIndoorUnitDivision Then
-            dummy = DirectCast(baseObject, FixedIndoorUnitDivision).ImageKey
+            imageKey = DirectCast(baseObject, FixedIndoorUnitDivision).ImageKey
             shapeType = ObjectTypeKeys.室内機
             '追加可能かチェック
             If Me._activeSystem.IndoorUnits.Count + 1 >= Me._activeSystem.OutdoorUnits.Typical.Master.MaxIndoorUnits Then
@@ -315,7 +315,7 @@ Partial Friend Class SPGDSSdoWrapper
             End If
 
         ElseIf TypeOf (baseObject) Is FixedIndoorUnit Then
-            dummy = DirectCast(baseObject, FixedIndoorUnit).ImageKey
+            imageKey = DirectCast(baseObject, FixedIndoorUnit).ImageKey
             shapeType = ObjectTypeKeys.室内機
             '追加可能かチェック
             If Me._activeSystem.IndoorUnits.Count + 1 >= Me._activeSystem.OutdoorUnits.Typical.Master.MaxIndoorUnits Then
@@ -323,7 +323,7 @@ Partial Friend Class SPGDSSdoWrapper
                 isEnableButton = False
             End If
         ElseIf TypeOf (baseObject) Is FixedIceThermalStorageUnit Then
-            dummy = DirectCast(baseObject, FixedIceThermalStorageUnit).ImageKey
+            imageKey = DirectCast(baseObject, FixedIceThermalStorageUnit).ImageKey
             shapeType = ObjectTypeKeys.氷蓄熱ユニット
             ' Ice storage units always start with addCtrlKey off, even below their limit.
             addCtrlKey = False
@@ -335,19 +335,19 @@ Partial Friend Class SPGDSSdoWrapper
 
         ElseIf TypeOf (baseObject) Is FixedHeaderJoint Then
             'ヘッダーは同じキーの物を使用
-            dummy = "header_single"
+            imageKey = "header_single"
             shapeType = ObjectTypeKeys.ヘッダー
             gridWidth = 0
             isEnableButton = False
             activeLayerKey = ReservedLayerKeys.Accessories
         ElseIf TypeOf (baseObject) Is FixedSolenoidValve Then
-            dummy = "solenoid_valve"
+            imageKey = "solenoid_valve"
             shapeType = ObjectTypeKeys.電磁弁
             addCtrlKey = False
             isEnableButton = False
             activeLayerKey = ReservedLayerKeys.Accessories
         ElseIf TypeOf (baseObject) Is FixedCompoundSolenoidValve Then
-            dummy = "compound_solenoid_valve"
+            imageKey = "compound_solenoid_valve"
             shapeType = ObjectTypeKeys.集合電磁弁
             addCtrlKey = False
             isEnableButton = False
@@ -361,9 +361,9 @@ Partial Friend Class SPGDSSdoWrapper
             Select Case tabItem.ItemType
                 Case ObjectTypeKeys.ヘッダー
                     If tabItem.Count = 2 Then
-                        dummy = "header_double"
+                        imageKey = "header_double"
                     Else
-                        dummy = "header_single"
+                        imageKey = "header_single"
                     End If
                 Case ObjectTypeKeys.トリプル
                     '既に配置されていればメッセージ(2011/04/27)
@@ -376,41 +376,41 @@ Partial Friend Class SPGDSSdoWrapper
                     ' leaves the key empty, so nothing is placed.
                     Select Case tabItem.Count
                         Case 0, 1
-                            dummy = "triple_left"
+                            imageKey = "triple_left"
                         Case 2
-                            dummy = "triple_top"
+                            imageKey = "triple_top"
                         Case 3
-                            dummy = "triple_right"
+                            imageKey = "triple_right"
                         Case 4
-                            dummy = "triple_bottom"
+                            imageKey = "triple_bottom"
                     End Select
                 Case ObjectTypeKeys.ボールバルブ
-                    dummy = "ballvalve_h"
+                    imageKey = "ballvalve_h"
                     activeLayerKey = ReservedLayerKeys.TubeAccessories
                 Case ObjectTypeKeys.ガス管弁キット
-                    dummy = "rap_valve"
+                    imageKey = "rap_valve"
                     'ここで作成するキーは新規作成時のみ(2011/12/06)
                     activeLayerKey = ReservedLayerKeys.TubeAccessories
                 Case ObjectTypeKeys.レデューサー
-                    dummy = "reducer_left"
+                    imageKey = "reducer_left"
                 Case ObjectTypeKeys.インテリジェントコントローラ
-                    dummy = "intelligent_controller"
+                    imageKey = "intelligent_controller"
                 Case ObjectTypeKeys.マルチコントローラ, ObjectTypeKeys.ONOFF集中コントローラ
                     If tabItem.ItemType = ObjectTypeKeys.マルチコントローラ Then
-                        dummy = "multi_controller"
+                        imageKey = "multi_controller"
                     Else
-                        dummy = "onoff_controller"
+                        imageKey = "onoff_controller"
                     End If
                 Case ObjectTypeKeys.システムコントローラ
-                    dummy = "system_controller"
+                    imageKey = "system_controller"
                 Case ObjectTypeKeys.ゲートウェイ
-                    dummy = "ammy_adapter"
+                    imageKey = "ammy_adapter"
                 Case ObjectTypeKeys.スケジュールタイマー
-                    dummy = "schedule_timer"
+                    imageKey = "schedule_timer"
                 Case ObjectTypeKeys.通信アダプタ
-                    dummy = "communication_adapter"
+                    imageKey = "communication_adapter"
                 Case ObjectTypeKeys.電源開閉器
-                    dummy = "power_switch"
+                    imageKey = "power_switch"
             End Select
         End If
         ' The layer chosen above is overridden for controllers and for the power switch. A type in
@@ -433,13 +433,13 @@ Partial Friend Class SPGDSSdoWrapper
         If newInputMode <> InputModeTypes.None And newInputMode <> Me._inputMode Then
             Me.InputMode = newInputMode
         End If
-        If dummy.Length > 0 Then
+        If imageKey.Length > 0 Then
             ' An unregistered key only shows a warning with the raw key, and no shape is added.
-            If Me._root.ImageManager.Contains(dummy) = False Then
-                MessageBox.Show(dummy & vbNewLine & "not registerd", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            If Me._root.ImageManager.Contains(imageKey) = False Then
+                MessageBox.Show(imageKey & vbNewLine & "not registerd", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Else
                 Dim isAddOK As Boolean = False
-                Dim img As Image = Me._root.ImageManager.GetImage(dummy)
+                Dim img As Image = Me._root.ImageManager.GetImage(imageKey)
                 Dim newShape As SdoShape
                 ' Shapes are built in a detached collection and handed to SetPasteAction, with the
                 ' first shape's pin as the anchor.
@@ -481,9 +481,9 @@ Partial Friend Class SPGDSSdoWrapper
                 End If
                 If isAddOK = False Then
                     ' 優先3-007 20140525 予定対応 室外・室内複数台かけの個数に対応
-                    newShape = Me.SpgAddSdoImageShape(shapes, New SdoPoint(0, 0), dummy, shapeType, ReservedLayerKeys.Unit)
+                    newShape = Me.SpgAddSdoImageShape(shapes, New SdoPoint(0, 0), imageKey, shapeType, ReservedLayerKeys.Unit)
                     Dim item As New ShapeTagItem(shapeType, baseObject)
-                    item.ImageKey = dummy
+                    item.ImageKey = imageKey
                     newShape.Tag = item
                     If shapeType = ObjectTypeKeys.室内機 Then
                         Dim drawingIndoor As FixedIndoorUnitDivision = Nothing

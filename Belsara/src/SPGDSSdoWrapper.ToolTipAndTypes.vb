@@ -58,7 +58,7 @@ Partial Friend Class SPGDSSdoWrapper
         '✿2.1.1.6 No.37 ガス管弁キットのマスタを表示
         ' カーソル位置図形のオブジェクトタイプ
         Dim objType As ObjectTypeKeys = GetObjectType(s.Tag)
-        Dim infraObject As Object = Nothing
+        Dim rapValveMaster As Object = Nothing
 
         ' The gas valve kit master is looked up before the early-return check at 95, because
         ' that check compares the tip's Tag against it.
@@ -75,7 +75,7 @@ Partial Friend Class SPGDSSdoWrapper
 
                 If sourcePipe.RAPValveConnected = True AndAlso sourcePipe.RAPValveMaster IsNot Nothing Then
 
-                    infraObject = sourcePipe.RAPValveMaster
+                    rapValveMaster = sourcePipe.RAPValveMaster
 
                 End If
 
@@ -87,7 +87,7 @@ Partial Friend Class SPGDSSdoWrapper
         ' shape does not rebuild the text, re-query the database or restart the timer. It also
         ' returns early when Tag is the gas valve kit master found above. With And, both sides
         ' are evaluated, but each side is only a reference comparison.
-        If Me._toolTip.Tag IsNot Nothing And (Me._toolTip.Tag Is s OrElse Me._toolTip.Tag Is infraObject) Then
+        If Me._toolTip.Tag IsNot Nothing And (Me._toolTip.Tag Is s OrElse Me._toolTip.Tag Is rapValveMaster) Then
             Exit Sub
         End If
 

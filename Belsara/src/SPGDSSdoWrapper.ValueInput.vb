@@ -266,7 +266,7 @@ Partial Friend Class SPGDSSdoWrapper
     ''' it.
     ''' </summary>
     Private Sub _gazCombo_KeyUp(sender As Object, e As KeyEventArgs) Handles _gazCombo.KeyUp
-        Dim ssaf As SdoShape
+        Dim editedShape As SdoShape
         Select Case e.KeyCode
             Case System.Windows.Forms.Keys.Right
                 If _3wayInput = True Then
@@ -300,14 +300,14 @@ Partial Friend Class SPGDSSdoWrapper
                         _sdoActivePage.Draw()
                         Exit Sub
                     Else
-                        ssaf = CType(_pictBox.Tag, SdoShape)
+                        editedShape = CType(_pictBox.Tag, SdoShape)
                         ' The highlight on the edited shape is removed before moving on,
                         ' otherwise it would keep the highlight colour.
-                        ssaf.LineColor = _normalLineColor
+                        editedShape.LineColor = _normalLineColor
                         ' The gas combo passes True and the liquid combo passes False, so
                         ' leaving from the first field and from the last field search in
                         ' opposite directions.
-                        Dim selShape As SdoShape = Me.SearchNextPositionShape(ssaf, True)
+                        Dim selShape As SdoShape = Me.SearchNextPositionShape(editedShape, True)
                         If selShape Is Nothing = False Then
 
                             '新しい配管長入力テキストボックスを作成しフォーカスを与える
@@ -332,8 +332,8 @@ Partial Friend Class SPGDSSdoWrapper
                 Me.SdoWrapperActionMode = SdoWrapperActionModeKeys.Normal
 
                 If _pictBox.Tag Is Nothing = False Then
-                    ssaf = CType(_pictBox.Tag, SdoShape)
-                    ssaf.LineColor = _normalLineColor
+                    editedShape = CType(_pictBox.Tag, SdoShape)
+                    editedShape.LineColor = _normalLineColor
                     _pictBox.Tag = Nothing
                 End If
 
@@ -353,7 +353,7 @@ Partial Friend Class SPGDSSdoWrapper
     ''' Right or plain Enter closes the panel and moves forward.
     ''' </summary>
     Private Sub _liqCombo_KeyUp(sender As Object, e As KeyEventArgs) Handles _liqCombo.KeyUp
-        Dim ssaf As SdoShape
+        Dim editedShape As SdoShape
 
         Select Case e.KeyCode
             Case System.Windows.Forms.Keys.Left
@@ -389,9 +389,9 @@ Partial Friend Class SPGDSSdoWrapper
                         _sdoActivePage.Draw()
                         Exit Sub
                     Else
-                        ssaf = CType(_pictBox.Tag, SdoShape)
-                        ssaf.LineColor = _normalLineColor
-                        Dim selShape As SdoShape = Me.SearchNextPositionShape(ssaf, False)
+                        editedShape = CType(_pictBox.Tag, SdoShape)
+                        editedShape.LineColor = _normalLineColor
+                        Dim selShape As SdoShape = Me.SearchNextPositionShape(editedShape, False)
                         If selShape Is Nothing = False Then
 
                             '新しい配管長入力テキストボックスを作成しフォーカスを与える
@@ -413,8 +413,8 @@ Partial Friend Class SPGDSSdoWrapper
                 Me.SdoWrapperActionMode = SdoWrapperActionModeKeys.Normal
 
                 If _pictBox.Tag Is Nothing = False Then
-                    ssaf = CType(_pictBox.Tag, SdoShape)
-                    ssaf.LineColor = _normalLineColor
+                    editedShape = CType(_pictBox.Tag, SdoShape)
+                    editedShape.LineColor = _normalLineColor
                     _pictBox.Tag = Nothing
                 End If
 
@@ -434,7 +434,7 @@ Partial Friend Class SPGDSSdoWrapper
     ''' Every other handled key just moves between combos.
     ''' </summary>
     Private Sub _disCombo_KeyUp(sender As Object, e As KeyEventArgs) Handles _disCombo.KeyUp
-        Dim ssaf As SdoShape
+        Dim editedShape As SdoShape
         Select Case e.KeyCode
             Case System.Windows.Forms.Keys.Left
                 '.Net対応
@@ -456,8 +456,8 @@ Partial Friend Class SPGDSSdoWrapper
                 Me.SdoWrapperActionMode = SdoWrapperActionModeKeys.Normal
 
                 If _pictBox.Tag Is Nothing = False Then
-                    ssaf = CType(_pictBox.Tag, SdoShape)
-                    ssaf.LineColor = _normalLineColor
+                    editedShape = CType(_pictBox.Tag, SdoShape)
+                    editedShape.LineColor = _normalLineColor
                     _pictBox.Tag = Nothing
                 End If
 

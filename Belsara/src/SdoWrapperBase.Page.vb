@@ -660,8 +660,8 @@ Partial Friend Class SdoWrapperBase
         Dim shapeList As New SortedList(Of Double, SdoShape)
         ' Both values are the canvas side length in pixels, so _activeSystem and
         ' _sdoActivePage must be set before this is called.
-        Dim layer As Double = _activeSystem.CanvasBlockCount * 200
-        Dim safetySections As Double = _activeSystem.CanvasBlockCount * 200
+        Dim canvasHeight As Double = _activeSystem.CanvasBlockCount * 200
+        Dim canvasWidth As Double = _activeSystem.CanvasBlockCount * 200
         For Each shape As SdoShape In _sdoActivePage.Shapes
             If shape.ShapeType = startShape.ShapeType _
             AndAlso shape.LayerKey = startShape.LayerKey _
@@ -677,7 +677,7 @@ Partial Friend Class SdoWrapperBase
                 ' The key sorts pins by row, then by X. With W = CanvasBlockCount * 200 =
                 ' 2000, pin (100,1900) gives 100 + 100*2000 = 200100 and pin (300,1800) gives
                 ' 400300. So a larger Y comes first, and X orders pins that share a Y.
-                Dim addKey As Double = pin.X + ((layer - pin.Y) * safetySections)
+                Dim addKey As Double = pin.X + ((canvasHeight - pin.Y) * canvasWidth)
                 ' Pins that land on the same key are nudged up by 1 until the key is unique,
                 ' because SortedList.Add throws on a duplicate key.
                 Do Until Not shapeList.ContainsKey(addKey)
