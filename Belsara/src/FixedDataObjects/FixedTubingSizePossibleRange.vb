@@ -408,11 +408,11 @@ Namespace FixedDataObjects
                         If temp = False AndAlso Tb.InItems.Count > 0 _
                             AndAlso TypeOf Tb.InItems(0) Is Reducer Then
 
-                            Dim solenoid As Reducer = CType(Tb.InItems(0), Reducer)
+                            Dim rd As Reducer = CType(Tb.InItems(0), Reducer)
 
-                            If solenoid.InItems.Count > 0 AndAlso TypeOf solenoid.InItems(0) Is Tube Then
+                            If rd.InItems.Count > 0 AndAlso TypeOf rd.InItems(0) Is Tube Then
 
-                                Dim preTb As Tube = CType(solenoid.InItems(0), Tube)
+                                Dim preTb As Tube = CType(rd.InItems(0), Tube)
                                 temp = preTb.IsMainTube
 
                             End If
@@ -512,9 +512,9 @@ Namespace FixedDataObjects
 
                                                 If TypeOf (uu2) Is Belsara.DocumentObjects.Reducer Then
 
-                                                    Dim solenoid As Belsara.DocumentObjects.Reducer = CType(uu2, Belsara.DocumentObjects.Reducer)
+                                                    Dim rd As Belsara.DocumentObjects.Reducer = CType(uu2, Belsara.DocumentObjects.Reducer)
 
-                                                    For Each uu3 In solenoid.InItems
+                                                    For Each uu3 In rd.InItems
                                                         If TypeOf (uu3) Is Belsara.DocumentObjects.Tube Then
                                                             If CType(uu3, Belsara.DocumentObjects.Tube).IsMainTube Then
                                                                 temp = True
@@ -719,9 +719,9 @@ Namespace FixedDataObjects
 
                     Case TypeOf (tube_temp) Is Reducer
 
-                        Dim solenoid As Reducer = CType(tube_temp, Reducer)
+                        Dim rd As Reducer = CType(tube_temp, Reducer)
 
-                        For Each uu In solenoid.OutItems
+                        For Each uu In rd.OutItems
                             If TypeOf (uu) Is Belsara.DocumentObjects.Tube Then
                                 Dim BrTBWork As Tube = CType(uu, Tube)
 
