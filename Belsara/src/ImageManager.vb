@@ -26,7 +26,7 @@ Public Class ImageManager
         Dim subfolders As String()
         Dim file As String
         Dim img As Image = Nothing
-        Dim tag As Image
+        Dim rotated As Image
 
         '1st level is objects
         'On 2nd level are actions
@@ -52,72 +52,72 @@ Public Class ImageManager
             Next
         Next
 
-        tag = Nothing
+        rotated = Nothing
 
         'Rotate now the symbols
         img = DirectCast(_images("branch_left"), Image)
         ' Each rotation works on a clone so the left source stays unchanged. RotateFlip turns
         ' clockwise: 90 gives top, 180 right, 270 bottom.
-        tag = DirectCast(img.Clone, Image)
-        tag.RotateFlip(RotateFlipType.Rotate90FlipNone)
-        _images.Add("branch_top", tag)
+        rotated = DirectCast(img.Clone, Image)
+        rotated.RotateFlip(RotateFlipType.Rotate90FlipNone)
+        _images.Add("branch_top", rotated)
         DirectCast(_images("branch_top"), Image).Tag = "branch_top"
-        tag = DirectCast(img.Clone, Image)
-        tag.RotateFlip(RotateFlipType.Rotate180FlipNone)
-        _images.Add("branch_right", tag)
+        rotated = DirectCast(img.Clone, Image)
+        rotated.RotateFlip(RotateFlipType.Rotate180FlipNone)
+        _images.Add("branch_right", rotated)
         DirectCast(_images("branch_right"), Image).Tag = "branch_right"
-        tag = DirectCast(img.Clone, Image)
-        tag.RotateFlip(RotateFlipType.Rotate270FlipNone)
-        _images.Add("branch_bottom", tag)
+        rotated = DirectCast(img.Clone, Image)
+        rotated.RotateFlip(RotateFlipType.Rotate270FlipNone)
+        _images.Add("branch_bottom", rotated)
         DirectCast(_images("branch_bottom"), Image).Tag = "branch_bottom"
 
         img = DirectCast(_images("tees_left"), Image)
-        tag = DirectCast(img.Clone, Image)
-        tag.RotateFlip(RotateFlipType.Rotate90FlipNone)
-        _images.Add("tees_top", tag)
+        rotated = DirectCast(img.Clone, Image)
+        rotated.RotateFlip(RotateFlipType.Rotate90FlipNone)
+        _images.Add("tees_top", rotated)
         DirectCast(_images("tees_top"), Image).Tag = "tees_top"
-        tag = DirectCast(img.Clone, Image)
-        tag.RotateFlip(RotateFlipType.Rotate180FlipNone)
-        _images.Add("tees_right", tag)
+        rotated = DirectCast(img.Clone, Image)
+        rotated.RotateFlip(RotateFlipType.Rotate180FlipNone)
+        _images.Add("tees_right", rotated)
         DirectCast(_images("tees_right"), Image).Tag = "tees_right"
-        tag = DirectCast(img.Clone, Image)
-        tag.RotateFlip(RotateFlipType.Rotate270FlipNone)
-        _images.Add("tees_bottom", tag)
+        rotated = DirectCast(img.Clone, Image)
+        rotated.RotateFlip(RotateFlipType.Rotate270FlipNone)
+        _images.Add("tees_bottom", rotated)
         DirectCast(_images("tees_bottom"), Image).Tag = "tees_bottom"
 
         img = DirectCast(_images("triple_left"), Image)
-        tag = DirectCast(img.Clone, Image)
-        tag.RotateFlip(RotateFlipType.Rotate90FlipNone)
-        _images.Add("triple_top", tag)
+        rotated = DirectCast(img.Clone, Image)
+        rotated.RotateFlip(RotateFlipType.Rotate90FlipNone)
+        _images.Add("triple_top", rotated)
         DirectCast(_images("triple_top"), Image).Tag = "triple_top"
-        tag = DirectCast(img.Clone, Image)
-        tag.RotateFlip(RotateFlipType.Rotate180FlipNone)
-        _images.Add("triple_right", tag)
+        rotated = DirectCast(img.Clone, Image)
+        rotated.RotateFlip(RotateFlipType.Rotate180FlipNone)
+        _images.Add("triple_right", rotated)
         DirectCast(_images("triple_right"), Image).Tag = "triple_right"
-        tag = DirectCast(img.Clone, Image)
-        tag.RotateFlip(RotateFlipType.Rotate270FlipNone)
-        _images.Add("triple_bottom", tag)
+        rotated = DirectCast(img.Clone, Image)
+        rotated.RotateFlip(RotateFlipType.Rotate270FlipNone)
+        _images.Add("triple_bottom", rotated)
         DirectCast(_images("triple_bottom"), Image).Tag = "triple_bottom"
 
         img = DirectCast(_images("reducer_left"), Image)
-        tag = DirectCast(img.Clone, Image)
-        tag.RotateFlip(RotateFlipType.Rotate90FlipNone)
-        _images.Add("reducer_top", tag)
+        rotated = DirectCast(img.Clone, Image)
+        rotated.RotateFlip(RotateFlipType.Rotate90FlipNone)
+        _images.Add("reducer_top", rotated)
         DirectCast(_images("reducer_top"), Image).Tag = "reducer_top"
-        tag = DirectCast(img.Clone, Image)
-        tag.RotateFlip(RotateFlipType.Rotate180FlipNone)
-        _images.Add("reducer_right", tag)
+        rotated = DirectCast(img.Clone, Image)
+        rotated.RotateFlip(RotateFlipType.Rotate180FlipNone)
+        _images.Add("reducer_right", rotated)
         DirectCast(_images("reducer_right"), Image).Tag = "reducer_right"
-        tag = DirectCast(img.Clone, Image)
-        tag.RotateFlip(RotateFlipType.Rotate270FlipNone)
-        _images.Add("reducer_bottom", tag)
+        rotated = DirectCast(img.Clone, Image)
+        rotated.RotateFlip(RotateFlipType.Rotate270FlipNone)
+        _images.Add("reducer_bottom", rotated)
         DirectCast(_images("reducer_bottom"), Image).Tag = "reducer_bottom"
 
         'Rotate now the handlelement
         img = DirectCast(_images("cleanless_pipingkit"), Image)
-        tag = DirectCast(img.Clone, Image)
-        tag.RotateFlip(RotateFlipType.Rotate90FlipNone)
-        _images.Add("cleanless_pipingkit_left", tag)
+        rotated = DirectCast(img.Clone, Image)
+        rotated.RotateFlip(RotateFlipType.Rotate90FlipNone)
+        _images.Add("cleanless_pipingkit_left", rotated)
         DirectCast(_images("cleanless_pipingkit_left"), Image).Tag = "cleanless_pipingkit_left"
     End Sub
 

@@ -101,7 +101,7 @@ Partial Friend Class MainWindow
 
                 For Each division As FixedOutdoorUnitDivision In FixedDatas.OutdoorUnitDivisions
                     '重いっす
-                    Dim noads As Boolean = division.PasswordManegement
+                    Dim passwordManaged As Boolean = division.PasswordManegement
                     If division.Key = 149 Then
                         Dim i As Integer = 0
                     End If
