@@ -57,7 +57,7 @@ Friend Class CommentSettingsDialog
 		_sdoPage.Layers(LayerConstants.LayerKeys.Enabled_PumpName_Layer).Enabled = True
 		_sdoPage.Layers(LayerConstants.LayerKeys.Enabled_PumpName_Layer).PointSearch = True
 
-		Dim oukun As String = "CS-"
+		Dim modelPrefix As String = "CS-"
 
 		' The first fixed outdoor unit is used only as a sample symbol for the preview.
 		Dim ou As FixedOutdoorUnit = FixedDatas.OutdoorUnits.ItemAt(0)
@@ -76,8 +76,8 @@ Friend Class CommentSettingsDialog
 		Dim str As String = Chr(40) & Chr(49) & Chr(41) & vbCrLf   '"(1)"+vbcrlf
 		' The prefix is removed only when the text is longer than it. A text equal to the prefix
 		' is kept whole, so the model line is never empty.
-		If ou.Text.Length > oukun.Length AndAlso ou.Text.StartsWith(oukun) Then
-			str = str & ou.Text.Substring(oukun.Length)
+		If ou.Text.Length > modelPrefix.Length AndAlso ou.Text.StartsWith(modelPrefix) Then
+			str = str & ou.Text.Substring(modelPrefix.Length)
 		Else
 			str = str & ou.Text
 		End If
@@ -128,9 +128,9 @@ Friend Class CommentSettingsDialog
 		str = "(1)"
 		' This is the position of the first hyphen or digit, or -1 if there is none.
 		Dim i As Integer = iu.Text.IndexOfAny(chars)
-		If iu.Text.Length > oukun.Length AndAlso iu.Text.StartsWith(oukun) Then
+		If iu.Text.Length > modelPrefix.Length AndAlso iu.Text.StartsWith(modelPrefix) Then
 			str = str & vbCrLf
-			str = str + iu.Text.Substring(oukun.Length)
+			str = str + iu.Text.Substring(modelPrefix.Length)
 		ElseIf i > 0 And i < (iu.Text.Length - 1) Then
 			str = str & iu.Text.Substring(0, i) & vbCrLf
 			str = str & iu.Text.Substring(i)
