@@ -1122,7 +1122,7 @@ Namespace DialogObjects
             Dim cRH As Double = 0
             Dim asc As C1.Win.C1FlexGrid.C1FlexGrid
             Dim temp As Double
-            Dim speedB As Double = 0
+            Dim cWB As Double = 0
             Dim tmp As Double = 0
 
             ' systemFlag marks a summer column, wbFlag marks an edited RH column.
@@ -1168,7 +1168,7 @@ Namespace DialogObjects
                 ' DB and WB pass through Localize.GetTemperature before the calculation; the RH
                 ' value is used as entered.
                 cTemp = Localize.GetTemperature(ConvertValue.ToDouble(asc.GetData(asc.Row, If(systemFlag, 3, 6)).ToString()))
-                speedB = Localize.GetTemperature(ConvertValue.ToDouble(asc.GetData(asc.Row, If(systemFlag, 4, 7)).ToString()))
+                cWB = Localize.GetTemperature(ConvertValue.ToDouble(asc.GetData(asc.Row, If(systemFlag, 4, 7)).ToString()))
                 tmp = ConvertValue.ToDouble(asc.GetData(asc.Row, If(systemFlag, 5, 8)).ToString())
 
             Else
@@ -1209,12 +1209,12 @@ Namespace DialogObjects
 
 
                 cTemp = Localize.GetTemperature(ConvertValue.ToDouble(asc.GetData(asc.Row, If(systemFlag, 9, 12)).ToString()))
-                speedB = Localize.GetTemperature(ConvertValue.ToDouble(asc.GetData(asc.Row, If(systemFlag, 10, 13)).ToString()))
+                cWB = Localize.GetTemperature(ConvertValue.ToDouble(asc.GetData(asc.Row, If(systemFlag, 10, 13)).ToString()))
                 tmp = ConvertValue.ToDouble(asc.GetData(asc.Row, If(systemFlag, 11, 14)).ToString())
             End If
 
             ' The range check uses the cell value as entered, without the Localize conversion that
-            ' is applied to cTemp and speedB.
+            ' is applied to cTemp and cWB.
             temp = ConvertValue.ToDouble(asc.GetData(asc.Row, asc.Col).ToString())
             If temp < min Or temp > max Then
                 Dim strMessage As String
@@ -1236,14 +1236,14 @@ Namespace DialogObjects
             ' ConvTemperatureF. When DB or WB was edited, RH is recomputed from DB and WB.
             If wbFlag Then  '相対湿度が編集済みであれば、相対湿度を使って湿球温度を再計算
                 calcWB = True
-                speedB = Localize.ConvTemperatureF(calcTemp.GetWB(cTemp, speedB, tmp))
+                cWB = Localize.ConvTemperatureF(calcTemp.GetWB(cTemp, cWB, tmp))
                 If asc Is Me.systemC1FlexGrid Then
                     calcCol = If(systemFlag, 4, 7)
                 Else
                     calcCol = If(systemFlag, 10, 13)
                 End If
             Else                'それ以外であれば、相対湿度を再計算する。
-                tmp = calcTemp.GetRH(cTemp, speedB)
+                tmp = calcTemp.GetRH(cTemp, cWB)
                 If asc Is Me.systemC1FlexGrid Then
                     calcCol = If(systemFlag, 5, 8)
                 Else
@@ -1255,13 +1255,13 @@ Namespace DialogObjects
             ' as "65".
             If systemFlag Then
                 If calcWB Then
-                    asc.SetData(asc.Row, calcCol, speedB.ToString(ConvertFormat("0.0")), False)
+                    asc.SetData(asc.Row, calcCol, cWB.ToString(ConvertFormat("0.0")), False)
                 Else
                     asc.SetData(asc.Row, calcCol, tmp.ToString(ConvertFormat("0")), False)
                 End If
             Else
                 If calcWB Then
-                    asc.SetData(asc.Row, calcCol, speedB.ToString(ConvertFormat("0.0")), False)
+                    asc.SetData(asc.Row, calcCol, cWB.ToString(ConvertFormat("0.0")), False)
                 Else
                     asc.SetData(asc.Row, calcCol, tmp.ToString(ConvertFormat("0")), False)
                 End If
