@@ -101,9 +101,9 @@ Namespace DialogObjects
             For sc = 0 To 1
                 Dim gridSegment As Integer = If(sc = 0, 200, 10)
                 For tc = 0 To 1
-                    Dim sum As Double = If(tc = 0, pageWidth, pageHeight)
-                    ' The range includes sum, so lines are drawn on both page edges.
-                    For p As Double = 0 To sum Step gridSegment
+                    Dim length As Double = If(tc = 0, pageWidth, pageHeight)
+                    ' The range includes length, so lines are drawn on both page edges.
+                    For p As Double = 0 To length Step gridSegment
                         ' Minor lines skip multiples of 200, where a major line already lies. With
                         ' BlockCount 10, each axis gets 11 major lines and 190 minor ones.
                         If sc = 0 Or (sc = 1 And p Mod 200 > 0) Then

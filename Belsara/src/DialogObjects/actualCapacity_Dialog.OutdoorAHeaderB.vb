@@ -172,19 +172,19 @@ Partial Friend Class actualCapacity_Dialog
                                     If outputResult Then
                                         ' 空気条件による能力補正 / 空気条件
 
-                                        Dim ton As String = If(chKey = CoolHeatKeys.冷房, _
+                                        Dim conditions As String = If(chKey = CoolHeatKeys.冷房, _
                                                                ts.Temperature.DB.Summer, _
                                                                ts.Temperature.DB.Winter).ToString(ConvertFormat("0.0"))
-                                        ton = ton & _root.TextManager.GetText(TextResourceKeys.度) & " "
+                                        conditions = conditions & _root.TextManager.GetText(TextResourceKeys.度) & " "
 
                                         ' 湿度取得（18:50 2009/12/21 指摘対応）
-                                        ton = ton & If(chKey = CoolHeatKeys.冷房, _
+                                        conditions = conditions & If(chKey = CoolHeatKeys.冷房, _
                                                        ts.Temperature.RH.Summer, _
                                                        ts.Temperature.RH.Winter).ToString(ConvertFormat("0"))
                                         ' 17:37 2009/12/25 指摘対応
-                                        ton = ton & _root.TextManager.GetText(TextResourceKeys.Percent)
+                                        conditions = conditions & _root.TextManager.GetText(TextResourceKeys.Percent)
 
-                                        .Item(row + CInt(chKey), columnIndex) = ton
+                                        .Item(row + CInt(chKey), columnIndex) = conditions
                                     End If
 
                                 Case AActualCapacityHeaderColumns.空気条件による能力補正_補正係数
