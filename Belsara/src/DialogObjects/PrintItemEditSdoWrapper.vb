@@ -37,8 +37,8 @@ Friend Class PrintItemEditSdoWrapper
     End Property
 
     Protected Overrides Sub InitializeSdoPageBackGround(ByVal page As SdoPage)
-        Dim LayerKeyOfGrid As Integer = BlockCount
-        Dim LayerKeyOfGridLight As Integer = BlockCount
+        Dim blockXCount As Integer = BlockCount
+        Dim blockYCount As Integer = BlockCount
         Dim Width As Double
         Dim Height As Double
         Dim Line As SdoLineShape = Nothing
@@ -46,9 +46,9 @@ Friend Class PrintItemEditSdoWrapper
         Dim ParentSystem As TubingSystem = Nothing
 
         '%==2012/05/02
-        Width = 200 * LayerKeyOfGrid
+        Width = 200 * blockXCount
         ' Width and height both come from BlockCount, so the page is always square.
-        Height = 200 * LayerKeyOfGridLight
+        Height = 200 * blockYCount
         page.PaperOriginalSize = New Size(Width, Height)
         ' Clears the old grid layer first, so calling this again on the same page does not leave a
         ' second grid.
@@ -83,19 +83,19 @@ Friend Class PrintItemEditSdoWrapper
             Next
         End If
         '%==
-        Dim LayerKey As Integer
+        Dim gridSegment As Integer
         Dim Max As Double
         Dim Value As Double
 
         For j As Integer = 0 To 0
-            LayerKey = If(j = 0, 200, 10)
+            gridSegment = If(j = 0, 200, 10)
 
             For i As Integer = 0 To 1
                 Max = If(i = 0, Width, Height)
 
                 ' The loop includes both edges, so a 2000-unit side gets 11 lines at 0, 200, ...,
                 ' 2000.
-                For Value = 0 To Max Step LayerKey
+                For Value = 0 To Max Step gridSegment
                     If j = 0 Or j = 1 And Value Mod 200 > 0 Then
                         Line = page.Shapes.Add(SdoShapeTypes.線分, ShapeKey, -1)
                         With Line
