@@ -926,10 +926,10 @@ Friend Class Document
             If connectTubingSystemsEx.Count >= 2 Then
 
                 Dim i As Integer = 1
-                For Each zbts As TubingSystem In connectTubingSystemsEx.Values
-                    For Each zboc As OutdoorUnit In zbts.OutdoorUnits
-                        If zboc.UnitNumber = 1 Then
-                            zboc.SystemAddress = i
+                For Each linkedTs As TubingSystem In connectTubingSystemsEx.Values
+                    For Each ou As OutdoorUnit In linkedTs.OutdoorUnits
+                        If ou.UnitNumber = 1 Then
+                            ou.SystemAddress = i
                             i += 1
                         End If
 
@@ -939,9 +939,9 @@ Friend Class Document
             Else
 
                 '系統数が１つの場合アドレスは0
-                For Each zboc As OutdoorUnit In ts.OutdoorUnits
-                    If zboc.UnitNumber = 1 Then
-                        zboc.SystemAddress = 0
+                For Each ou As OutdoorUnit In ts.OutdoorUnits
+                    If ou.UnitNumber = 1 Then
+                        ou.SystemAddress = 0
                     End If
                 Next
 

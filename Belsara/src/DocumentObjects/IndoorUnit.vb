@@ -565,19 +565,19 @@ Namespace DocumentObjects
             ' Returns the smallest group key from 1 upward that no unit uses. Example: used {1, 2,
             ' 4} gives 3; an empty collection gives 1.
             Dim groupKey As Integer = 1
-            Dim fund As Boolean
+            Dim found As Boolean
             Do
-                fund = False
+                found = False
                 For Each item As IndoorUnit In Me
                     If item.ControlWiringGroupKey = groupKey Then
-                        fund = True
+                        found = True
                         Exit For
                     End If
                 Next
-                If fund = True Then
+                If found = True Then
                     groupKey += 1
                 End If
-            Loop While fund = True
+            Loop While found = True
             Return groupKey
         End Function
 
