@@ -168,8 +168,8 @@ Partial Friend Class AutoTubing
 
         ' Without ice storage units this rectangle keeps its prior value. Only the ice patterns
         ' read it.
-        For Each tstu As IceThermalStorageUnit In _ts.IceThermalStorageUnits
-            Dim b1 As SdoRectangle = GetBlockRect(tstu.Shape.Pin)
+        For Each itsu As IceThermalStorageUnit In _ts.IceThermalStorageUnits
+            Dim b1 As SdoRectangle = GetBlockRect(itsu.Shape.Pin)
 
             ' 左上座標の更新 
             If _itsuRangeRect.Left > b1.Left Then _itsuRangeRect.Left = b1.Left
@@ -637,7 +637,7 @@ Partial Friend Class AutoTubing
 
         Dim o1 As OutdoorUnit
         Dim bt As TripleBranch
-        Dim based As SdoImageShape
+        Dim branchShape As SdoImageShape
         Dim pointD As SdoPoint
         Dim tubeShape As SdoPolylineShape
         Dim t As Tube
@@ -648,22 +648,22 @@ Partial Friend Class AutoTubing
         ' 三分岐オブジェクト生成
         bt = _ts.TripleBranches.Add
 
-        based = Nothing
+        branchShape = Nothing
 
         '室内と室外の位置関係から、トリプルの場所を決める
         If _iuRangeRect.Top = _ouRangeRect.Bottom Then
             '室内機と室外機が接している場合、室外機の下にもってくる
-            based = _root.MainWindow.SdoWrapper.SpgAddSdoImageShape(_ts.SdoPage.Shapes, New SdoPoint(o1.Shape.Pin.X, o1.Shape.Pin.Y - 100 + _ouOffsetY), "triple_top", ObjectTypeKeys.トリプル, ReservedLayerKeys.Accessories)
+            branchShape = _root.MainWindow.SdoWrapper.SpgAddSdoImageShape(_ts.SdoPage.Shapes, New SdoPoint(o1.Shape.Pin.X, o1.Shape.Pin.Y - 100 + _ouOffsetY), "triple_top", ObjectTypeKeys.トリプル, ReservedLayerKeys.Accessories)
         Else
             'それ以外は、上と下の真ん中にもってくる
-            based = _root.MainWindow.SdoWrapper.SpgAddSdoImageShape(_ts.SdoPage.Shapes, New SdoPoint(o1.Shape.Pin.X, _ouRangeRect.Bottom - (_ouRangeRect.Bottom - _iuRangeRect.Top) / 2), "triple_top", ObjectTypeKeys.トリプル, ReservedLayerKeys.Accessories)
+            branchShape = _root.MainWindow.SdoWrapper.SpgAddSdoImageShape(_ts.SdoPage.Shapes, New SdoPoint(o1.Shape.Pin.X, _ouRangeRect.Bottom - (_ouRangeRect.Bottom - _iuRangeRect.Top) / 2), "triple_top", ObjectTypeKeys.トリプル, ReservedLayerKeys.Accessories)
         End If
 
         ' The midpoint case works like this: outdoor bottom 400 and indoor top 200 place the
         ' branch at Y 300.
-        bt.Shape = based
+        bt.Shape = branchShape
         bt.Direction = BranchDirectionKeys.Top
-        based.Tag = bt
+        branchShape.Tag = bt
 
         ' 室外ユニットとトリプルを接続する冷媒配管を生成
 
@@ -790,7 +790,7 @@ Partial Friend Class AutoTubing
     ''' </summary>
     Protected Sub EcoIceAutoTubing()
         Dim i As Integer
-        Dim tstu As IceThermalStorageUnit
+        Dim itsu As IceThermalStorageUnit
         Dim o1 As OutdoorUnit
         Dim ou_isleft As Boolean
         Dim tu_isRight As Boolean
@@ -813,7 +813,7 @@ Partial Friend Class AutoTubing
         End If
         ' 室外機とエコアイスの設定
         o1 = _ts.OutdoorUnits.ItemAt(0)
-        tstu = _ts.IceThermalStorageUnits.ItemAt(0)
+        itsu = _ts.IceThermalStorageUnits.ItemAt(0)
 
         ou_isleft = True
         Dim ic_center As SdoPoint
@@ -822,11 +822,11 @@ Partial Friend Class AutoTubing
 
 
         '同じY軸なら、左右判定する
-        If Math.Abs(o1.Shape.Pin.Y - tstu.Shape.Pin.Y) < 0.0001 Then
+        If Math.Abs(o1.Shape.Pin.Y - itsu.Shape.Pin.Y) < 0.0001 Then
             ' When the outdoor unit is level with the ice unit, its side is decided against the
             ' ice unit. Otherwise it is decided against the indoor centre, and a tie counts as
             ' left.
-            If o1.Shape.Pin.X - tstu.Shape.Pin.X < 0 Then
+            If o1.Shape.Pin.X - itsu.Shape.Pin.X < 0 Then
                 ou_isleft = True
             Else
                 ou_isleft = False
@@ -843,11 +843,11 @@ Partial Friend Class AutoTubing
             End If
         End If
         'ITSU左右
-        Dim tstu_isLeft As Boolean
-        tstu_isLeft = True
+        Dim itsu_isLeft As Boolean
+        itsu_isLeft = True
         ' The ice unit counts as left when its X is at or left of the indoor centre.
-        If tstu.Shape.Pin.X - ic_center.X > 0 Then
-            tstu_isLeft = False
+        If itsu.Shape.Pin.X - ic_center.X > 0 Then
+            itsu_isLeft = False
         End If
         'OUが室内機範囲内にあるかどうか
         ouToItsuRight = False
@@ -858,7 +858,7 @@ Partial Friend Class AutoTubing
         'ITSUが範囲内かどうか
         tu_isRight = False
         ' True when the ice pin lies strictly inside the indoor range, checked in X only.
-        If tstu.Shape.Pin.X - _iuRangeRect.Left > 0 And _iuRangeRect.Right - tstu.Shape.Pin.X > 0 Then
+        If itsu.Shape.Pin.X - _iuRangeRect.Left > 0 And _iuRangeRect.Right - itsu.Shape.Pin.X > 0 Then
             tu_isRight = True
         End If
 
@@ -894,7 +894,7 @@ Partial Friend Class AutoTubing
         tubeShape.Refresh()
 
         ' エコアイスが室外機と同じラインにない場合
-        If Math.Abs(o1.Shape.Pin.Y - tstu.Shape.Pin.Y) > 0.0001 Then
+        If Math.Abs(o1.Shape.Pin.Y - itsu.Shape.Pin.Y) > 0.0001 Then
 
             ' 配管オブジェクト生成
             t = _ts.Tubes.Add
@@ -912,7 +912,7 @@ Partial Friend Class AutoTubing
             ' edge on the outdoor side. It then goes to 100 below the ice inlet plus the shift.
             point1 = New SdoPoint(If(ou_isleft, tube_outdy, tube_outby), point1.Y)
             tubeShape.Vertexes.Add(point1)
-            point1 = New SdoPoint(point1.X, tstu.Shape.FunctionPoints.Item(basicS).Location.Y - 100 + _ouOffsetY)
+            point1 = New SdoPoint(point1.X, itsu.Shape.FunctionPoints.Item(basicS).Location.Y - 100 + _ouOffsetY)
             tubeShape.Vertexes.Add(point1)
 
             tubeShape.Refresh()
@@ -932,11 +932,11 @@ Partial Friend Class AutoTubing
         tubeShape.Vertexes.Add(point1)
         ' From wherever point1 ended, the tube runs across to the ice inlet X and then onto the
         ' inlet.
-        point1 = New SdoPoint(tstu.Shape.FunctionPoints.Item(basicS).Location.X, point1.Y)
+        point1 = New SdoPoint(itsu.Shape.FunctionPoints.Item(basicS).Location.X, point1.Y)
 
         tubeShape.Vertexes.Add(point1)
 
-        point1 = New SdoPoint(point1.X, tstu.Shape.FunctionPoints.Item(basicS).Location.Y)
+        point1 = New SdoPoint(point1.X, itsu.Shape.FunctionPoints.Item(basicS).Location.Y)
 
         tubeShape.Vertexes.Add(point1)
 
@@ -979,7 +979,7 @@ Partial Friend Class AutoTubing
                 put.Add(point1.Y, point1.X)
             Else
                 If ou_isleft Then
-                    If ou_isleft = tstu_isLeft And Not ouToItsuRight And Not tu_isRight Then
+                    If ou_isleft = itsu_isLeft And Not ouToItsuRight And Not tu_isRight Then
                         If point1.X > put(point1.Y) Then
                             put(point1.Y) = point1.X
                         End If
@@ -989,7 +989,7 @@ Partial Friend Class AutoTubing
                         End If
                     End If
                 Else
-                    If ou_isleft = tstu_isLeft And Not ouToItsuRight And Not tu_isRight Then
+                    If ou_isleft = itsu_isLeft And Not ouToItsuRight And Not tu_isRight Then
                         If point1.X < put(point1.Y) Then
                             put(point1.Y) = point1.X
                         End If
@@ -1018,7 +1018,7 @@ Partial Friend Class AutoTubing
 
             ' Shapeの座標リストに各座標追加
             tubeShape.Vertexes.Add(put.Values(i), put.Keys(i))
-            If ou_isleft = tstu_isLeft And Not ouToItsuRight And Not tu_isRight Then
+            If ou_isleft = itsu_isLeft And Not ouToItsuRight And Not tu_isRight Then
                 tubeShape.Vertexes.Add(If(ou_isleft, _iuRangeRect.Left, _iuRangeRect.Right), put.Keys(i))
             Else
                 tubeShape.Vertexes.Add(If(ou_isleft, tube_outby, tube_outdy), put.Keys(i))
@@ -1028,7 +1028,7 @@ Partial Friend Class AutoTubing
         Next
 
         ' 室外ユニット上面座標より上に室内ユニット茗のY座標がある場合
-        If tstu.Shape.Pin.Y >= put.Keys(0) And tstu.Shape.Pin.Y <= put.Keys(put.Count - 1) Then
+        If itsu.Shape.Pin.Y >= put.Keys(0) And itsu.Shape.Pin.Y <= put.Keys(put.Count - 1) Then
             ' When the ice pin level lies within the indoor rows, one tube runs from each end row
             ' to the ice range bottom plus the shift.
             For j As Integer = 0 To 1
@@ -1043,7 +1043,7 @@ Partial Friend Class AutoTubing
                 t.Shape = tubeShape
                 _root.MainWindow.SdoWrapper.InitializeSpgSdoPolylineShape(tubeShape, InputModeTypes.冷媒配管, 0)
 
-                If ou_isleft = tstu_isLeft And Not ouToItsuRight And Not tu_isRight Then
+                If ou_isleft = itsu_isLeft And Not ouToItsuRight And Not tu_isRight Then
                     ' 室外ユニットのＹ座標まで延長
                     tubeShape.Vertexes.Add(If(ou_isleft, _iuRangeRect.Left, _iuRangeRect.Right), put.Keys(i))
                     tubeShape.Vertexes.Add(If(ou_isleft, _iuRangeRect.Left, _iuRangeRect.Right), _itsuRangeRect.Bottom + _ouOffsetY)
@@ -1070,7 +1070,7 @@ Partial Friend Class AutoTubing
             _root.MainWindow.SdoWrapper.InitializeSpgSdoPolylineShape(tubeShape, InputModeTypes.冷媒配管, 0)
 
 
-            If ou_isleft = tstu_isLeft And Not ouToItsuRight And Not tu_isRight Then
+            If ou_isleft = itsu_isLeft And Not ouToItsuRight And Not tu_isRight Then
 
                 ' 配管図形挿入
                 tubeShape.Vertexes.Add(If(ou_isleft, _iuRangeRect.Left, _iuRangeRect.Right), put.Keys(i))
@@ -1098,13 +1098,13 @@ Partial Friend Class AutoTubing
 
         ' The last tube runs from the ice unit's indoor-side point to the ice range bottom plus
         ' the shift, then across to the trunk.
-        tubeShape.Vertexes.Add(tstu.Shape.FunctionPoints.Item(basicS).Location.X,
-                               tstu.Shape.FunctionPoints.Item(basicS).Location.Y)
+        tubeShape.Vertexes.Add(itsu.Shape.FunctionPoints.Item(basicS).Location.X,
+                               itsu.Shape.FunctionPoints.Item(basicS).Location.Y)
 
-        tubeShape.Vertexes.Add(tstu.Shape.FunctionPoints.Item(basicS).Location.X,
+        tubeShape.Vertexes.Add(itsu.Shape.FunctionPoints.Item(basicS).Location.X,
                                _itsuRangeRect.Bottom + _ouOffsetY)
 
-        If ou_isleft = tstu_isLeft And Not ouToItsuRight And Not tu_isRight Then
+        If ou_isleft = itsu_isLeft And Not ouToItsuRight And Not tu_isRight Then
             tubeShape.Vertexes.Add(If(ou_isleft, _iuRangeRect.Left, _iuRangeRect.Right), _itsuRangeRect.Bottom + _ouOffsetY)
         Else
             tubeShape.Vertexes.Add(If(ou_isleft, tube_outby, tube_outdy), _itsuRangeRect.Bottom + _ouOffsetY)
@@ -1126,7 +1126,7 @@ Partial Friend Class AutoTubing
         Dim ou_isleft As Boolean
         Dim ouToltsu As SdoRectRegion
         Dim itToOu As SdoRectRegion
-        Dim tstu As IceThermalStorageUnit
+        Dim itsu As IceThermalStorageUnit
         Dim ou As OutdoorUnit
         Dim iu As IndoorUnit
         Dim it As IndoorUnit
@@ -1158,10 +1158,10 @@ Partial Friend Class AutoTubing
         ouToltsu.Optimize()
 
         'エコアイスが室外機範囲内にあるかのチェック
-        For Each tstu In _ts.IceThermalStorageUnits
+        For Each itsu In _ts.IceThermalStorageUnits
             ' An ice pin inside the outdoor range is rejected here, and an outdoor pin inside the
             ' ice range is rejected below.
-            If SdoTools.PointInRect(ouToltsu, tstu.Shape.Pin) Then
+            If SdoTools.PointInRect(ouToltsu, itsu.Shape.Pin) Then
                 ' エラーメッセージ送出
                 w1 = _root.TextManager.GetText(TextResourceKeys.画面_メインウィンドウ, TestResourceOffsetKeys.Message, 26)
                 w1 = w1 & vbCrLf & _root.TextManager.GetText(TextResourceKeys.画面_メインウィンドウ, TestResourceOffsetKeys.Message, 30)
