@@ -168,12 +168,12 @@ Namespace DocumentObjects
 			Me._number = ToInt(Utilitys.XmlTools.GetValue(parent, "Number"))
 			Me._zoneNumber = ToInt(Utilitys.XmlTools.GetValue(parent, "ZoneNumber"))
 
-			Dim tubeths As Integer = ToInt(Utilitys.XmlTools.GetValue(parent, "Type"))
+			Dim typeValue As Integer = ToInt(Utilitys.XmlTools.GetValue(parent, "Type"))
 			' A stored Type of 0 loads as MultiController. Every other value is cast as it stands.
-			If tubeths = 0 Then
+			If typeValue = 0 Then
 				Me._type = MultiControllerKeys.MultiController
 			Else
-				Me._type = CType(tubeths, MultiControllerKeys)
+				Me._type = CType(typeValue, MultiControllerKeys)
 			End If
 
 			Dim tsKey As Integer = ToInt(Utilitys.XmlTools.GetValue(parent, "TubingSystemKey"))

@@ -201,7 +201,7 @@ Partial Class TubingSystem
         'ブレーカー・漏電アンペアをはじき出す
 
         Dim sizeidx1, sizeidx2 As Integer
-        Dim ohasesu As String = ""
+        Dim polePrefix As String = ""
         Dim sizetext As String = ""
         Dim currentofswitch As Double = 0
         Dim compressorFlc As Double = 0
@@ -233,9 +233,9 @@ Partial Class TubingSystem
         End If
         Select Case psTyoService
             Case PowerWireTypeKeys.単相
-                ohasesu = "2P"
+                polePrefix = "2P"
             Case Else
-                ohasesu = "3P"
+                polePrefix = "3P"
         End Select
         '回路判断(三菱の回路区分に乗っ取る)
         Dim switchdata As FixedPowerSupplyBreakerCapacity = Nothing
@@ -268,7 +268,7 @@ Partial Class TubingSystem
         End While
 
         ' Gives text such as "3P100A/f100A": pole count, switch amperes, then fuse amperes.
-        ps.SwitchText = ohasesu & switchdata.SwitchCapa(sizeidx1 - 1).ToString & "A/f" & switchdata.ELBCapa(sizeidx1 - 1).ToString & "A"
+        ps.SwitchText = polePrefix & switchdata.SwitchCapa(sizeidx1 - 1).ToString & "A/f" & switchdata.ELBCapa(sizeidx1 - 1).ToString & "A"
 
         '圧縮機容量から漏電区分を選択
         For sizeidx1 = 1 To FixedDatas.PowerSupplyELBCompressorCapacity.Count
@@ -285,7 +285,7 @@ Partial Class TubingSystem
         End While
 
         ' Gives text such as "3P100A", completed below with the leak current to "3P100A/30mA".
-        ps.ELBText = ohasesu & FixedDatas.PowerSupplyELBCapacity.Item(i).ELBCapa(sizeidx1 - 1).ToString & "A"
+        ps.ELBText = polePrefix & FixedDatas.PowerSupplyELBCapacity.Item(i).ELBCapa(sizeidx1 - 1).ToString & "A"
 
         For sizeidx2 = 1 To FixedDatas.PowerSupplyELBLeakCurrent.Count
             ' Picks the first leak-current row whose Capacity exceeds the chosen ELB amperes; that

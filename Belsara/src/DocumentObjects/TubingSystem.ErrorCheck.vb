@@ -329,7 +329,7 @@ Partial Friend Class TubingSystem
             If OutdoorUnitDivision IsNot Nothing Then
                 If OutdoorUnitDivision.Type = EnergyTypes.GHP Then
                     Dim normalCount As Integer = 0
-                    Dim styleUnnyCount As Integer = 0
+                    Dim wMultiCount As Integer = 0
                     Select Case OutdoorUnitDivision.GroupKey
                         Case OutdoorUnitGroupKeys.GHP_M1
                             '室外機配管は混在可なのて、数だけ判断
@@ -338,7 +338,7 @@ Partial Friend Class TubingSystem
                                 ' by tubing table key. Groups not listed leave both counts at zero
                                 ' and never report a mix.
                                 If outdoorUnit.Master.TubingTableKey = 29 Then
-                                    styleUnnyCount += 1
+                                    wMultiCount += 1
                                 Else
                                     normalCount += 1
                                 End If
@@ -352,14 +352,14 @@ Partial Friend Class TubingSystem
                                     normalCount += 1
                                 Else
                                     If outdoorUnit.Master.SpecialActionKey <> OutdoorUnitSpecialActionKeys.None Then
-                                        styleUnnyCount += 1
+                                        wMultiCount += 1
                                     End If
                                 End If
                             Next
                     End Select
                     ' The mix error needs at least one unit on each side; a system made entirely
                     ' of one kind passes.
-                    If normalCount > 0 AndAlso styleUnnyCount > 0 Then
+                    If normalCount > 0 AndAlso wMultiCount > 0 Then
                         Dim msgText As String = "GHPマルチ室外機とWマルチ室外機は組合せできません。"
                         _errorLists.Add(ErrorListTypeKeys.室外機組コンビネーション, msgText, ErrorLevelKeys.Exclamation, _outdoorUnits.ItemAt(0))
                     End If

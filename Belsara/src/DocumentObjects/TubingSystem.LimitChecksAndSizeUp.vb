@@ -252,11 +252,11 @@ Partial Class TubingSystem
         ''用BN1形かどうか
         If Me.OutdoorUnitDivision.GroupKey <> OutdoorUnitGroupKeys.PAC_BN1形W3WAY Then Return False
 
-        For Each _todoor As SolenoidValve In _solenoidValves
+        For Each valve As SolenoidValve In _solenoidValves
 
             Dim bottomconnectedIndorrUnits As New List(Of IndoorUnit)
 
-            EnumBottomConnectedIndoorUnits(_todoor, bottomconnectedIndorrUnits, False)
+            EnumBottomConnectedIndoorUnits(valve, bottomconnectedIndorrUnits, False)
 
             ' A valve with a single indoor unit downstream is never regrouped.
             If bottomconnectedIndorrUnits.Count > 1 Then

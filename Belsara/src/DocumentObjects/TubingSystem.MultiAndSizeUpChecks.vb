@@ -76,15 +76,15 @@ Namespace DocumentObjects
             For Each sdo As SdoShape In eShapes       '選択されている図形を解析する。
 
                 If TypeOf sdo.Tag Is ShapeTagItem Then
-                    Dim synb As ShapeTagItem = DirectCast(sdo.Tag, ShapeTagItem)
+                    Dim tagItem As ShapeTagItem = DirectCast(sdo.Tag, ShapeTagItem)
                     Dim indoorControlKey As IndoorUnitCategoryKeys = IndoorUnitCategoryKeys.None
 
-                    If TypeOf synb.Item Is FixedIndoorUnit Then
-                        Dim ciu As FixedIndoorUnit = DirectCast(synb.Item, FixedIndoorUnit)
+                    If TypeOf tagItem.Item Is FixedIndoorUnit Then
+                        Dim ciu As FixedIndoorUnit = DirectCast(tagItem.Item, FixedIndoorUnit)
                         indoorControlKey = ciu.Division.CategoryKey
 
-                    ElseIf TypeOf synb.Item Is FixedIndoorUnitDivision Then
-                        Dim ciu As FixedIndoorUnitDivision = DirectCast(synb.Item, FixedIndoorUnitDivision)
+                    ElseIf TypeOf tagItem.Item Is FixedIndoorUnitDivision Then
+                        Dim ciu As FixedIndoorUnitDivision = DirectCast(tagItem.Item, FixedIndoorUnitDivision)
                         indoorControlKey = ciu.CategoryKey
 
                     End If

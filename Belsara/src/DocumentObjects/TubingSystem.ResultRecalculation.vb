@@ -952,14 +952,14 @@ Namespace DocumentObjects
                 ' units not in _eq1600Ous1.
                 For flgEq1600Btn As Integer = 1 To 2
                     Dim dWLengthCheckItem As Dictionary(Of TubingLengthCheckItemKeys, TubingLengthCheckItem) = _lengthCheckItems
-                    Dim dWTanks As Tubes = _eq1600Tubes1
+                    Dim dWTubes As Tubes = _eq1600Tubes1
                     Dim dWOus As New List(Of OutdoorUnit)
 
                     dWOus.AddRange(_eq1600Ous1)
 
                     If flgEq1600Btn = 2 Then
                         dWLengthCheckItem = _eqLengthCheckItems2
-                        dWTanks = _eq1600Tubes2
+                        dWTubes = _eq1600Tubes2
 
                         dWOus.Clear()
 
@@ -987,7 +987,7 @@ Namespace DocumentObjects
 
                                         ' Only tubes whose key is in this pass's tube set count
                                         ' toward the kit's longest run.
-                                        If dWTanks.Contains(inTube.Key) Then
+                                        If dWTubes.Contains(inTube.Key) Then
 
                                             Dim brInd As Double = Me.GetTopConnectedTubeLength(inTube, Nothing, False, Nothing)
 
@@ -1021,7 +1021,7 @@ Namespace DocumentObjects
 
                                 If Me.OutdoorUnits.Typical.Master.MaxTubeLength2 > 0 Then
 
-                                    For Each item2 As Tube In dWTanks
+                                    For Each item2 As Tube In dWTubes
                                         If item2.SizeUpped Then
                                             checkItem.MaxValue = Me.OutdoorUnits.Typical.Master.MaxTubeLength2
                                             Exit For
@@ -1207,7 +1207,7 @@ lblLast:
 
             ' The keys are collected first and removed in a second loop. Removing from a
             ' Dictionary while enumerating its Keys throws InvalidOperationException.
-            Dim lngliteP5 As New List(Of TubingLengthCheckItemKeys)
+            Dim removeKeys As New List(Of TubingLengthCheckItemKeys)
 
             For Each item As TubingLengthCheckItemKeys In Me.LengthCheckItems.Keys
 
@@ -1216,11 +1216,11 @@ lblLast:
                 ' indoor height difference still shows.
                 If Me.LengthCheckItems(item).MaxValue = 0 AndAlso Me.LengthCheckItems(item).MaxValue2 = 0 AndAlso item <> TubingLengthCheckItemKeys.室内間高低差 Then
 
-                    lngliteP5.Add(item)
+                    removeKeys.Add(item)
                 End If
             Next
 
-            For Each item As TubingLengthCheckItemKeys In lngliteP5
+            For Each item As TubingLengthCheckItemKeys In removeKeys
 
                 Me.LengthCheckItems.Remove(item)
 
