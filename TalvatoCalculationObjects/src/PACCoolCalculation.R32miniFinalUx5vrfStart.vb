@@ -223,17 +223,17 @@ Partial Public Class PACCoolCalculation
             Me._beforeRevisionCapacityRatio = .CapacityRatio
 
             ' Uncapped ratio times the indoor/outdoor percentage, e.g. 0.9 * 120 / 100 = 1.08.
-            Dim fujhouki As Decimal = _beforeRevisionCapacityRatio * _parent.CoolCapacityRatioIndoorAndOutdoorUnits / 100
+            Dim scaledCapacityRatio As Decimal = _beforeRevisionCapacityRatio * _parent.CoolCapacityRatioIndoorAndOutdoorUnits / 100
 
             ' Caps capacity with the 19 WB reference value. It is skipped when that reference is
             ' not positive.
             If _parent.CoolCapacityRatioIndoorAndOutdoorUnits > 100 AndAlso
                 _parent.InsideTemperature.CoolWB < 19 AndAlso
                 calcSubCapaRaito > 0 Then
-                If fujhouki >= calcSubCapaRaito Then
+                If scaledCapacityRatio >= calcSubCapaRaito Then
                     .CapacityRatio = calcSubCapaRaito
                 Else
-                    .CapacityRatio = fujhouki
+                    .CapacityRatio = scaledCapacityRatio
                 End If
             End If
 
@@ -297,7 +297,7 @@ Partial Public Class PACCoolCalculation
                 _tempIR = .InputRatio
                 ' Once capacity hit the reference cap, input is forced to the reference input
                 ' ratio. It never exceeds that ratio.
-                If fujhouki >= calcSubCapaRaito Then
+                If scaledCapacityRatio >= calcSubCapaRaito Then
                     _tempIR = calcSubInputRaito
                 End If
 

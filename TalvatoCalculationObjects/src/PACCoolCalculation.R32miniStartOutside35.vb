@@ -389,14 +389,14 @@ Partial Public Class PACCoolCalculation
 
         'Limit　外気温度でレンジを15℃にする。
         If Me._parent.OutsideTemperature.CoolDB > 46 Then
-            Dim fcvb As Decimal
+            Dim capacityRatio As Decimal
 
-            fcvb = Me._resultBase2.CapacityRatio * 0.93D * (1 - ((Me._parent.OutsideTemperature.CoolDB - 46) / 6) * 0.623655913978495D)
-            Me._resultBase2.CapacityRatio = fcvb
+            capacityRatio = Me._resultBase2.CapacityRatio * 0.93D * (1 - ((Me._parent.OutsideTemperature.CoolDB - 46) / 6) * 0.623655913978495D)
+            Me._resultBase2.CapacityRatio = capacityRatio
         ElseIf Me._parent.OutsideTemperature.CoolDB > 40 Then
-            Dim fcvb As Decimal
-            fcvb = Me._resultBase2.CapacityRatio * (1 - ((Me._parent.OutsideTemperature.CoolDB - 40) / 6) * 0.025D)
-            Me._resultBase2.CapacityRatio = fcvb
+            Dim capacityRatio As Decimal
+            capacityRatio = Me._resultBase2.CapacityRatio * (1 - ((Me._parent.OutsideTemperature.CoolDB - 40) / 6) * 0.025D)
+            Me._resultBase2.CapacityRatio = capacityRatio
         End If
 
         ''念のため

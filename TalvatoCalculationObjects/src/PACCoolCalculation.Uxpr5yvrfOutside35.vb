@@ -298,15 +298,15 @@ Partial Public Class PACCoolCalculation
 
         ' Unrevised ratio scaled by the indoor/outdoor connection percent. 0.95 × 120 / 100 =
         ' 1.14.
-        Dim peculmit1 As Decimal = _beforeRevisionCapacityRatio * _parent.CoolCapacityRatioIndoorAndOutdoorUnits / 100
+        Dim scaledCapacityRatio As Decimal = _beforeRevisionCapacityRatio * _parent.CoolCapacityRatioIndoorAndOutdoorUnits / 100
 
         'INPUT-P-54参照
         If _parent.CoolCapacityRatioIndoorAndOutdoorUnits > 100 AndAlso _parent.InsideTemperature.CoolWB < _defaultInsideTemperature.CoolWB AndAlso calcSubCapaRaito > 0D Then
-            ' The capacity ratio becomes the smaller of peculmit1 and calcSubCapaRaito.
-            If peculmit1 >= calcSubCapaRaito Then
+            ' The capacity ratio becomes the smaller of scaledCapacityRatio and calcSubCapaRaito.
+            If scaledCapacityRatio >= calcSubCapaRaito Then
                 _resultBase2.CapacityRatio = calcSubCapaRaito
             Else
-                _resultBase2.CapacityRatio = peculmit1
+                _resultBase2.CapacityRatio = scaledCapacityRatio
             End If
         End If
 
@@ -382,7 +382,7 @@ Partial Public Class PACCoolCalculation
             Dim riseRateAuthorityInput As Decimal = _resultBase2.InputRatio
             ' The result never exceeds calcSubInputRaito. It is pinned to that value when the
             ' capacity limit was at or above calcSubCapaRaito.
-            If peculmit1 >= calcSubCapaRaito Then
+            If scaledCapacityRatio >= calcSubCapaRaito Then
                 riseRateAuthorityInput = calcSubInputRaito
             End If
 
