@@ -236,7 +236,7 @@ Partial Public Class PACCoolCalculation
             If .HighPressure > Me._parent.MaxPressure Then
                 .HighPressureSaturationTemperature = Formula_HighPressureSaturationTemperature(Me._parent.MaxPressure)
             End If
-            Dim resultTempStjsh As Decimal = .HighPressureSaturationTemperature
+            Dim resultHighPressureSaturationTemperature_1 As Decimal = .HighPressureSaturationTemperature
 
             If tempHighPressureSaturationTemperature <> .HighPressureSaturationTemperature Then
                 .DeltaTc = .HighPressureSaturationTemperature - currentOutsideTempDB
@@ -301,7 +301,7 @@ Partial Public Class PACCoolCalculation
                                     .CompressionRatio)
 
             End If
-            If resultTempStjsh <> .HighPressureSaturationTemperature Then
+            If resultHighPressureSaturationTemperature_1 <> .HighPressureSaturationTemperature Then
                 .DeltaTc = .HighPressureSaturationTemperature - currentOutsideTempDB
             End If
             If .DeltaTcDivideDeltaTe <> 0 Then

@@ -131,13 +131,13 @@ Partial Public Class PACCoolCalculation
 
             ' High pressure before the F2WAY flowchart. It is used again for the low-pressure
             ' flowchart and the MaxPressure checks.
-            Dim patern As Decimal = .HighPressure
+            Dim highPressure As Decimal = .HighPressure
 
             .LowPressure = Me.Formula_LowPressure(.LowPressureSaturationTemperature)
 
             .CompressionRatio = (.HighPressure + 0.1D) / (.LowPressure + 0.1D)
 
-            .HighPressureSaturationTemperature = Me.Flowchart_HighPressureSaturationTemperature_F2WAY(patern, .HighPressureSaturationTemperature)
+            .HighPressureSaturationTemperature = Me.Flowchart_HighPressureSaturationTemperature_F2WAY(highPressure, .HighPressureSaturationTemperature)
 
             If .HighPressureSaturationTemperature <> temp3 Then
                 .DeltaTc = .HighPressureSaturationTemperature - _parent.OutsideTemperature.CoolDB
@@ -157,7 +157,7 @@ Partial Public Class PACCoolCalculation
             .CompressionRatio = (.HighPressure + 0.1D) / (.LowPressure + 0.1D)
 
             .LowPressureSaturationTemperature = Me.Flowchart_LowPressureSaturationTemperature_F2WAY(
-                patern, .HighPressureSaturationTemperature, .LowPressureSaturationTemperature, temp1)
+                highPressure, .HighPressureSaturationTemperature, .LowPressureSaturationTemperature, temp1)
 
             .LowPressure = Me.Formula_LowPressure(.LowPressureSaturationTemperature)
 
@@ -174,14 +174,14 @@ Partial Public Class PACCoolCalculation
 
             ' Only at or above MaxPressure are the compression ratio and condensing temperature
             ' reworked from the current temperatures.
-            If patern >= _parent.MaxPressure Then
+            If highPressure >= _parent.MaxPressure Then
 
                 .CompressionRatio = Me.Calculation_CompressionRatioUnder130Percent(
                     _parent.OutsideTemperature.CoolDB, _parent.InsideTemperature.CoolWB, .DeltaTc, .DeltaTe, _resultBase1.DeltaTe, .HighPressureSaturationTemperature, .LowPressureSaturationTemperature, _preCompInput, _parent.WholeOutdoorUnits.CoolRatedCapacity * _forCalcCapacityRatio)
 
             End If
 
-            If patern >= _parent.MaxPressure Then
+            If highPressure >= _parent.MaxPressure Then
 
                 Dim temp As Decimal
 

@@ -18,7 +18,7 @@ Partial Public Class PACCoolCalculation
     ''' <param name="calcSubInputRaito">冷房入力ｍｐ比　計算過程</param>
     ''' <remarks></remarks>
     Private Sub CalculationOutsideTemperature35_Ux6vrf(ByVal calcSubCapaRaito As Decimal, ByVal calcSubInputRaito As Decimal)
-        Dim dchgsc As Decimal
+        Dim checkHighPressureSaturationTemperature As Decimal
         Dim dhp As Decimal
         Dim dtc1 As Decimal
 
@@ -167,9 +167,9 @@ Partial Public Class PACCoolCalculation
             _resultBase2.CompressionRatio = CDec(Calculation_CompressionRatioUnder130Percent(_defaultOutsideTemperature.CoolDB, _parent.InsideTemperature.CoolWB, _resultBase2.DeltaTc, _resultBase2.DeltaTe, _resultBase1.DeltaTe, _resultBase2.HighPressureSaturationTemperature, _resultBase2.LowPressureSaturationTemperature, _preCompInput, _parent.WholeOutdoorUnits.CoolRatedCapacity * _forCalcCapacityRatio))
         End If
         If dhp > _parent.MaxPressure Then
-            dchgsc = _resultBase2.HighPressureSaturationTemperature
+            checkHighPressureSaturationTemperature = _resultBase2.HighPressureSaturationTemperature
             _resultBase2.HighPressureSaturationTemperature = Flowchart_HighPressureSaturationTemperature(_defaultOutsideTemperature.CoolDB, _parent.InsideTemperature.CoolWB, _resultBase2.DeltaTc, _resultBase2.DeltaTe, _resultBase2.HighPressureSaturationTemperature, _resultBase2.LowPressureSaturationTemperature, _resultBase2.CompressionRatio)
-            If _resultBase2.HighPressureSaturationTemperature <> dchgsc Then
+            If _resultBase2.HighPressureSaturationTemperature <> checkHighPressureSaturationTemperature Then
                 _resultBase2.DeltaTc = _resultBase2.HighPressureSaturationTemperature - _defaultOutsideTemperature.CoolDB
             End If
         End If

@@ -608,7 +608,7 @@ Partial Public Class PACCoolCalculation
         ' later ratio divides by values set here.
         With Me._resultBase1
             ' 風量
-            Dim dicBenefit As New Dictionary(Of Integer, Decimal)
+            Dim volumeWindQuantities As New Dictionary(Of Integer, Decimal)
             Dim counter As Integer = 1
 
             ' 外気比容量[kJ/(kg･K)]
@@ -620,12 +620,12 @@ Partial Public Class PACCoolCalculation
             For Each outdoorUnit In Me._parent.OutdoorUnits
                 ' 風量[m3/min]
                 Dim outsideVolumeWindQuantity As Decimal = Formula_VolumeWindQuantity(outdoorUnit.CoolFanRPM, outdoorUnit.CoolFanCount, outdoorUnit.HorsePower, Me._parent.CalculationMode)
-                dicBenefit.Add(counter, outsideVolumeWindQuantity)
+                volumeWindQuantities.Add(counter, outsideVolumeWindQuantity)
                 .OutsideVolumeWindQuantity += outsideVolumeWindQuantity
                 counter += 1
             Next
             For i As Integer = 1 To 4
-                dicBenefit.ContainsKey(i)
+                volumeWindQuantities.ContainsKey(i)
             Next
             ' 外気質量流量[kg/min]
             '-------------------------------------------------------------------------
@@ -684,18 +684,18 @@ Partial Public Class PACCoolCalculation
             '-------------------------------------------------------------------------
             .FanInput = 0D
 
-            Dim dicBenefit2 As New Dictionary(Of Integer, Decimal)
+            Dim fanInputs As New Dictionary(Of Integer, Decimal)
             counter = 1
             For Each outdoorUnit In Me._parent.OutdoorUnits
                 ' ファン入力[kW]
                 '-------------------------------------------------------------------------
                 Dim fanInput As Decimal = Formula_FanInput(outdoorUnit.CoolFanRPM, outdoorUnit.CoolFanCount, outdoorUnit.HorsePower, Me._parent.CalculationMode)
-                dicBenefit2.Add(counter, fanInput)
+                fanInputs.Add(counter, fanInput)
                 .FanInput += fanInput
                 counter += 1
             Next
             For i As Integer = 1 To 4
-                dicBenefit2.ContainsKey(i)
+                fanInputs.ContainsKey(i)
             Next
             ' 対象入力[kW]
             '-------------------------------------------------------------------------
