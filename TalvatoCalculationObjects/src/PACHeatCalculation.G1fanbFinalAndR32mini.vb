@@ -135,23 +135,23 @@ Partial Public Class PACHeatCalculation
             debugConsole("低圧飽和E" & vbTab & .LowPressureSaturationEnthalpy
                                  )
 
-            Dim pvrviqt As Decimal = 0D
+            Dim capacityRatioRatedHz As Decimal = 0D
             ' The capacity is reduced only when the saved enthalpy is below the Base2 value.
             ' Otherwise the rated ratio is used as it is.
             If .SaveLowPressureSaturationEnthalpy < _resultBase2.SaveLowPressureSaturationEnthalpy Then
-                pvrviqt = Capa_calc_miniVRF(_formerLowPressureSaturationEnthalpy,
+                capacityRatioRatedHz = Capa_calc_miniVRF(_formerLowPressureSaturationEnthalpy,
                                             .SaveLowPressureSaturationEnthalpy,
                                             .SigmaDeltaE,
                                             _resultBase2.RefrigerantRatioCapacity) * _preCapacityRatioQi
             Else
-                pvrviqt = _preCapacityRatioQi
+                capacityRatioRatedHz = _preCapacityRatioQi
             End If
 
             ' 能力比(定格Hz)
-            If pvrviqt > _preCapacityRatioQi Then
+            If capacityRatioRatedHz > _preCapacityRatioQi Then
                 .CapacityRatioRatedHz = _preCapacityRatioQi
             Else
-                .CapacityRatioRatedHz = pvrviqt
+                .CapacityRatioRatedHz = capacityRatioRatedHz
             End If
             debugConsole("能力比(定格Hz)" & vbTab & .CapacityRatioRatedHz
                                  )

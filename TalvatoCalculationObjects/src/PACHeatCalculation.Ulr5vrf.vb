@@ -380,9 +380,9 @@ Partial Public Class PACHeatCalculation
             End If
 
             ' 外気6℃補正
-            Dim WholeHoraPower As Decimal = _parent.OriginalOutTemp.HeatWB
+            Dim outsideWetBulb As Decimal = _parent.OriginalOutTemp.HeatWB
             ' The correction applies only when the whole HorsePower is exactly 10; other sizes
-            ' keep their capacity ratio. WholeHoraPower holds the original outside wet-bulb
+            ' keep their capacity ratio. outsideWetBulb holds the original outside wet-bulb
             ' temperature.
             If (_parent.WholeOutdoorUnits.HorsePower = 10) Then
                 If (5 <= _parent.OriginalOutTemp.HeatWB) Then
@@ -390,10 +390,10 @@ Partial Public Class PACHeatCalculation
                     .CapacityRatio = .CapacityRatio * 1D
                 ElseIf (-1 < _parent.OriginalOutTemp.HeatWB) Then
                     ' 2級　y = 0.0017x^2 + 0.01x + 0.9233
-                    .CapacityRatio = .CapacityRatio * (0.0017 * WholeHoraPower ^ 2 + 0.01 * WholeHoraPower + 0.9233)
+                    .CapacityRatio = .CapacityRatio * (0.0017 * outsideWetBulb ^ 2 + 0.01 * outsideWetBulb + 0.9233)
                 Else
                     ' 3級　y = 0.0004x^2 + 0.0146x + 0.9293
-                    .CapacityRatio = .CapacityRatio * (0.0004 * WholeHoraPower ^ 2 + 0.0146 * WholeHoraPower + 0.9293)
+                    .CapacityRatio = .CapacityRatio * (0.0004 * outsideWetBulb ^ 2 + 0.0146 * outsideWetBulb + 0.9293)
                 End If
             End If
 

@@ -65,12 +65,12 @@ Partial Public Class PACHeatCalculation
             '	低圧飽和温度の飽和エンタルピー
             ' ************************************************************
             Dim calc1 As Decimal = Decimal.Zero
-            Dim junc1 As Decimal = .LowPressureSaturationTemperature
+            Dim lowTemp As Decimal = .LowPressureSaturationTemperature
             ' The saturation-enthalpy polynomial is evaluated in Double and converted back, so
             ' it carries Double rounding. At 0 °C it gives 9.41350948, and at 10 °C about
             ' 29.415. CDec throws OverflowException if the Double result is not finite or is
             ' outside the Decimal range.
-            calc1 = CDec(0.000295465097800582 * Math.Pow(CDbl(junc1), 3) + 0.02372061 * Math.Pow(CDbl(junc1), 2) + 1.733412246 * CDbl(junc1) + 9.41350948)
+            calc1 = CDec(0.000295465097800582 * Math.Pow(CDbl(lowTemp), 3) + 0.02372061 * Math.Pow(CDbl(lowTemp), 2) + 1.733412246 * CDbl(lowTemp) + 9.41350948)
 
             ' DeltaE_Revision is taken from this enthalpy, so subtracting it from the outside
             ' enthalpy gives this value back. The temperature changes only through
@@ -95,10 +95,10 @@ Partial Public Class PACHeatCalculation
             ' ************************************************************
             '	低圧飽和温度の飽和エンタルピー
             ' ************************************************************
-            junc1 = .LowPressureSaturationTemperature
+            lowTemp = .LowPressureSaturationTemperature
             ' The second pass re-evaluates at the temperature just derived. The
             ' DeltaE_Revision left in the result comes from this pass.
-            calc1 = CDec(0.000295465097800582 * Math.Pow(CDbl(junc1), 3) + 0.02372061 * Math.Pow(CDbl(junc1), 2) + 1.733412246 * CDbl(junc1) + 9.41350948)
+            calc1 = CDec(0.000295465097800582 * Math.Pow(CDbl(lowTemp), 3) + 0.02372061 * Math.Pow(CDbl(lowTemp), 2) + 1.733412246 * CDbl(lowTemp) + 9.41350948)
 
             .LowPressureSaturationEnthalpy = calc1
 
@@ -262,8 +262,8 @@ Partial Public Class PACHeatCalculation
         Me._preLowPressureSaturationTemperature = Formula_LowPressureSaturationTemperature(Me._preLowPressure)
 
         Dim calc1 As Decimal = Decimal.Zero
-        Dim junc1 As Decimal = Me._preLowPressureSaturationTemperature
-        calc1 = CDec(0.000295465 * Math.Pow(CDbl(junc1), 3) + 0.02372061 * Math.Pow(CDbl(junc1), 2) + 1.733412246 * CDbl(junc1) + 9.41350948)
+        Dim lowTemp As Decimal = Me._preLowPressureSaturationTemperature
+        calc1 = CDec(0.000295465 * Math.Pow(CDbl(lowTemp), 3) + 0.02372061 * Math.Pow(CDbl(lowTemp), 2) + 1.733412246 * CDbl(lowTemp) + 9.41350948)
         Me._preLowPressureSaturationEnthalpy = calc1
 
         ' Scaling the enthalpy drop by _forCalcCapacityRatio pulls the low-side enthalpy
@@ -277,8 +277,8 @@ Partial Public Class PACHeatCalculation
         ' is then re-evaluated at that temperature so the two agree.
         Me._preLowPressureSaturationTemperature = Formula_LowPressureSaturationTemperatureFromEnthalpy(Me._preLowPressureSaturationEnthalpy)
 
-        junc1 = Me._preLowPressureSaturationTemperature
-        calc1 = CDec(0.000295465097800582 * Math.Pow(CDbl(junc1), 3) + 0.02372061 * Math.Pow(CDbl(junc1), 2) + 1.733412246 * CDbl(junc1) + 9.41350948)
+        lowTemp = Me._preLowPressureSaturationTemperature
+        calc1 = CDec(0.000295465097800582 * Math.Pow(CDbl(lowTemp), 3) + 0.02372061 * Math.Pow(CDbl(lowTemp), 2) + 1.733412246 * CDbl(lowTemp) + 9.41350948)
         Me._preLowPressureSaturationEnthalpy = calc1
 
         ' The allowed total input is the rated input times PiRatioH, for example 8.0 × 1.2 =
@@ -649,8 +649,8 @@ Partial Public Class PACHeatCalculation
         Me._preLowPressureSaturationTemperature = Formula_LowPressureSaturationTemperature(Me._preLowPressure)
 
         Dim calc1 As Decimal = Decimal.Zero
-        Dim junc1 As Decimal = Me._preLowPressureSaturationTemperature
-        calc1 = CDec(0.000295465097800582 * Math.Pow(CDbl(junc1), 3) + 0.02372061 * Math.Pow(CDbl(junc1), 2) + 1.733412246 * CDbl(junc1) + 9.41350948)
+        Dim lowTemp As Decimal = Me._preLowPressureSaturationTemperature
+        calc1 = CDec(0.000295465097800582 * Math.Pow(CDbl(lowTemp), 3) + 0.02372061 * Math.Pow(CDbl(lowTemp), 2) + 1.733412246 * CDbl(lowTemp) + 9.41350948)
         Me._preLowPressureSaturationEnthalpy = calc1
 
         Me._preDeltaE = (Me._resultBase1.OutsideTemperatureEnthalpy - Me._preLowPressureSaturationEnthalpy) * Me._forCalcCapacityRatio
@@ -659,8 +659,8 @@ Partial Public Class PACHeatCalculation
 
         Me._preLowPressureSaturationTemperature = Formula_LowPressureSaturationTemperatureFromEnthalpy(Me._preLowPressureSaturationEnthalpy)
 
-        junc1 = Me._preLowPressureSaturationTemperature
-        calc1 = CDec(0.000295465097800582 * Math.Pow(CDbl(junc1), 3) + 0.02372061 * Math.Pow(CDbl(junc1), 2) + 1.733412246 * CDbl(junc1) + 9.41350948)
+        lowTemp = Me._preLowPressureSaturationTemperature
+        calc1 = CDec(0.000295465097800582 * Math.Pow(CDbl(lowTemp), 3) + 0.02372061 * Math.Pow(CDbl(lowTemp), 2) + 1.733412246 * CDbl(lowTemp) + 9.41350948)
         Me._preLowPressureSaturationEnthalpy = calc1
 
         ' The input limits do not depend on Qi.

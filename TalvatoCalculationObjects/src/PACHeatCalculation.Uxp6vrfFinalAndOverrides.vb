@@ -52,7 +52,7 @@ Partial Public Class PACHeatCalculation
     ''' Uxp6vrf用後処理を行う
     ''' </summary>
     Private Sub CalculationFinal_Uxp6vrf()
-        Dim wcnt As Decimal
+        Dim outsideEnthalpy As Decimal
         Console.WriteLine("----------最終計算開始----------")
         With Me._result
             '*******計算過程３の外気温*********************************************************************
@@ -99,9 +99,9 @@ Partial Public Class PACHeatCalculation
             Console.WriteLine("ΣΔE" & vbTab & CStr(.SigmaDeltaE))
             '低圧飽和Ｅ７2*****************************************************************************************
             '外気温度h0
-            wcnt = Formula_LowPressureSaturationEnthalpy(Me._parent.OutsideTemperature.HeatWB)
-            If wcnt <> 0 Then
-                .LowPressureSaturationEnthalpy = wcnt - .SigmaDeltaE
+            outsideEnthalpy = Formula_LowPressureSaturationEnthalpy(Me._parent.OutsideTemperature.HeatWB)
+            If outsideEnthalpy <> 0 Then
+                .LowPressureSaturationEnthalpy = outsideEnthalpy - .SigmaDeltaE
                 '低圧飽和Ｅ（セーブ）*****************************************************************************************
                 .SaveLowPressureSaturationEnthalpy = .LowPressureSaturationEnthalpy
             End If
@@ -143,10 +143,10 @@ Partial Public Class PACHeatCalculation
             Dim maxCapacityRatioRateHz As Decimal = 0
 
             ' The rated-Hz ratio is recomputed only when this run's saved low-pressure
-            ' enthalpy is below the base2 one, and either way it is capped at Qi. wcnt here is
+            ' enthalpy is below the base2 one, and either way it is capped at Qi. outsideEnthalpy here is
             ' the outside-WB enthalpy from the ΣΔE step.
             If Me._resultBase2.SaveLowPressureSaturationEnthalpy > .SaveLowPressureSaturationEnthalpy Then
-                maxCapacityRatioRateHz = Capa_calc_miniVRF(wcnt, .SaveLowPressureSaturationEnthalpy, .SigmaDeltaE, Me._resultBase2.RefrigerantRatioCapacity) * Me._preCapacityRatioQi
+                maxCapacityRatioRateHz = Capa_calc_miniVRF(outsideEnthalpy, .SaveLowPressureSaturationEnthalpy, .SigmaDeltaE, Me._resultBase2.RefrigerantRatioCapacity) * Me._preCapacityRatioQi
             Else
                 maxCapacityRatioRateHz = Me._preCapacityRatioQi
             End If
