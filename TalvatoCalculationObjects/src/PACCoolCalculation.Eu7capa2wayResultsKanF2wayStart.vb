@@ -236,7 +236,7 @@ Partial Public Class PACCoolCalculation
             If .HighPressure > Me._parent.MaxPressure Then
                 .HighPressureSaturationTemperature = Formula_HighPressureSaturationTemperature(Me._parent.MaxPressure)
             End If
-            Dim resultHighPressureSaturationTemperature_1 As Decimal = .HighPressureSaturationTemperature
+            Dim checkHighPressureSaturationTemperature As Decimal = .HighPressureSaturationTemperature
 
             If tempHighPressureSaturationTemperature <> .HighPressureSaturationTemperature Then
                 .DeltaTc = .HighPressureSaturationTemperature - currentOutsideTempDB
@@ -301,7 +301,7 @@ Partial Public Class PACCoolCalculation
                                     .CompressionRatio)
 
             End If
-            If resultHighPressureSaturationTemperature_1 <> .HighPressureSaturationTemperature Then
+            If checkHighPressureSaturationTemperature <> .HighPressureSaturationTemperature Then
                 .DeltaTc = .HighPressureSaturationTemperature - currentOutsideTempDB
             End If
             If .DeltaTcDivideDeltaTe <> 0 Then
