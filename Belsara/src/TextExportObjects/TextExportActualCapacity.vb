@@ -727,12 +727,12 @@ Namespace TextExportObjects
                     ' unit's master. If that key has no per-unit result, the system-wide total
                     ' result supplies the rated and corrected capacities.
                     Dim st As New OutdoorUnit
-                    Dim lungCalc As Boolean
+                    Dim hasUnitResult As Boolean
                     st.Master = ts.SetOutdoorUnit
-                    ' lungCalc decides per unit whether values come from the unit's own result or
+                    ' hasUnitResult decides per unit whether values come from the unit's own result or
                     ' from TotalOutdoorUnitResult. The cooling and heating rows of one unit always
                     ' use the same source.
-                    lungCalc = r.OutdoorUnitCalcResults.ContainsKey(st.Key)
+                    hasUnitResult = r.OutdoorUnitCalcResults.ContainsKey(st.Key)
                     '定格
                     SetData(_row, CActualCapacityColumnKeys.室名_品番, st.Master.ModelName)
                     ' Only the set outdoor unit's row shows the capacity ratio. It has no drawing
@@ -742,7 +742,7 @@ Namespace TextExportObjects
                     For chr As CoolHeatKeys = CoolHeatKeys.冷房 To CoolHeatKeys.暖房
                         SetData(_row + chr, CActualCapacityColumnKeys.冷暖房, _root.TextManager.GetText(resourceKey1, TestResourceOffsetKeys.Spread, 11 + chr))
                         Dim result As Decimal
-                        If lungCalc Then
+                        If hasUnitResult Then
                             result = r.OutdoorUnitCalcResult(st.Key).RatedCapacity(chr)
                             SetData(_row + chr, CActualCapacityColumnKeys.定格能力, result.ToString(ConvertFormat("0.0")))
                         Else
@@ -755,7 +755,7 @@ Namespace TextExportObjects
                         SetData(_row + chr, CActualCapacityColumnKeys.空気条件による能力補正_空気条件, str)
 
                         '環境条件
-                        If lungCalc Then
+                        If hasUnitResult Then
                             result = r.OutdoorUnitCalcResult(st.Key).TempCapacity2(chr)
                             SetData(_row + chr, CActualCapacityColumnKeys.補正能力, result.ToString(ConvertFormat("0.00")))
                         Else
@@ -769,14 +769,14 @@ Namespace TextExportObjects
 
                 For Each unit As OutdoorUnit In ts.OutdoorUnits
                     If unit.Master Is Nothing Then Continue For
-                    Dim lungCalc As Boolean
-                    lungCalc = r.OutdoorUnitCalcResults.ContainsKey(unit.Key)
+                    Dim hasUnitResult As Boolean
+                    hasUnitResult = r.OutdoorUnitCalcResults.ContainsKey(unit.Key)
                     SetData(_row + 1, CActualCapacityColumnKeys.番号_図番, unit.DrawingNumber)
                     SetData(_row, CActualCapacityColumnKeys.室名_品番, unit.Master.ModelName)
                     For chr As CoolHeatKeys = CoolHeatKeys.冷房 To CoolHeatKeys.暖房
                         SetData(_row + chr, CActualCapacityColumnKeys.冷暖房, _root.TextManager.GetText(resourceKey1, TestResourceOffsetKeys.Spread, 11 + chr))
                         Dim result As Decimal
-                        If lungCalc Then
+                        If hasUnitResult Then
                             result = r.OutdoorUnitCalcResult(unit.Key).RatedCapacity(chr)
                             SetData(_row + chr, CActualCapacityColumnKeys.定格能力, result.ToString(ConvertFormat("0.0")))
                         Else
@@ -789,7 +789,7 @@ Namespace TextExportObjects
                         SetData(_row + chr, CActualCapacityColumnKeys.空気条件による能力補正_空気条件, str)
 
                         '空気条件による補正_補正能力
-                        If lungCalc Then
+                        If hasUnitResult Then
                             result = r.OutdoorUnitCalcResult(unit.Key).TempCapacity2(chr)
                             SetData(_row + chr, CActualCapacityColumnKeys.補正能力, result.ToString(ConvertFormat("0.00")))
                         Else
@@ -1083,9 +1083,9 @@ Namespace TextExportObjects
 
             Else
 
-                Dim lung As Boolean = False
+                Dim hasSetOutdoorUnit As Boolean = False
                 Dim r1 As Decimal 'Result1
-                ' When a set outdoor unit exists, lung becomes True. That unit's row then carries
+                ' When a set outdoor unit exists, hasSetOutdoorUnit becomes True. That unit's row then carries
                 ' the system-level values: elevation, equivalent length, air condition, the
                 ' temperature, length and defrost coefficients, and the corrected capacity. The
                 ' individual outdoor units that follow show only their rated capacity, so those
@@ -1097,7 +1097,7 @@ Namespace TextExportObjects
                     ' are used only for CycleKeys.Hz50; any other cycle uses the 60 Hz values.
                     coolCapacity = If(ts.Document.Properties.Cycle = CycleKeys.Hz50, ts.SetOutdoorUnit.Cool50Hz, ts.SetOutdoorUnit.Cool60Hz)
                     heatCapacity = If(ts.Document.Properties.Cycle = CycleKeys.Hz50, ts.SetOutdoorUnit.Hot50Hz, ts.SetOutdoorUnit.Hot60Hz)
-                    lung = True
+                    hasSetOutdoorUnit = True
                     SetData(_row + 1, DActualCapacityColumnKeys.室名_品番, ts.SetOutdoorUnit.ModelName)
 
                     r1 = r.SystemCalcResult.Elevation
@@ -1146,7 +1146,7 @@ Namespace TextExportObjects
                     ' Elevation and equivalent length are system-wide values. They are written on
                     ' each outdoor unit's row only when no set outdoor unit row already carries
                     ' them.
-                    If Not lung Then
+                    If Not hasSetOutdoorUnit Then
                         r1 = r.SystemCalcResult.Elevation
                         SetData(_row, DActualCapacityColumnKeys.配管相当長による能力補正_高低差, r1.ToString(ConvertFormat("0.0")))
 
@@ -1164,7 +1164,7 @@ Namespace TextExportObjects
                         ' Without a set outdoor unit, every outdoor unit row carries the
                         ' system-wide air condition and coefficients. With one, these columns stay
                         ' empty on the individual units.
-                        If Not lung Then
+                        If Not hasSetOutdoorUnit Then
                             str = If(chr = CoolHeatKeys.冷房, ts.Temperature.DB.Summer, ts.Temperature.DB.Winter).ToString(ConvertFormat("0.0")) & _root.TextManager.GetText(TextResourceKeys.度) & " "
                             str = str & If(chr = CoolHeatKeys.冷房, ts.Temperature.RH.Summer, ts.Temperature.RH.Winter).ToString(ConvertFormat("0")) & _root.TextManager.GetText(TextResourceKeys.Percent)
                             SetData(_row + chr, DActualCapacityColumnKeys.空気条件による能力補正_空気条件, str)
