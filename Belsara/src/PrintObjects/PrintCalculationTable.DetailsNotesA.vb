@@ -44,10 +44,10 @@ Partial Class PrintCalculationTable
         If _currentY + (_normalFontHeight + _normalFontTopSpace) * siDetailsCount > _drawArea.Bottom Then Return False
 
         'アンドアダ係数の場合
-        Dim mAandA As Boolean = True
-        ' With no OutdoorUnitDivision, mAandA stays True and the capacity columns are left blank.
+        Dim capacityCancelled As Boolean = True
+        ' With no OutdoorUnitDivision, capacityCancelled stays True and the capacity columns are left blank.
         If (ts.OutdoorUnitDivision IsNot Nothing) Then
-            mAandA = ts.OutdoorUnitDivision.ActualCapacityCancel
+            capacityCancelled = ts.OutdoorUnitDivision.ActualCapacityCancel
         End If
 
 
@@ -138,9 +138,9 @@ Partial Class PrintCalculationTable
 
                         tx = ""
 
-                        ' When mAandA is set, every column after 冷暖房 keeps an empty tx, so only
+                        ' When capacityCancelled is set, every column after 冷暖房 keeps an empty tx, so only
                         ' number, name and cooling/heating labels print.
-                        If mAandA And i > AColKeys.冷暖房 Then
+                        If capacityCancelled And i > AColKeys.冷暖房 Then
 
                         ElseIf i = AColKeys.番号_機番 Then
                             If cchi = CoolHeatKeys.冷房 Then

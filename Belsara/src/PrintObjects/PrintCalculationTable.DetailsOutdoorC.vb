@@ -61,7 +61,7 @@ Partial Friend Class PrintCalculationTable
         Dim iStart As Single = 0     '各室内機の表示前の開始位置
         Dim iMaxCount As Integer
         Dim rect As RectangleF
-        Dim distance As Double
+        Dim distributionRatio As Double
         Dim sf As StringFormat
         Dim Align As PrintDocumentBase.TextAlignKeys
         Dim resultOutput As Boolean
@@ -250,8 +250,8 @@ Partial Friend Class PrintCalculationTable
                                 Case CColKeys.室内機配分比率
                                     ' The distribution ratio is printed as a percentage, so 0.3456
                                     ' becomes 34.56.
-                                    distance = Convert.ToDouble(calc.IndoorUnitCalcResult(unit.Key).Haibunritu(ch)) * 100
-                                    sType = distance.ToString(ConvertFormat("0.00"))
+                                    distributionRatio = Convert.ToDouble(calc.IndoorUnitCalcResult(unit.Key).Haibunritu(ch)) * 100
+                                    sType = distributionRatio.ToString(ConvertFormat("0.00"))
                                     Align = TextAlignKeys.Right
                                 Case CColKeys.室内機補正能力
                                     sType = calc.IndoorUnitCalcResult(unit.Key).TempNouryoku3(ch).ToString(ConvertFormat("0.00"))
@@ -323,12 +323,12 @@ Partial Friend Class PrintCalculationTable
 
                 ' The total sums every indoor unit of the system, not just those on this page, so
                 ' it stays complete after a page break. With no indoor units it prints 0.00.
-                Dim label As Decimal = 0
+                Dim totalActualCapacity As Decimal = 0
                 For Each unit In ts.IndoorUnits
                     If unit.Master Is Nothing Then Continue For
-                    label += calc.IndoorUnitCalcResult(unit.Key).ActualCapacity_kw(ch)
+                    totalActualCapacity += calc.IndoorUnitCalcResult(unit.Key).ActualCapacity_kw(ch)
                 Next
-                sType = label.ToString(ConvertFormat("0.00"))
+                sType = totalActualCapacity.ToString(ConvertFormat("0.00"))
                 _textSize = g.MeasureString(sType, _normalFont)
                 If ch = CoolHeatKeys.冷房 Then
                     g.DrawString(sType, _normalFont, Brushes.Black, _colsC(CColKeys.実能力_kW).Right - (_textSize.Width) - _normalFontWidth / 2, _currentY + _normalFontTopSpace)
