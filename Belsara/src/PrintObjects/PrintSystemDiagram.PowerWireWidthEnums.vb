@@ -258,18 +258,18 @@ Partial Class PrintSystemDiagram
                     End Select
 
 
-                    Dim xjo As Double
-                    xjo = tbs.GetBottomConnectedTotalElectricCurrent(sw)
+                    Dim electricCurrent As Double
+                    electricCurrent = tbs.GetBottomConnectedTotalElectricCurrent(sw)
 
                     ' The 1.2 factor is applied first, and the 50 threshold is tested on that
                     ' result. For example, 20 A becomes 24 and then 30, while 45 A becomes 54 and
                     ' then 59.4.
-                    xjo = xjo * 1.2
+                    electricCurrent = electricCurrent * 1.2
 
-                    If xjo < 50 Then
-                        xjo = xjo * 1.25
+                    If electricCurrent < 50 Then
+                        electricCurrent = electricCurrent * 1.25
                     Else
-                        xjo = xjo * 1.1
+                        electricCurrent = electricCurrent * 1.1
                     End If
 
                     ' lenIndex runs 1..6 and is stored at Width(lenIndex - 1). The lengths must
@@ -342,9 +342,9 @@ Partial Class PrintSystemDiagram
                                     ' divided by 4000. For example, 30 A over 50 m single-phase
                                     ' gives 35.6*30*50/4000 = 13.35. If pwType is neither phase,
                                     ' Temp stays 0 and the smallest table entry is chosen.
-                                    Temp = 35.6 * xjo * lenVal / 4000
+                                    Temp = 35.6 * electricCurrent * lenVal / 4000
                                 Case PowerWireTypeKeys.三相
-                                    Temp = 30.8 * xjo * lenVal / 4000
+                                    Temp = 30.8 * electricCurrent * lenVal / 4000
                             End Select
                             '増加キリ上げ:
                             Dim wireWidth As Double = 0

@@ -160,8 +160,8 @@ Namespace PrintObjects
             ' line up under the text.
             Dim szIndex As SizeF = g.MeasureString(str, Me._normalFont)
             g.DrawString(str, Me._normalFont, Brushes.Black, columnInfos(ColumnKeys.系統名).Left + Me._normalFontWidth * 2.0!, Me._currentY)
-            For Each ling As String In errLines
-              g.DrawString(ling, Me._normalFont, Brushes.Black, columnInfos(ColumnKeys.系統名).Left + Me._normalFontWidth * 2.0! + szIndex.Width, Me._currentY)
+            For Each errLine As String In errLines
+              g.DrawString(errLine, Me._normalFont, Brushes.Black, columnInfos(ColumnKeys.系統名).Left + Me._normalFontWidth * 2.0! + szIndex.Width, Me._currentY)
               Me._currentY += Me._normalFontHeight
             Next
 
