@@ -102,7 +102,7 @@ Namespace DialogObjects
 
                     ' Set for each outdoor unit. It decides whether that unit's own result or the
                     ' outdoor total is shown.
-                    Dim outerUnlg As Boolean
+                    Dim hasUnitResult As Boolean
 
                     If ts.SetOutdoorUnit IsNot Nothing Then
 
@@ -115,7 +115,7 @@ Namespace DialogObjects
 
                         ' When this unit has no entry of its own in the results, the rated and
                         ' corrected capacity cells fall back to the system-wide outdoor totals.
-                        outerUnlg = result1.OutdoorUnitCalcResults.ContainsKey(ou.Key)
+                        hasUnitResult = result1.OutdoorUnitCalcResults.ContainsKey(ou.Key)
 
                         For col As EActualCapacityHeaderColumns = EActualCapacityHeaderColumns.番号_図番 To EActualCapacityHeaderColumns.実能力
                             Select Case col
@@ -183,7 +183,7 @@ Namespace DialogObjects
                                                 .Item(rowIndex + CInt(heatcoolrow), col) = _root.TextManager.GetText(TextResourceKeys.実能力計算結果確認, TestResourceOffsetKeys.Spread, 11 + CInt(heatcoolrow))
 
                                             Case EActualCapacityHeaderColumns.定格能力
-                                                If outerUnlg Then
+                                                If hasUnitResult Then
                                                     .Item(rowIndex + CInt(heatcoolrow), col) = result1.OutdoorUnitCalcResult(ou.Key).RatedCapacity(CType(heatcoolrow, CoolHeatKeys)).ToString(ConvertFormat("0.0"))
                                                 Else
                                                     .Item(rowIndex + CInt(heatcoolrow), col) = result1.TotalOutdoorUnitResult.RatedCapacity(CType(heatcoolrow, CoolHeatKeys)).ToString(ConvertFormat("0.0"))
@@ -200,7 +200,7 @@ Namespace DialogObjects
                                                 .Item(rowIndex + CInt(heatcoolrow), col) = standardAirWK
 
                                             Case EActualCapacityHeaderColumns.補正能力
-                                                If outerUnlg Then
+                                                If hasUnitResult Then
                                                     .Item(rowIndex + CInt(heatcoolrow), col) = result1.OutdoorUnitCalcResult(ou.Key).TempCapacity2(CType(heatcoolrow, CoolHeatKeys)).ToString(ConvertFormat("0.00"))
                                                 Else
                                                     .Item(rowIndex + CInt(heatcoolrow), col) = result1.TotalOutdoorUnitResult.TempCapacity2(CType(heatcoolrow, CoolHeatKeys)).ToString(ConvertFormat("0.00"))
@@ -241,7 +241,7 @@ Namespace DialogObjects
                         _count += 1
 
                         outdoorCount = ts.OutdoorUnits.Count
-                        outerUnlg = result1.OutdoorUnitCalcResults.ContainsKey(ou.Key)
+                        hasUnitResult = result1.OutdoorUnitCalcResults.ContainsKey(ou.Key)
 
                         For col As EActualCapacityHeaderColumns = EActualCapacityHeaderColumns.番号_図番 To EActualCapacityHeaderColumns.実能力
                             Select Case col
@@ -281,7 +281,7 @@ Namespace DialogObjects
                                                 .Item(rowIndex + CInt(heatcoolrow), col) = _root.TextManager.GetText(TextResourceKeys.実能力計算結果確認, TestResourceOffsetKeys.Spread, 11 + CInt(heatcoolrow))
 
                                             Case EActualCapacityHeaderColumns.定格能力
-                                                If outerUnlg Then
+                                                If hasUnitResult Then
                                                     .Item(rowIndex + CInt(heatcoolrow), col) = result1.OutdoorUnitCalcResult(ou.Key).RatedCapacity(CType(heatcoolrow, CoolHeatKeys)).ToString(ConvertFormat("0.0"))
                                                 Else
                                                     .Item(rowIndex + CInt(heatcoolrow), col) = result1.TotalOutdoorUnitResult.RatedCapacity(CType(heatcoolrow, CoolHeatKeys)).ToString(ConvertFormat("0.0"))
@@ -298,14 +298,14 @@ Namespace DialogObjects
                                                 .Item(rowIndex + CInt(heatcoolrow), col) = standardAirWK
 
                                             Case EActualCapacityHeaderColumns.補正能力
-                                                If outerUnlg Then
+                                                If hasUnitResult Then
                                                     .Item(rowIndex + CInt(heatcoolrow), col) = result1.OutdoorUnitCalcResult(ou.Key).TempCapacity2(CType(heatcoolrow, CoolHeatKeys)).ToString(ConvertFormat("0.00"))
                                                 Else
                                                     .Item(rowIndex + CInt(heatcoolrow), col) = result1.TotalOutdoorUnitResult.TempCapacity2(CType(heatcoolrow, CoolHeatKeys)).ToString(ConvertFormat("0.00"))
                                                 End If
 
                                             Case EActualCapacityHeaderColumns.仮定冷房能力
-                                                If outerUnlg Then
+                                                If hasUnitResult Then
                                                     ' The frost/defrost estimate is shown only when the
                                                     ' unit has its own result and its model text starts
                                                     ' with any single character followed by "-E".

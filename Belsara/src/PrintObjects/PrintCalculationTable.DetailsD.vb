@@ -150,9 +150,9 @@ Namespace PrintObjects
                     For i1 As Integer = 0 To ts.OutdoorUnits.Count - 1
                         ' An outdoor unit missing from OutdoorUnitCalcResults adds the combined
                         ' total estimation in place of a value of its own.
-                        Dim breakOutdoerKG As Boolean = cacResult.OutdoorUnitCalcResults.ContainsKey(ts.OutdoorUnits.ItemAt(i1).Key)
+                        Dim hasUnitResult As Boolean = cacResult.OutdoorUnitCalcResults.ContainsKey(ts.OutdoorUnits.ItemAt(i1).Key)
 
-                        If breakOutdoerKG Then
+                        If hasUnitResult Then
                             rowValue = cacResult.OutdoorUnitCalcResult(ts.OutdoorUnits.ItemAt(i1).Key).EstimationCapa_kw(CoolHeatKeys.冷房)
                         Else
                             rowValue = cacResult.TotalOutdoorUnitResult.EstimationCapa_kw(CoolHeatKeys.冷房)
@@ -180,9 +180,9 @@ Namespace PrintObjects
                     End If
                 Else
                     For i1 As Integer = 0 To ts.OutdoorUnits.Count - 1
-                        Dim breakOutdoerKG As Boolean = cacResult.OutdoorUnitCalcResults.ContainsKey(ts.OutdoorUnits.ItemAt(i1).Key)
+                        Dim hasUnitResult As Boolean = cacResult.OutdoorUnitCalcResults.ContainsKey(ts.OutdoorUnits.ItemAt(i1).Key)
 
-                        If breakOutdoerKG Then
+                        If hasUnitResult Then
                             rowValue = cacResult.OutdoorUnitCalcResult(ts.OutdoorUnits.ItemAt(i1).Key).EstimationCapa_kw(CoolHeatKeys.暖房)
                         Else
                             rowValue = cacResult.TotalOutdoorUnitResult.EstimationCapa_kw(CoolHeatKeys.暖房)
