@@ -140,9 +140,9 @@ Friend Class Option_Dialog
             Dim anItem As ListViewItem
             Dim aKey As SystemDiagramSectionKeys
             For aKey = SystemDiagramSectionKeys.冷媒配管_配管サイズ To SystemDiagramSectionKeys.Last
-                ' Text id is 20800 plus the key value minus 1, so a key of value 1 reads text
-                ' 20800 and value 5 reads 20804.
-                anItem = .Items.Add(_root.TextManager.GetText(20800 + CInt(aKey) - 1))
+                ' Text id is 画面_環境設定_系統図印刷項目 (20800) plus the key value minus 1, so a key
+                ' of value 1 reads text 20800 and value 5 reads 20804.
+                anItem = .Items.Add(_root.TextManager.GetText(TextResourceKeys.画面_環境設定_系統図印刷項目 + CInt(aKey) - 1))
                 ' RefrectionOptons casts this Tag back to SystemDiagramSectionKeys, so it must
                 ' stay a key.
                 anItem.Tag = aKey

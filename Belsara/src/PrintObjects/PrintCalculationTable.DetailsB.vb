@@ -384,7 +384,7 @@ Namespace PrintObjects
                                             End If
                                             alignment = TextAlignKeys.Left
                                         Case BColKeys.冷暖房
-                                            strTmp = Me._root.TextManager.GetText(CType(If(ch = CoolHeatKeys.冷房, 56023, 56024), TextResourceKeys))
+                                            strTmp = Me._root.TextManager.GetText(If(ch = CoolHeatKeys.冷房, TextResourceKeys.冷房, TextResourceKeys.暖房))
                                         Case BColKeys.定格能力
                                             strTmp = cacr.IndoorUnitCalcResult(inUnit.Key).RatedCapacity(ch).ToString(ConvertFormat(_kw_format))
                                             alignment = TextAlignKeys.Right

@@ -67,7 +67,7 @@ Namespace PrintObjects
 									align = TextAlignKeys.Left
 								End If
 							Case DColKeys.冷暖房
-								printText = _root.TextManager.GetText(CType(If(coolHeat = CoolHeatKeys.冷房, 56023, 56024), TextResourceKeys))
+								printText = _root.TextManager.GetText(If(coolHeat = CoolHeatKeys.冷房, TextResourceKeys.冷房, TextResourceKeys.暖房))
 							Case DColKeys.定格能力
 								If hasResult Then
 									printText = calc.OutdoorUnitCalcResult(ou.Key).RatedCapacity(coolHeat).ToString(ConvertFormat(ratedFormat))
