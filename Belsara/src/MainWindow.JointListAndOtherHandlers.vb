@@ -490,7 +490,7 @@ Partial Friend Class MainWindow
         viewTubingLengthMenuItem.Checked = Not viewTubingLengthMenuItem.Checked
 
         If Not _activeSystem Is Nothing Then
-            _activeSystem.SdoPage.Layers(102).Visible = viewTubingLengthMenuItem.Checked
+            _activeSystem.SdoPage.Layers(ReservedLayerKeys.TubingLength).Visible = viewTubingLengthMenuItem.Checked
 
             _activeSystem.SdoPage.Draw()
         End If

@@ -78,7 +78,7 @@ Namespace DialogObjects
                     ' 最後の罫線を記憶
                     If lv = 0 And s IsNot Nothing Then s.LastGridShape = l
                     With l
-                        .LayerKey = 255
+                        .LayerKey = Talvato.SpgGlobalModule.ReservedLayerKeys.Grid
                         .Closed = False
                         .LineColor = SpgDrawingConfig.PageCenterColor
                         .Vertexes.Clear()
@@ -109,7 +109,7 @@ Namespace DialogObjects
                         If sc = 0 Or (sc = 1 And p Mod 200 > 0) Then
                             l = CType(page.Shapes.Add(SdoShapeTypes.線分, shapeKey), SdoLineShape)
                             With l
-                                .LayerKey = 255
+                                .LayerKey = Talvato.SpgGlobalModule.ReservedLayerKeys.Grid
                                 .Closed = False
                                 .LineColor = If(sc = 0, SpgDrawingConfig.GridColor, SpgDrawingConfig.GridLightColor)
                                 .Vertexes.Clear()

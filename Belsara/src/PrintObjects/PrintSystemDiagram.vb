@@ -86,7 +86,7 @@ Namespace PrintObjects
             Me._sdoWrapper.InitializeSdoPage(sdoPage)
             sdoPage.Activate()
             'サイズ用のファンクションポイントを隠す
-            sdoPage.Layers(255).Visible = False
+            sdoPage.Layers(ReservedLayerKeys.Grid).Visible = False
 
             ' Function points are hidden on every layer, not only layer 255, so none of them
             ' appear on the printed diagram.
