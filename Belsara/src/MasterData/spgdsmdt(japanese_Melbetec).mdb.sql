@@ -769,7 +769,7 @@ INSERT INTO [Size Branch to Compound] ([TableKey], [Order], [Capacity], [GasPipe
 INSERT INTO [Size Branch to Compound] ([TableKey], [Order], [Capacity], [GasPipeSize], [LiquidPipeSize], [GasPipeSize3Way], [LiquidPipeSize3Way], [DischargePipeSize3Way]) VALUES (3, 6, 40.0, 28.58, 12.7, 0, 0, 0);
 INSERT INTO [Size Branch to Compound] ([TableKey], [Order], [Capacity], [GasPipeSize], [LiquidPipeSize], [GasPipeSize3Way], [LiquidPipeSize3Way], [DischargePipeSize3Way]) VALUES (3, 7, 56.0, 31.75, 15.88, 0, 0, 0);
 
--- Power wire widths for 10, 20, 25, 30, 50 and 80 m (PrintSystemDiagram.9, 電源配線こう長による太さ):
+-- Power wire widths for 10, 20, 25, 30, 50 and 80 m (PrintSystemDiagram.PowerWireWidthEnums, 電源配線こう長による太さ):
 -- OutdoorUnit PowerSourceWidth1..6, IndoorUnit In1..4Length1..6 and, in the E形 rows below (the only rows
 -- the print reads), OutLength1..6 and InLength1..6; each by the print code's own voltage-drop rule for the
 -- current fed, never under the row's minimum width.
