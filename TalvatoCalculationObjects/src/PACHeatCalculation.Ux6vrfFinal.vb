@@ -435,10 +435,9 @@ Partial Public Class PACHeatCalculation
             Case 54
                 coefficient = 0.98D
             Case Else
-                ' Totals not listed here (odd values, below 8, above 54) give 0. A coefficient of
-                ' 0 makes the corrected capacity zero in the 0 to 2 band and half the capacity
-                ' ratio in the half bands.
-                coefficient = 0
+                ' Totals not listed here (odd values, below 8, above 54) give 1, which leaves the
+                ' capacity ratio uncorrected in every band.
+                coefficient = 1
         End Select
         Return coefficient
     End Function

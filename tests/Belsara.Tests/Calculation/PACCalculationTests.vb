@@ -104,6 +104,26 @@ Public Class PACCalculationTests
         Assert.InRange(ratios(1), ratios(0), ratios(2))
     End Sub
 
+    ''' <summary>
+    ''' Ux6vrf heating between -2.5 and 4 °C outside WB takes a low-temperature coefficient listed
+    ''' by total horsepower; a total past the list (4 × 14 = 56 HP) stays uncorrected.
+    ''' </summary>
+    <Theory>
+    <InlineData(1)>
+    <InlineData(3)>
+    Public Sub StartCalculation_Ux6vrfHeatingUnlistedHorsePower_IsUncorrected(outHeatWB As Integer)
+        Dim calc = NewCalculation(PACCalculationModeKeys.Ux6vrf, 100, 35, outHeatWB, 19, 20)
+        calc.OutdoorUnits.Clear()
+        For i = 1 To 4
+            calc.AddOutdoorUnit(NewUnit(14))
+        Next
+
+        Assert.True(calc.StartCalculation())
+
+        Dim cop = calc.WholeOutdoorUnits.HeatRatedCapacity * calc.HeatCapacityRatio / (calc.Heat.ResultBase1.OutsideInput * calc.HeatInputRatio)
+        Assert.Equal(Math.Round(cop, 6), Math.Round(calc.HeatCOP, 6))
+    End Sub
+
     <Fact>
     Public Sub StartCalculation_A2WHeatingAt7WB_IsNotTheRatedPoint()
         ' 7 °C is the rated outside dry bulb, not the rated wet bulb: full load needs less input.
