@@ -757,13 +757,9 @@ Public Class PACCalculation
 
                 If reviceValue > subCalc.Cool.ResultFinal.CapacityRatio Then
                     _cool.ResultFinal.InputRatio = subCalc._cool.ResultFinal.InputRatio
-                    ' COP is computed before CapacityRatio is overwritten on the next step. It
-                    ' therefore combines this run's capacity ratio with the reference run's
-                    ' input ratio.
+                    _cool.ResultFinal.CapacityRatio = subCalc._cool.ResultFinal.CapacityRatio
                     _cool.ResultFinal.COP = (WholeOutdoorUnits.CoolRatedCapacity * _cool.ResultFinal.CapacityRatio) _
                         / (_cool.ResultBase1.OutsideInput * _cool.ResultFinal.InputRatio)
-
-                    _cool.ResultFinal.CapacityRatio = subCalc._cool.ResultFinal.CapacityRatio
 
                     _cool.Result_CapacityRatio = _cool.ResultFinal.CapacityRatio
                     _cool.Result_InputRatio = _cool.ResultFinal.InputRatio
@@ -786,7 +782,7 @@ Public Class PACCalculation
                 reviceValue = _heat.ResultFinal.CapacityRatio * _heatCapacityRatioIndoorAndOutdoorUnits / 100
                 If reviceValue > subCalc.Heat.ResultFinal.CapacityRatio Then
 
-                    ' Unlike the cooling branch, CapacityRatio is replaced before COP is
+                    ' As in the cooling branch, CapacityRatio is replaced before COP is
                     ' computed. Here COP uses the reference run's capacity ratio.
                     _heat.ResultFinal.InputRatio = subCalc._heat.ResultFinal.InputRatio
                     _heat.ResultFinal.CapacityRatio = subCalc._heat.ResultFinal.CapacityRatio

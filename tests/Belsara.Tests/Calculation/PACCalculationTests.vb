@@ -250,6 +250,7 @@ Public Class PACCalculationTests
         Assert.Equal(1.05D, Math.Round(calc.CoolCapacityRatio, 4))
         Assert.Equal(reference.CoolCapacityRatio, calc.CoolCapacityRatio)
         Assert.Equal(reference.CoolInputRatio, calc.CoolInputRatio)
+        Assert.Equal(reference.CoolCOP, calc.CoolCOP)
         Assert.Equal(reference.HeatInputRatio, calc.HeatInputRatio)
         Assert.Equal(17D, calc.InsideTemperature.CoolWB)
         Assert.Equal(22D, calc.InsideTemperature.HeatDB)
