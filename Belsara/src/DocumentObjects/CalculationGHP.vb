@@ -153,12 +153,12 @@ Namespace DocumentObjects
         End Function
 
         ''' <summary>
-        ''' Returns outdoor capacity as a percentage of indoor capacity, e.g. 56 / 50 * 100 =
-        ''' 112.00. Zero indoor capacity gives 0.
+        ''' Returns outdoor capacity over indoor capacity as a factor, e.g. 56 / 50 = 1.12. Zero
+        ''' indoor capacity gives 0.
         ''' </summary>
         Public Function Calc_2() As Double
             If mParam.IN_CAP <> 0 Then
-                Calc_2 = Math.Round(mParam.OUT_CAP / mParam.IN_CAP * 100.0#, 2, MidpointRounding.AwayFromZero)    ''暖房では元々100以上により1.00以上ですが。逆にした方が良いかの仕様待ち
+                Calc_2 = Math.Round(mParam.OUT_CAP / mParam.IN_CAP, 2, MidpointRounding.AwayFromZero)    ''暖房では元々100以上により1.00以上ですが。逆にした方が良いかの仕様待ち
             Else
                 Calc_2 = 0
             End If

@@ -234,6 +234,35 @@ Namespace DocumentTests
             Next
         End Sub
 
+        ''' <summary>GH-P450T1 in cooling (45 kW) against 50 kW of indoor units, as CalculateGHP sets it.</summary>
+        Private Shared Function GasCoolingParameters() As GHP_CalcParameterType
+            Dim p As GHP_CalcParameterType = Nothing
+            p.OUT_CAP = 45
+            p.IN_CAP = 50
+            p.OUT_CAP_TRUE = p.OUT_CAP * 1000
+            p.IN_CAP_TRUE = p.IN_CAP * 1000
+            p.OUT_TEMP = 35
+            p.IN_TEMP = 19
+            p.UNTEN_MODE = CalcUntenModeEnum.gcum冷房
+            p.CalcPatternKey = CalcPatternKeys.能力計算DLL
+            p.GHPIndoorCoefPattern = True
+            p.PIPE_LEN_L = 50
+            p.PipeCalcPatternID = 1
+            Return p
+        End Function
+
+        <Fact>
+        Public Sub GasCombinedFactorMultipliesTheIndoorOutdoorRatioAsAFactor()
+            Dim ghp As New CalculationGHP()
+            ghp.SetParameter(GasCoolingParameters())
+            ghp.CalcMain()
+
+            ' 45 / 50 kW gives 0.90, not 90.
+            Assert.Equal(0.9, ghp.ShitunaigaiHoseiKeisuu)
+            Assert.True(ghp.OndoHoseiKeisuu > 0)
+            Assert.Equal(Math.Round(ghp.OndoHoseiKeisuu * 0.9 * ghp.SoutoutyouHoseiKeisuu, 2, MidpointRounding.AwayFromZero), ghp.HoseiKeisuu)
+        End Sub
+
         <Fact>
         Public Sub SavedDocumentOpensToTheSameSystems()
             Dim doc As Document = _host.NewSampleDocument()
