@@ -22,7 +22,9 @@ Namespace DocumentObjects
 
         Private _cn As OleDbConnection = Nothing
         ''' <summary>
-        ''' Records that this instance opened the connection itself rather than receiving it.
+        ''' Records that this instance opened the connection itself rather than receiving it. Such
+        ''' a connection is closed once the hot capacity table is read; the later queries' adapters
+        ''' open it for each fill.
         ''' </summary>
         Private _cn_open_myself As Boolean = False
         Private _hotCapaTables As SortedDictionary(Of Double, HotCapaTable) = Nothing
@@ -46,6 +48,7 @@ Namespace DocumentObjects
                 ReDim mX(i).dval(21)
             Next i
             ReadHotCapaTable()
+            If _cn_open_myself Then _cn.Close()
         End Sub
 
         ''' <summary>

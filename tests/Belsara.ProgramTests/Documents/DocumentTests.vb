@@ -264,6 +264,28 @@ Namespace DocumentTests
         End Sub
 
         <Fact>
+        Public Sub GasCalculationClosesOnlyTheConnectionItOpenedItself()
+            Dim field As Reflection.FieldInfo = GetType(CalculationGHP).GetField("_cn", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            Dim ghp As New CalculationGHP()
+            Assert.Equal(ConnectionState.Closed, field.GetValue(ghp).State)
+            ' The tables are still read, each query opening the connection for itself.
+            ghp.SetParameter(GasCoolingParameters())
+            ghp.CalcMain()
+            Assert.True(ghp.OndoHoseiKeisuu > 0)
+            Assert.Equal(ConnectionState.Closed, field.GetValue(ghp).State)
+
+            ' A connection passed in stays as the caller left it.
+            Dim cn = FixedDatas.GetMasterDatabaseConnection()
+            cn.Open()
+            Try
+                Dim given As New CalculationGHP(cn)
+                Assert.Equal(ConnectionState.Open, cn.State)
+            Finally
+                cn.Close()
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub SavedDocumentOpensToTheSameSystems()
             Dim doc As Document = _host.NewSampleDocument()
             Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "Belsara.ProgramTests." & Guid.NewGuid().ToString("N") & Document.DefaultFileExtension)
