@@ -135,13 +135,16 @@ Namespace DocumentObjects
         Private Function GetTopConnected6point35LiquidPipeTube(ByVal current As Object) As Tube
             Dim result As Tube = Nothing
             ' Only tubes and headers are followed, each through its first inlet. Indoor units,
-            ' branch pipes and any unlisted type end the walk.
+            ' branch pipes and any unlisted type end the walk. The topmost tube whose renewal
+            ' liquid size is the text "6.35" is returned, or Nothing when there is none.
             Select Case GetObjectType(current)
                 Case ObjectTypeKeys.室内機  '室内機の場合
                 Case ObjectTypeKeys.配管    '配管の場合
                     Dim currentTube As Tube = DirectCast(current, Tube)
                     Dim inTube As Tube = Nothing
+                    If currentTube.RenewalLiquidPipe IsNot Nothing AndAlso currentTube.RenewalLiquidPipe = "6.35" Then result = currentTube
                     If currentTube.InItems.Count > 0 Then inTube = Me.GetTopConnected6point35LiquidPipeTube(currentTube.InItems(0))
+                    If inTube IsNot Nothing Then result = inTube
 
                 Case ObjectTypeKeys.分岐菅  '分岐菅の場合
                 Case ObjectTypeKeys.ヘッダー    'ヘッダーの場合
