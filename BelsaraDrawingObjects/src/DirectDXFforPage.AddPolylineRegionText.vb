@@ -412,7 +412,7 @@ Partial Public Class DirectDXFforPage
         End While
         directDXFAddDatas.DirectDXF.Items.ValueAdd(1, strText)
 
-        directDXFAddDatas.DirectDXF.Items.ValueAdd(7, dirextDXFStyleType.VerticalName)
+        directDXFAddDatas.DirectDXF.Items.ValueAdd(7, If(cTextObj.TextOrientation = SdoTextOrientationTypes.Horizontal, dirextDXFStyleType.HorizontalName, dirextDXFStyleType.VerticalName))
         directDXFAddDatas.DirectDXF.Items.ValueAdd(50, shape.Angle.ToString(_cultureInfo))
         ' Group 44 sets the line spacing factor to 0.9 of the normal spacing.
         directDXFAddDatas.DirectDXF.Items.ValueAdd(44, "0.9")

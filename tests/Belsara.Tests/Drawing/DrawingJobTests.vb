@@ -258,6 +258,34 @@ Namespace DrawingLibrary
         End Sub
 
         <Fact>
+        Public Sub HorizontalTextOfTwoLinesExportsWithTheHorizontalStyle()
+            Dim template As String = FindRepoFile("Belsara/src/MasterData/ACLT2000.dxf")
+            Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "mtext_style_" & Guid.NewGuid().ToString("N") & ".dxf")
+            Try
+                Using root As New SdoRoot
+                    Dim page As SdoPage = NewPage(root)
+                    page.Shapes.AddText(10, 10, "A" & vbCrLf & "B")
+                    Dim stream As New DirectDXFStream
+                    stream.LoadFile(template)
+                    Call New DirectDXFforPage(page).Append(stream, exportFile)
+                    Assert.True(stream.SaveFile(exportFile))
+                    stream.Dispose()
+
+                    ' The group 7 pair after the MTEXT entity names its text style.
+                    Dim lines As String() = IO.File.ReadAllLines(exportFile).Select(Function(l) l.Trim()).ToArray()
+                    Dim start As Integer = Array.IndexOf(lines, "MTEXT")
+                    Dim i As Integer = start + 1
+                    While lines(i) <> "7"
+                        i += 2
+                    End While
+                    Assert.StartsWith("APPEND_STYLE_HORIZONTAL", lines(i + 1))
+                End Using
+            Finally
+                If IO.File.Exists(exportFile) Then IO.File.Delete(exportFile)
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub JwwDrawingLoadsItsLineAndCircle()
             Dim jwwFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "h2_import_" & Guid.NewGuid().ToString("N") & ".jww")
             Try
