@@ -119,8 +119,8 @@ Public Class SdoGraphics
         'Graphics作成
         _graphics = Graphics.FromImage(_image)
         _graphicsNew = True
-        ' The scales are not recomputed here; they change only when ViewWorldWidth or
-        ' ViewWorldHeight is set to a value different from the current one.
+        ' The scales are not recomputed here; they follow the new size when ViewWorldWidth
+        ' or ViewWorldHeight is next set, even to the same value.
         _graphicsSize = size
         _viewAreaOptimize = True
         '初期設定
@@ -301,9 +301,9 @@ Public Class SdoGraphics
             Return _viewWorldWidth
         End Get
         Set(ByVal value As Double)
-            ' Because of this early return, setting the same width again after Allocate
-            ' changed the pixel size does not refresh the scale.
-            If value = _viewWorldWidth Then Return
+            ' Returns early only while the scale still matches the pixel size, so setting the
+            ' same width again after Allocate changed the pixel size refreshes the scale.
+            If value = _viewWorldWidth AndAlso _viewWorldPerDeviceX = _graphicsSize.Width / value Then Return
             _viewWorldWidth = value
             _graphics.RenderingOrigin = GetDevicePoint(0, 0)
             ' Double division, so a zero width gives an infinite scale instead of an
@@ -321,7 +321,7 @@ Public Class SdoGraphics
             Return _viewWorldHeight
         End Get
         Set(ByVal value As Double)
-            If value = _viewWorldHeight Then Return
+            If value = _viewWorldHeight AndAlso _viewWorldPerDeviceY = -(_graphicsSize.Height / value) Then Return
             _viewWorldHeight = value
             _graphics.RenderingOrigin = GetDevicePoint(0, 0)
             ' Negated so a larger world Y lands higher on screen; 600 / 150 gives -4.

@@ -213,6 +213,18 @@ Namespace DrawingLibrary
         End Sub
 
         <Fact>
+        Public Sub SameViewAfterReallocationScalesToTheNewPixelSize()
+            Using g As New SdoGraphics(New Size(800, 600))
+                g.ViewWorldSize = New SdoSize(200, 150)
+                g.Allocate(New Size(400, 300))
+                g.ViewWorldSize = New SdoSize(200, 150)
+                ' The far corner of the view lands on the far corner of the smaller bitmap.
+                Assert.Equal(New Point(400, 300), g.GetDevicePoint(200, -150))
+                Assert.Equal(New Point(400, 300), g.GetDevicePoint(g.GetWorldPoint(400, 300)))
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub PageExportedToDxfReadsBackItsEntities()
             Dim template As String = FindRepoFile("Belsara/src/MasterData/ACLT2000.dxf")
             Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "h2_export_" & Guid.NewGuid().ToString("N") & ".dxf")
