@@ -117,6 +117,8 @@ Namespace FixedDataObjects
             Capacity2 = Talvato.SpgGlobalModule.ReadDBDouble(dr, "Capacity2")
             MaxGasPipeSize = Talvato.SpgGlobalModule.ReadDBDouble(dr, "MaxGasPipeSize")
             GenerationNumber = CInt(dr("GenerationNumber"))
+            _RefID1 = Talvato.SpgGlobalModule.ReadDBInteger(dr, "ReferKey1")
+            _RefID2 = Talvato.SpgGlobalModule.ReadDBInteger(dr, "ReferKey2")
 
         End Sub
 

@@ -353,6 +353,7 @@ INSERT INTO [Tubing Size] ([Key], [Order], [Mark], [TubeType], [GasPipeSize], [L
 
 -- SetBranchSize (TubingSystem.ChargeAndBranchSize) takes the first row of the division's group whose Capacity and
 -- MaxGasPipeSize hold the branch; InOut 0 fits branches on either side.
+-- ReferKey1 and ReferKey2 are the Keys of the two parts of a set (FixedBranch.SetBranches); no row here is a set.
 CREATE TABLE [Branch] (
   [Key] LONG NOT NULL DEFAULT 0,
   [ModelName] TEXT NOT NULL DEFAULT '',
@@ -368,7 +369,9 @@ CREATE TABLE [Branch] (
   [Capacity] DOUBLE,
   [Capacity2] DOUBLE,
   [MaxGasPipeSize] DOUBLE,
-  [GenerationNumber] LONG NOT NULL DEFAULT 0
+  [GenerationNumber] LONG NOT NULL DEFAULT 0,
+  [ReferKey1] LONG,
+  [ReferKey2] LONG
 );
 INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (1, 'CMY-Y102S-G2', 1, 1, '分岐管', 1, 0, 20.0, 20.0, 0, 19.05, 1);
 INSERT INTO [Branch] ([Key], [ModelName], [GroupKey], [Order], [DivisionName], [EnergyTypeBitFlg], [InOut], [MaxCapacity], [Capacity], [Capacity2], [MaxGasPipeSize], [GenerationNumber]) VALUES (2, 'CMY-Y102L-G2', 1, 2, '分岐管', 1, 0, 35.0, 35.0, 0, 28.58, 1);

@@ -68,6 +68,30 @@ Namespace FoundationTests
             Assert.Equal("標準リモコン", FixedDatas.RemoteControllers(CInt(RemoteControllerKeys.標準リモコン).ToString))
         End Sub
 
+        <Fact>
+        Public Sub BranchSetHoldsTheTwoPartsItsRowNames()
+            ' A copy of the master database with a set row 23 that names twin branch 21 as both of its parts.
+            Dim copy As String = IO.Path.GetTempFileName()
+            IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MasterData", MaterDatabaseFileName), copy, True)
+            Using sq As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & copy)
+                sq.Open()
+                Using cm As New Mono.Data.Sqlite.SqliteCommand("INSERT INTO [Branch] ([Key], [ReferKey1], [ReferKey2]) VALUES (23, 21, 21)", sq)
+                    cm.ExecuteNonQuery()
+                End Using
+            End Using
+            Dim cn = GetMasterDatabaseConnection()
+            cn.ConnectionString = "Provider=" & ProviderName & ";Data Source=" & copy & ";"
+            cn.Open()
+            Dim branches As New FixedBranches(cn)
+            cn.Close()
+            IO.File.Delete(copy)
+            Dim parts As ArrayList = branches(23).SetBranches
+            Assert.Equal(2, parts.Count)
+            Assert.Same(branches(21), parts(0))
+            Assert.Same(branches(21), parts(1))
+            Assert.Empty(branches(21).SetBranches)
+        End Sub
+
     End Class
 
     ''' <summary>Rules of the shared module's functions and small types.</summary>
