@@ -179,7 +179,7 @@ Friend Class ObjectRelationManager
 	''' 新規キー発行（キープールの中で一番若い空いているキー番号を
 	''' 取得します）
 	''' </summary>
-	''' <returns>0:キーがいっぱい、または取得失敗／キー番号</returns>
+	''' <returns>キー番号（キーがいっぱいのときは InvalidOperationException）</returns>
 	Public Function GenerateFreeKey() As Integer
 		' Scans from 0, so the lowest free key is taken first. For example, with 0, 1 and 3 in
 		' use, 2 is returned.
@@ -189,6 +189,7 @@ Friend Class ObjectRelationManager
 				Return i
 			End If
 		Next i
+		Throw New InvalidOperationException("空いているキーがありません。")
 	End Function
 
 	''' <summary>

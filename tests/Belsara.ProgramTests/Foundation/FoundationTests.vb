@@ -94,6 +94,21 @@ Namespace FoundationTests
 
     End Class
 
+    ''' <summary>The key pool of a system's connection graph.</summary>
+    <Collection("Program")>
+    Public Class ObjectRelationTests
+
+        <Fact>
+        Public Sub FullKeyPoolRefusesANewItem()
+            Dim orm As New ObjectRelationManager(DocumentTests.ProgramHost.Instance, Nothing)
+            For i As Integer = 0 To 499
+                Assert.Equal(i, orm.Add(Nothing).Key)
+            Next
+            Assert.Throws(Of InvalidOperationException)(Function() orm.Add(Nothing))
+        End Sub
+
+    End Class
+
     ''' <summary>Rules of the shared module's functions and small types.</summary>
     Public Class SpgGlobalModuleTests
 
