@@ -34,6 +34,14 @@ Namespace FoundationTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub ReducerModeMessageIsTheReducersOnly()
+            Using tm As New TextManager(LanguageKeys.Japanese_Lorvolin)
+                Assert.Equal("レデューサーは冷媒配管の上に配置してください。", tm.GetText(TextResourceKeys.モード_レデューサー, TestResourceOffsetKeys.Message))
+                Assert.Equal("", tm.GetText(TextResourceKeys.モード_スケジュールタイマ, TestResourceOffsetKeys.Message))
+            End Using
+        End Sub
+
     End Class
 
     ''' <summary>The master database as FixedDatas.Load reads it, and one lookup of each kind the jobs use.</summary>
