@@ -103,7 +103,10 @@ Namespace PrintObjects
         'リストに存在しない
         If (ts.SetOutdoorUnit IsNot Nothing And _OutdoorIndex = 0) Then
           '出力すべき行数チェック
-          If _currentY + _normalFontHeight * (9 + 0) > _drawArea.Bottom Then
+          ' The set unit's row (two lines and two top spaces) goes on this page only with the eight
+          ' rows under it that the first outdoor unit needs; left alone at the page end it would
+          ' be printed again on the next page, as _OutdoorIndex is still 0 there.
+          If _currentY + _normalFontHeight * (2 + 8) + _normalFontTopSpace * 2 > _drawArea.Bottom Then
             printContinue = False
           Else
 

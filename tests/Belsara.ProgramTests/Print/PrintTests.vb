@@ -243,6 +243,86 @@ Namespace PrintTests
             Assert.Equal(1, PreviewPages(New PrintCalculationTable(ProgramHost.Instance)))
         End Sub
 
+        ''' <summary>
+        ''' A new document whose system prints in the hybrid GHP layout (E) of the calculation
+        ''' table: GH-P450T1 (master 21) and one indoor unit (master 14) on a 10 m tube, with the
+        ''' unit's division put in the hybrid group, off the new layout, and its master text starting
+        ''' with one character and "-E"; restore puts both masters back.
+        ''' </summary>
+        Private Shared Function HybridSystem(ByRef restore As Action) As TubingSystem
+            Dim host As ProgramHost = ProgramHost.Instance
+            Dim ts As TubingSystem = host.NewDocument().ActiveSystem
+            Dim master As FixedDataObjects.FixedOutdoorUnit = FixedDataObjects.FixedDatas.OutdoorUnits(21)
+            Dim group As OutdoorUnitGroupKeys = master.Division.GroupKey
+            Dim layout As ActualCapacityLayoutKeys = master.Division.ActualCapacityLayoutKey
+            Dim text As String = master.Text
+            master.Division.GroupKey = OutdoorUnitGroupKeys.GHP_EP_ハイブリッドシステム
+            master.Division.ActualCapacityLayoutKey = ActualCapacityLayoutKeys.旧レイアウト
+            master.Text = "G-E450"
+            restore = Sub()
+                          master.Division.GroupKey = group
+                          master.Division.ActualCapacityLayoutKey = layout
+                          master.Text = text
+                          host.NewDocument()
+                      End Sub
+            host.AddOutdoorUnit(ts, 21, 300, 700)
+            host.AddIndoorUnit(ts, 14, 300, 300)
+            Dim tube As Tube = host.AddTube(ts, 300, 700, 300, 300)
+            host.AfterEdit()
+            tube.Length = 10
+            Return ts
+        End Function
+
+        Private Shared Function Field(ByVal report As PrintCalculationTable, ByVal name As String) As Object
+            Return GetType(PrintCalculationTable).GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(report)
+        End Function
+
+        Private Shared Sub SetField(ByVal report As PrintCalculationTable, ByVal name As String, ByVal value As Object)
+            GetType(PrintCalculationTable).GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(report, value)
+        End Sub
+
+        ''' <summary>
+        ''' Draws the hybrid block of ts on g with its top at y, as a page of the report does (in
+        ''' the draw area and row heights of the report's last page), and returns how far it took
+        ''' the table down.
+        ''' </summary>
+        Private Shared Function HybridBlock(ByVal report As PrintCalculationTable, ByVal ts As TubingSystem, ByVal g As Drawing.Graphics, ByVal y As Single) As Single
+            SetField(report, "_currentY", y)
+            SetField(report, "_currentTableTopLine", y)
+            Dim area As Drawing.Rectangle = Drawing.Rectangle.Round(CType(Field(report, "_drawArea"), Drawing.RectangleF))
+            Dim e As New PrintPageEventArgs(g, area, area, report.PrintDocument.DefaultPageSettings)
+            GetType(PrintCalculationTable).GetMethod("SetActualCapacityOfIndoorAndOutdoorUnitsDetails_E", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(report, New Object() {e, ts})
+            Return CSng(Field(report, "_currentY")) - y
+        End Function
+
+        ''' <summary>
+        ''' The hybrid layout prints a system's set outdoor unit once: where a page has room for
+        ''' the set unit's row but not for the first outdoor unit's under it, the block goes whole
+        ''' to the next page, so its rows over the two pages take the height of one page's.
+        ''' </summary>
+        <Fact>
+        Public Sub HybridCalculationTablePrintsTheSetOutdoorUnitOnce()
+            Dim restore As Action = Nothing
+            Dim ts As TubingSystem = HybridSystem(restore)
+            Try
+                ts.SetOutdoorUnit = FixedDataObjects.FixedDatas.OutdoorUnits(22)
+                Dim report As New PrintCalculationTable(ProgramHost.Instance)
+                Assert.Equal(1, PreviewPages(report))
+                Dim area As Drawing.RectangleF = CType(Field(report, "_drawArea"), Drawing.RectangleF)
+                Dim rowHeight As Single = CSng(Field(report, "_normalFontHeight"))
+                Using page As New Drawing.Bitmap(CInt(area.Right) + 1, CInt(area.Bottom) + 1), g As Drawing.Graphics = Drawing.Graphics.FromImage(page)
+                    Dim onePage As Single = HybridBlock(report, ts, g, area.Top)
+                    SetField(report, "_OutdoorIndex", 0)
+                    SetField(report, "_IndoorIndex", 0)
+                    Dim pageEnd As Single = HybridBlock(report, ts, g, area.Bottom - rowHeight * 9.5F)
+                    Dim nextPage As Single = HybridBlock(report, ts, g, area.Top)
+                    Assert.Equal(onePage, pageEnd + nextPage, 3)
+                End Using
+            Finally
+                restore()
+            End Try
+        End Sub
+
         <Fact>
         Public Sub ErrorListPrintsItsPage()
             TwoSystemDocument()
