@@ -248,7 +248,7 @@ Namespace PrintObjects
                     Case EColKeys.配管相当長_相当長
                       'エラーでない場合に値が出力される。
                       If (ehKey = CoolHeatKeys.冷房) Then
-                        s = calcResult.IndoorUnitCalcResult(targetIndoorUnit.Key).Length(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
+                        s = calcResult.IndoorUnitCalcResult(targetIndoorUnit.Key).EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
                       End If
 
                     Case EColKeys.配管相当長_補正係数

@@ -323,6 +323,51 @@ Namespace PrintTests
             End Try
         End Sub
 
+        ''' <summary>
+        ''' The hybrid layout's equivalent-length column shows an indoor unit's equivalent length
+        ''' (10 m × 1.2 = 12.0), not its real length: the cell's pixels are those of the equivalent
+        ''' length drawn where the column centres its text.
+        ''' </summary>
+        <Fact>
+        Public Sub HybridCalculationTablePrintsTheIndoorUnitsEquivalentLength()
+            Dim restore As Action = Nothing
+            Dim ts As TubingSystem = HybridSystem(restore)
+            Try
+                ts.MeasureCoefficient = 1.2
+                Dim calc As CalculationActualCapacity = ts.Calculation(CalculatingExceptionMode.None, EnergyTypes.All, ts.Calculation(CalculatingExceptionMode.ハイブリッド, EnergyTypes.PAC, Nothing))
+                Dim result As IndoorUnitCalcResult = calc.IndoorUnitCalcResult(ts.IndoorUnits.ItemAt(0).Key)
+                Assert.NotEqual(result.Length(CoolHeatKeys.冷房), result.EquivLength(CoolHeatKeys.冷房))
+                Dim expected As String = result.EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
+
+                Dim report As New PrintCalculationTable(ProgramHost.Instance)
+                Assert.Equal(1, PreviewPages(report))
+                Dim area As Drawing.RectangleF = CType(Field(report, "_drawArea"), Drawing.RectangleF)
+                Dim h As Single = CSng(Field(report, "_normalFontHeight"))
+                Dim space As Single = CSng(Field(report, "_normalFontTopSpace"))
+                Dim font As Drawing.Font = CType(GetType(PrintDocumentBase).GetField("_normalFont", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(report), Drawing.Font)
+                Dim keyType As Type = GetType(PrintCalculationTable).GetNestedType("EColKeys", BindingFlags.NonPublic)
+                Dim col As Object = CType(Field(report, "_colsE"), IDictionary)(System.Enum.Parse(keyType, "配管相当長_相当長"))
+                Dim left As Single = CSng(col.GetType().GetField("Left").GetValue(col))
+                Dim right As Single = CSng(col.GetType().GetField("Right").GetValue(col))
+                Dim center As Single = CSng(col.GetType().GetField("Center").GetValue(col))
+                ' The indoor unit's row lies under the outdoor unit's row (two lines and two top
+                ' spaces) and the separator's top space.
+                Dim rowTop As Single = area.Top + h * 2 + space * 3
+                Using printed As New Drawing.Bitmap(CInt(area.Right) + 1, CInt(area.Bottom) + 1), g As Drawing.Graphics = Drawing.Graphics.FromImage(printed),
+                      drawn As New Drawing.Bitmap(printed.Width, printed.Height), g2 As Drawing.Graphics = Drawing.Graphics.FromImage(drawn)
+                    HybridBlock(report, ts, g, area.Top)
+                    g2.DrawString(expected, font, Drawing.Brushes.Black, center - g2.MeasureString(expected, font).Width / 2, rowTop + space)
+                    For x As Integer = CInt(left) + 2 To CInt(right) - 2
+                        For y As Integer = CInt(rowTop) + 2 To CInt(rowTop + h * 2)
+                            Assert.Equal(drawn.GetPixel(x, y), printed.GetPixel(x, y))
+                        Next
+                    Next
+                End Using
+            Finally
+                restore()
+            End Try
+        End Sub
+
         <Fact>
         Public Sub ErrorListPrintsItsPage()
             TwoSystemDocument()
