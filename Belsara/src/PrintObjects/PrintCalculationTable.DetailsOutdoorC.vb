@@ -112,13 +112,14 @@ Partial Friend Class PrintCalculationTable
             '-------------------------------------------------
         Else
             resultOutput = False
-            ' The master row prints only while no outdoor unit has been passed. If the master
-            ' fitted but unit 0 did not, the index is still 0, so the next page prints the master
-            ' row again above the continued units.
+            ' The master row prints only while no outdoor unit has been passed, so it goes on a
+            ' page only with room for unit 0 under it; left alone at the page end it would be
+            ' printed again on the next page, as the index is still 0 there.
             If Not ts.SetOutdoorUnit Is Nothing And Me._OutdoorIndex = 0 Then
-                ' The master row plus the first units needs 9 font heights. If it does not fit, no
-                ' outdoor, indoor or total rows are drawn on this page.
-                If _currentY + (_normalFontHeight * 9) > _drawArea.Bottom Then
+                ' The master row (two font heights and two top spaces) plus the 8 font heights the
+                ' first unit needs. If it does not fit, no outdoor, indoor or total rows are drawn
+                ' on this page.
+                If _currentY + (_normalFontHeight * (2 + 8)) + _normalFontTopSpace * 2 > _drawArea.Bottom Then
                     rtnForNewPage = False
                 Else
                     'インクリメント済であればもう一度作成する

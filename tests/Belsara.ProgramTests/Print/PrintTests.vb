@@ -282,40 +282,45 @@ Namespace PrintTests
         End Sub
 
         ''' <summary>
-        ''' Draws the hybrid block of ts on g with its top at y, as a page of the report does (in
-        ''' the draw area and row heights of the report's last page), and returns how far it took
-        ''' the table down.
+        ''' Draws the block of ts in the given layout (the letter that ends its Details method) on g
+        ''' with its top at y, as a page of the report does (in the draw area and row heights of the
+        ''' report's last page), and returns how far it took the table down.
         ''' </summary>
-        Private Shared Function HybridBlock(ByVal report As PrintCalculationTable, ByVal ts As TubingSystem, ByVal g As Drawing.Graphics, ByVal y As Single) As Single
+        Private Shared Function DetailsBlock(ByVal report As PrintCalculationTable, ByVal layout As String, ByVal ts As TubingSystem, ByVal g As Drawing.Graphics, ByVal y As Single) As Single
             SetField(report, "_currentY", y)
             SetField(report, "_currentTableTopLine", y)
             Dim area As Drawing.Rectangle = Drawing.Rectangle.Round(CType(Field(report, "_drawArea"), Drawing.RectangleF))
             Dim e As New PrintPageEventArgs(g, area, area, report.PrintDocument.DefaultPageSettings)
-            GetType(PrintCalculationTable).GetMethod("SetActualCapacityOfIndoorAndOutdoorUnitsDetails_E", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(report, New Object() {e, ts})
+            GetType(PrintCalculationTable).GetMethod("SetActualCapacityOfIndoorAndOutdoorUnitsDetails_" & layout, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(report, New Object() {e, ts})
             Return CSng(Field(report, "_currentY")) - y
         End Function
 
         ''' <summary>
-        ''' The hybrid layout prints a system's set outdoor unit once: where a page has room for
-        ''' the set unit's row but not for the first outdoor unit's under it, the block goes whole
-        ''' to the next page, so its rows over the two pages take the height of one page's.
+        ''' The GHP (C) and hybrid (E) layouts print a system's set outdoor unit once: where a page
+        ''' has room for the set unit's row but not for the first outdoor unit's under it, the block
+        ''' goes whole to the next page, so its rows over the two pages take the height of one
+        ''' page's. The hybrid system prints in the C layout when its master text does not start
+        ''' with one character and "-E".
         ''' </summary>
-        <Fact>
-        Public Sub HybridCalculationTablePrintsTheSetOutdoorUnitOnce()
+        <Theory>
+        <InlineData("C", "GH-P450")>
+        <InlineData("E", "G-E450")>
+        Public Sub CalculationTablePrintsTheSetOutdoorUnitOnce(ByVal layout As String, ByVal masterText As String)
             Dim restore As Action = Nothing
             Dim ts As TubingSystem = HybridSystem(restore)
             Try
+                ts.OutdoorUnits.ItemAt(0).Master.Text = masterText
                 ts.SetOutdoorUnit = FixedDataObjects.FixedDatas.OutdoorUnits(22)
                 Dim report As New PrintCalculationTable(ProgramHost.Instance)
                 Assert.Equal(1, PreviewPages(report))
                 Dim area As Drawing.RectangleF = CType(Field(report, "_drawArea"), Drawing.RectangleF)
                 Dim rowHeight As Single = CSng(Field(report, "_normalFontHeight"))
                 Using page As New Drawing.Bitmap(CInt(area.Right) + 1, CInt(area.Bottom) + 1), g As Drawing.Graphics = Drawing.Graphics.FromImage(page)
-                    Dim onePage As Single = HybridBlock(report, ts, g, area.Top)
+                    Dim onePage As Single = DetailsBlock(report, layout, ts, g, area.Top)
                     SetField(report, "_OutdoorIndex", 0)
                     SetField(report, "_IndoorIndex", 0)
-                    Dim pageEnd As Single = HybridBlock(report, ts, g, area.Bottom - rowHeight * 9.5F)
-                    Dim nextPage As Single = HybridBlock(report, ts, g, area.Top)
+                    Dim pageEnd As Single = DetailsBlock(report, layout, ts, g, area.Bottom - rowHeight * 9.5F)
+                    Dim nextPage As Single = DetailsBlock(report, layout, ts, g, area.Top)
                     Assert.Equal(onePage, pageEnd + nextPage, 3)
                 End Using
             Finally
@@ -355,7 +360,7 @@ Namespace PrintTests
                 Dim rowTop As Single = area.Top + h * 2 + space * 3
                 Using printed As New Drawing.Bitmap(CInt(area.Right) + 1, CInt(area.Bottom) + 1), g As Drawing.Graphics = Drawing.Graphics.FromImage(printed),
                       drawn As New Drawing.Bitmap(printed.Width, printed.Height), g2 As Drawing.Graphics = Drawing.Graphics.FromImage(drawn)
-                    HybridBlock(report, ts, g, area.Top)
+                    DetailsBlock(report, "E", ts, g, area.Top)
                     g2.DrawString(expected, font, Drawing.Brushes.Black, center - g2.MeasureString(expected, font).Width / 2, rowTop + space)
                     For x As Integer = CInt(left) + 2 To CInt(right) - 2
                         For y As Integer = CInt(rowTop) + 2 To CInt(rowTop + h * 2)
