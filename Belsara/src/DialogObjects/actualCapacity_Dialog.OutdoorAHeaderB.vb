@@ -120,7 +120,7 @@ Partial Friend Class actualCapacity_Dialog
                                 If outputResult Then
                                     ' The merged cell shows one value for both rows, so the
                                     ' cooling entry is the one displayed.
-                                    _item.Data = calc.SystemCalcResult(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
+                                    _item.Data = calc.SystemCalcResult.EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
                                 End If
                         End Select
                         ' The merge is added after the data is set. With AllowMerging Custom, only

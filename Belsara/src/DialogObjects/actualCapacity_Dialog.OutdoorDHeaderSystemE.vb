@@ -103,7 +103,7 @@ Namespace DialogObjects
 							Case DActualCapacityHeaderColumns.配管相当長による能力補正_相当長
 								' Only the cooling equivalent length is shown, because the cell
 								' spans both rows.
-								_item.Data = calc.SystemCalcResult(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
+								_item.Data = calc.SystemCalcResult.EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
 						End Select
 
 						actualCapacityOfIndoorUnitC1FlexGrid.MergedRanges.Add(_item)

@@ -120,7 +120,7 @@ Namespace PrintObjects
 							Case DColKeys.配管相当長_相当長
 								If Not setModelFlg Or setModelFlg And resultOutput Then
 									If coolHeat = CoolHeatKeys.冷房 Then
-										printText = calc.SystemCalcResult(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
+										printText = calc.SystemCalcResult.EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
 									End If
 								End If
 							Case DColKeys.配管相当長_補正係数

@@ -411,7 +411,7 @@ Namespace TextExportObjects
                     r1 = r.SystemCalcResult.Elevation
                     SetData(_row, AActualCapacityColumnKeys.配管相当長による能力補正_高低差, r1.ToString(ConvertFormat("0.0")))
 
-                    r1 = r.SystemCalcResult(CoolHeatKeys.冷房)
+                    r1 = r.SystemCalcResult.CalcLength(CoolHeatKeys.冷房)
                     SetData(_row, AActualCapacityColumnKeys.配管相当長による能力補正_相当長, r1.ToString(ConvertFormat("0.0")))
 
                     For chr As CoolHeatKeys = CoolHeatKeys.冷房 To CoolHeatKeys.暖房
@@ -1103,7 +1103,7 @@ Namespace TextExportObjects
                     r1 = r.SystemCalcResult.Elevation
                     SetData(_row, DActualCapacityColumnKeys.配管相当長による能力補正_高低差, r1.ToString(ConvertFormat("0.0")))
 
-                    r1 = r.SystemCalcResult(CoolHeatKeys.冷房)
+                    r1 = r.SystemCalcResult.CalcLength(CoolHeatKeys.冷房)
                     SetData(_row, DActualCapacityColumnKeys.配管相当長による能力補正_相当長, r1.ToString(ConvertFormat("0.0")))
 
                     'コア能力
@@ -1150,7 +1150,7 @@ Namespace TextExportObjects
                         r1 = r.SystemCalcResult.Elevation
                         SetData(_row, DActualCapacityColumnKeys.配管相当長による能力補正_高低差, r1.ToString(ConvertFormat("0.0")))
 
-                        r1 = r.SystemCalcResult(CoolHeatKeys.冷房)
+                        r1 = r.SystemCalcResult.CalcLength(CoolHeatKeys.冷房)
                         SetData(_row, DActualCapacityColumnKeys.配管相当長による能力補正_相当長, r1.ToString(ConvertFormat("0.0")))
                     End If
 

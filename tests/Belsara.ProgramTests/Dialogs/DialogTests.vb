@@ -158,6 +158,47 @@ Namespace DialogTests
             Assert.Equal("Edited", doc.ActiveSystem.Text)
         End Sub
 
+        ''' <summary>
+        ''' The actual capacity dialog shows the equivalent length of the sample system on 10 m tubes
+        ''' (20.0) in an outdoor unit's equivalent-length cell (the ninth column, merged over its two
+        ''' rows), not the outdoor units' rated capacity total (28.0), in the new layout (A) and in
+        ''' the calculation DLL layout (D).
+        ''' </summary>
+        <Fact>
+        Public Sub ActualCapacityShowsTheOutdoorUnitsEquivalentLength()
+            Dim ts As TubingSystem = _host.NewDocument().ActiveSystem
+            _host.BuildSampleSystem(ts)
+            _host.AfterEdit()
+            For Each t As Tube In ts.Tubes
+                t.Length = 10
+            Next
+            Dim division As FixedOutdoorUnitDivision = ts.OutdoorUnitDivision
+            Dim pattern As CalcPatternKeys = division.CalcPatternKey
+            Dim layout As ActualCapacityLayoutKeys = division.ActualCapacityLayoutKey
+            division.ActualCapacityLayoutKey = ActualCapacityLayoutKeys.新レイアウト
+            Try
+                For Each dll As Boolean In New Boolean() {False, True}
+                    division.CalcPatternKey = If(dll, CalcPatternKeys.能力計算DLL, pattern)
+                    Dim calc As CalculationActualCapacity = ts.Calculation(CalculatingExceptionMode.None, EnergyTypes.All, Nothing)
+                    Dim expected As String = calc.SystemCalcResult.EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
+                    Assert.NotEqual(calc.SystemCalcResult.OutdoorUnitRatedCacityTotal(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0")), expected)
+                    Using dialog As New actualCapacity_Dialog(_host)
+                        Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = DirectCast(Control(dialog, "actualCapacityOfIndoorUnitC1FlexGrid"), C1.Win.C1FlexGrid.C1FlexGrid)
+                        Dim row As Integer = 0
+                        While row < grid.Rows.Count AndAlso CStr(grid(row, 1)) <> "PA-P280UX"
+                            row += 1
+                        End While
+                        Assert.True(row < grid.Rows.Count)
+                        Assert.Equal(expected, CStr(grid(row, 8)))
+                    End Using
+                Next
+            Finally
+                division.CalcPatternKey = pattern
+                division.ActualCapacityLayoutKey = layout
+                _host.NewDocument()
+            End Try
+        End Sub
+
 #End Region
 
 #Region "Import rules"

@@ -119,6 +119,51 @@ Namespace PrintTests
         End Sub
 
         ''' <summary>
+        ''' The actual capacity text export of the sample system on 10 m tubes writes the system's
+        ''' equivalent length (20.0) in an outdoor unit's equivalent-length column, not the outdoor
+        ''' units' rated capacity total (28.0): in the new layout (A) on the outdoor unit's row, and
+        ''' in the calculation DLL layout (D) on the outdoor unit's row and, with a set outdoor unit
+        ''' (here of the same model), on the set unit's row above it.
+        ''' </summary>
+        <Fact>
+        Public Sub ActualCapacityExportWritesTheOutdoorUnitsEquivalentLength()
+            Dim host As ProgramHost = ProgramHost.Instance
+            Dim ts As TubingSystem = host.NewDocument().ActiveSystem
+            host.BuildSampleSystem(ts)
+            host.AfterEdit()
+            For Each t As Tube In ts.Tubes
+                t.Length = 10
+            Next
+            Dim division As FixedDataObjects.FixedOutdoorUnitDivision = ts.OutdoorUnitDivision
+            Dim csv As String = Path.Combine(Path.GetTempPath(), "Belsara.ProgramTests." & Guid.NewGuid().ToString("N") & ".csv")
+            Dim pattern As CalcPatternKeys = division.CalcPatternKey
+            Dim layout As ActualCapacityLayoutKeys = division.ActualCapacityLayoutKey
+            division.ActualCapacityLayoutKey = ActualCapacityLayoutKeys.新レイアウト
+            Try
+                For i As Integer = 0 To 2
+                    division.CalcPatternKey = If(i = 0, pattern, CalcPatternKeys.能力計算DLL)
+                    ts.SetOutdoorUnit = If(i = 2, ts.OutdoorUnits.ItemAt(0).Master, Nothing)
+                    Dim calc As CalculationActualCapacity = ts.Calculation(CalculatingExceptionMode.None, EnergyTypes.All, Nothing)
+                    Dim expected As String = calc.SystemCalcResult.EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
+                    Assert.NotEqual(calc.SystemCalcResult.OutdoorUnitRatedCacityTotal(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0")), expected)
+                    Assert.True(New TextExportActualCapacity(host, csv).Export())
+                    Dim rows As String() = File.ReadAllLines(csv, Text.Encoding.Default)
+                    ' The first row naming the model (the set unit's, where there is one) is the
+                    ' second row of that unit; the equivalent length is on its first row.
+                    Dim outdoor As Integer = Array.FindIndex(rows, Function(r) r.Split(","c).ElementAtOrDefault(1) = "PA-P280UX")
+                    Dim column As Integer = If(i = 0, CInt(TextExportActualCapacity.AActualCapacityColumnKeys.配管相当長による能力補正_相当長), CInt(TextExportActualCapacity.DActualCapacityColumnKeys.配管相当長による能力補正_相当長))
+                    Assert.True(outdoor > 0)
+                    Assert.Equal(expected, rows(outdoor - 1).Split(","c)(column - 1))
+                Next
+            Finally
+                division.CalcPatternKey = pattern
+                division.ActualCapacityLayoutKey = layout
+                File.Delete(csv)
+                host.NewDocument()
+            End Try
+        End Sub
+
+        ''' <summary>
         ''' Under a 40 mm top margin the thirty indoor units of one outdoor unit still fit the page
         ''' down to its bottom margin.
         ''' </summary>
@@ -370,6 +415,59 @@ Namespace PrintTests
                 End Using
             Finally
                 restore()
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' The calculation DLL layout (D) prints the equivalent length of the sample system on 10 m
+        ''' tubes (20.0) in an outdoor unit's equivalent-length column, not the outdoor units' rated
+        ''' capacity total (28.0): the cooling cell's pixels are those of the equivalent length drawn
+        ''' where the column centres its text.
+        ''' </summary>
+        <Fact>
+        Public Sub CalculationDllTablePrintsTheOutdoorUnitsEquivalentLength()
+            Dim host As ProgramHost = ProgramHost.Instance
+            Dim ts As TubingSystem = host.NewDocument().ActiveSystem
+            host.BuildSampleSystem(ts)
+            host.AfterEdit()
+            For Each t As Tube In ts.Tubes
+                t.Length = 10
+            Next
+            Dim division As FixedDataObjects.FixedOutdoorUnitDivision = ts.OutdoorUnitDivision
+            Dim pattern As CalcPatternKeys = division.CalcPatternKey
+            division.CalcPatternKey = CalcPatternKeys.能力計算DLL
+            Try
+                Dim calc As CalculationActualCapacity = ts.Calculation(CalculatingExceptionMode.None, EnergyTypes.All, Nothing)
+                Dim expected As String = calc.SystemCalcResult.EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
+                Assert.NotEqual(calc.SystemCalcResult.OutdoorUnitRatedCacityTotal(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0")), expected)
+
+                Dim report As New PrintCalculationTable(host)
+                Assert.Equal(1, PreviewPages(report))
+                Dim area As Drawing.RectangleF = CType(Field(report, "_drawArea"), Drawing.RectangleF)
+                Dim h As Single = CSng(Field(report, "_normalFontHeight"))
+                Dim space As Single = CSng(Field(report, "_normalFontTopSpace"))
+                Dim font As Drawing.Font = CType(GetType(PrintDocumentBase).GetField("_normalFont", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(report), Drawing.Font)
+                Dim keyType As Type = GetType(PrintCalculationTable).GetNestedType("DColKeys", BindingFlags.NonPublic)
+                Dim col As Object = CType(Field(report, "_colsD"), IDictionary)(System.Enum.Parse(keyType, "配管相当長_相当長"))
+                Dim left As Single = CSng(col.GetType().GetField("Left").GetValue(col))
+                Dim right As Single = CSng(col.GetType().GetField("Right").GetValue(col))
+                Dim center As Single = CSng(col.GetType().GetField("Center").GetValue(col))
+                Dim page As Drawing.Rectangle = Drawing.Rectangle.Round(area)
+                Using printed As New Drawing.Bitmap(CInt(area.Right) + 1, CInt(area.Bottom) + 1), g As Drawing.Graphics = Drawing.Graphics.FromImage(printed),
+                      drawn As New Drawing.Bitmap(printed.Width, printed.Height), g2 As Drawing.Graphics = Drawing.Graphics.FromImage(drawn)
+                    SetField(report, "_currentY", area.Top)
+                    GetType(PrintCalculationTable).GetMethod("SetOutdoorUnit_能力計算DLL", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(report,
+                        New Object() {New PrintPageEventArgs(g, page, page, report.PrintDocument.DefaultPageSettings), calc, ts, ts.OutdoorUnits.ItemAt(0), True, False})
+                    g2.DrawString(expected, font, Drawing.Brushes.Black, center - g2.MeasureString(expected, font).Width / 2, area.Top + space)
+                    For x As Integer = CInt(left) + 2 To CInt(right) - 2
+                        For y As Integer = CInt(area.Top) + 2 To CInt(area.Top + h * 2)
+                            Assert.Equal(drawn.GetPixel(x, y), printed.GetPixel(x, y))
+                        Next
+                    Next
+                End Using
+            Finally
+                division.CalcPatternKey = pattern
+                host.NewDocument()
             End Try
         End Sub
 
