@@ -166,12 +166,7 @@ Namespace DialogTests
         ''' </summary>
         <Fact>
         Public Sub ActualCapacityShowsTheOutdoorUnitsEquivalentLength()
-            Dim ts As TubingSystem = _host.NewDocument().ActiveSystem
-            _host.BuildSampleSystem(ts)
-            _host.AfterEdit()
-            For Each t As Tube In ts.Tubes
-                t.Length = 10
-            Next
+            Dim ts As TubingSystem = _host.NewSampleSystemOn10mTubes()
             Dim division As FixedOutdoorUnitDivision = ts.OutdoorUnitDivision
             Dim pattern As CalcPatternKeys = division.CalcPatternKey
             Dim layout As ActualCapacityLayoutKeys = division.ActualCapacityLayoutKey
@@ -179,9 +174,7 @@ Namespace DialogTests
             Try
                 For Each dll As Boolean In New Boolean() {False, True}
                     division.CalcPatternKey = If(dll, CalcPatternKeys.能力計算DLL, pattern)
-                    Dim calc As CalculationActualCapacity = ts.Calculation(CalculatingExceptionMode.None, EnergyTypes.All, Nothing)
-                    Dim expected As String = calc.SystemCalcResult.EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
-                    Assert.NotEqual(calc.SystemCalcResult.OutdoorUnitRatedCacityTotal(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0")), expected)
+                    Dim expected As String = ProgramHost.EquivalentLengthText(ts.Calculation(CalculatingExceptionMode.None, EnergyTypes.All, Nothing))
                     Using dialog As New actualCapacity_Dialog(_host)
                         Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = DirectCast(Control(dialog, "actualCapacityOfIndoorUnitC1FlexGrid"), C1.Win.C1FlexGrid.C1FlexGrid)
                         Dim row As Integer = 0

@@ -96,6 +96,31 @@ Namespace DocumentTests
             AddTube(ts, 300, 500, 500, 500, 500, 300)
         End Sub
 
+        ''' <summary>
+        ''' The system of a new document built by BuildSampleSystem and run through the edit pipeline,
+        ''' with every tube 10 m long (the system's equivalent length then 20.0, not the outdoor units'
+        ''' rated capacity total of 28.0).
+        ''' </summary>
+        Public Function NewSampleSystemOn10mTubes() As TubingSystem
+            Dim ts As TubingSystem = NewDocument().ActiveSystem
+            BuildSampleSystem(ts)
+            AfterEdit()
+            For Each t As Tube In ts.Tubes
+                t.Length = 10
+            Next
+            Return ts
+        End Function
+
+        ''' <summary>
+        ''' The system's cooling equivalent length in calc as the actual capacity tables show it
+        ''' ("0.0"), asserted to differ from the outdoor units' rated capacity total.
+        ''' </summary>
+        Public Shared Function EquivalentLengthText(ByVal calc As CalculationActualCapacity) As String
+            Dim expected As String = calc.SystemCalcResult.EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
+            Assert.NotEqual(calc.SystemCalcResult.OutdoorUnitRatedCacityTotal(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0")), expected)
+            Return expected
+        End Function
+
         ''' <summary>An outdoor unit of the given master placed as the toolbox places it.</summary>
         Public Function AddOutdoorUnit(ByVal ts As TubingSystem, ByVal masterKey As Integer, ByVal x As Double, ByVal y As Double) As OutdoorUnit
             Dim master As FixedOutdoorUnit = FixedDatas.OutdoorUnits(masterKey)

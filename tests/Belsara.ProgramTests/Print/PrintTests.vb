@@ -128,12 +128,7 @@ Namespace PrintTests
         <Fact>
         Public Sub ActualCapacityExportWritesTheOutdoorUnitsEquivalentLength()
             Dim host As ProgramHost = ProgramHost.Instance
-            Dim ts As TubingSystem = host.NewDocument().ActiveSystem
-            host.BuildSampleSystem(ts)
-            host.AfterEdit()
-            For Each t As Tube In ts.Tubes
-                t.Length = 10
-            Next
+            Dim ts As TubingSystem = host.NewSampleSystemOn10mTubes()
             Dim division As FixedDataObjects.FixedOutdoorUnitDivision = ts.OutdoorUnitDivision
             Dim csv As String = Path.Combine(Path.GetTempPath(), "Belsara.ProgramTests." & Guid.NewGuid().ToString("N") & ".csv")
             Dim pattern As CalcPatternKeys = division.CalcPatternKey
@@ -143,9 +138,7 @@ Namespace PrintTests
                 For i As Integer = 0 To 2
                     division.CalcPatternKey = If(i = 0, pattern, CalcPatternKeys.能力計算DLL)
                     ts.SetOutdoorUnit = If(i = 2, ts.OutdoorUnits.ItemAt(0).Master, Nothing)
-                    Dim calc As CalculationActualCapacity = ts.Calculation(CalculatingExceptionMode.None, EnergyTypes.All, Nothing)
-                    Dim expected As String = calc.SystemCalcResult.EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
-                    Assert.NotEqual(calc.SystemCalcResult.OutdoorUnitRatedCacityTotal(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0")), expected)
+                    Dim expected As String = ProgramHost.EquivalentLengthText(ts.Calculation(CalculatingExceptionMode.None, EnergyTypes.All, Nothing))
                     Assert.True(New TextExportActualCapacity(host, csv).Export())
                     Dim rows As String() = File.ReadAllLines(csv, Text.Encoding.Default)
                     ' The first row naming the model (the set unit's, where there is one) is the
@@ -374,6 +367,38 @@ Namespace PrintTests
         End Sub
 
         ''' <summary>
+        ''' Previews the calculation table of the active document (one page), draws a block of it with
+        ''' draw (given the report, the graphics of a page bitmap and the report's draw area) and asserts
+        ''' that the cell of the layout's equivalent-length column (the letter of its column keys) in the
+        ''' row whose top lies lines lines and spaces top spaces under the draw area's top has the pixels
+        ''' of expected drawn where the column centres its text.
+        ''' </summary>
+        Private Shared Sub AssertEquivalentLengthCell(ByVal layout As String, ByVal lines As Integer, ByVal spaces As Integer, ByVal expected As String, ByVal draw As Action(Of PrintCalculationTable, Drawing.Graphics, Drawing.RectangleF))
+            Dim report As New PrintCalculationTable(ProgramHost.Instance)
+            Assert.Equal(1, PreviewPages(report))
+            Dim area As Drawing.RectangleF = CType(Field(report, "_drawArea"), Drawing.RectangleF)
+            Dim h As Single = CSng(Field(report, "_normalFontHeight"))
+            Dim space As Single = CSng(Field(report, "_normalFontTopSpace"))
+            Dim font As Drawing.Font = CType(GetType(PrintDocumentBase).GetField("_normalFont", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(report), Drawing.Font)
+            Dim keyType As Type = GetType(PrintCalculationTable).GetNestedType(layout & "ColKeys", BindingFlags.NonPublic)
+            Dim col As Object = CType(Field(report, "_cols" & layout), IDictionary)(System.Enum.Parse(keyType, "配管相当長_相当長"))
+            Dim left As Single = CSng(col.GetType().GetField("Left").GetValue(col))
+            Dim right As Single = CSng(col.GetType().GetField("Right").GetValue(col))
+            Dim center As Single = CSng(col.GetType().GetField("Center").GetValue(col))
+            Dim rowTop As Single = area.Top + h * lines + space * spaces
+            Using printed As New Drawing.Bitmap(CInt(area.Right) + 1, CInt(area.Bottom) + 1), g As Drawing.Graphics = Drawing.Graphics.FromImage(printed),
+                  drawn As New Drawing.Bitmap(printed.Width, printed.Height), g2 As Drawing.Graphics = Drawing.Graphics.FromImage(drawn)
+                draw(report, g, area)
+                g2.DrawString(expected, font, Drawing.Brushes.Black, center - g2.MeasureString(expected, font).Width / 2, rowTop + space)
+                For x As Integer = CInt(left) + 2 To CInt(right) - 2
+                    For y As Integer = CInt(rowTop) + 2 To CInt(rowTop + h * 2)
+                        Assert.Equal(drawn.GetPixel(x, y), printed.GetPixel(x, y))
+                    Next
+                Next
+            End Using
+        End Sub
+
+        ''' <summary>
         ''' The hybrid layout's equivalent-length column shows an indoor unit's equivalent length
         ''' (10 m × 1.2 = 12.0), not its real length: the cell's pixels are those of the equivalent
         ''' length drawn where the column centres its text.
@@ -388,31 +413,9 @@ Namespace PrintTests
                 Dim result As IndoorUnitCalcResult = calc.IndoorUnitCalcResult(ts.IndoorUnits.ItemAt(0).Key)
                 Assert.NotEqual(result.Length(CoolHeatKeys.冷房), result.EquivLength(CoolHeatKeys.冷房))
                 Dim expected As String = result.EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
-
-                Dim report As New PrintCalculationTable(ProgramHost.Instance)
-                Assert.Equal(1, PreviewPages(report))
-                Dim area As Drawing.RectangleF = CType(Field(report, "_drawArea"), Drawing.RectangleF)
-                Dim h As Single = CSng(Field(report, "_normalFontHeight"))
-                Dim space As Single = CSng(Field(report, "_normalFontTopSpace"))
-                Dim font As Drawing.Font = CType(GetType(PrintDocumentBase).GetField("_normalFont", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(report), Drawing.Font)
-                Dim keyType As Type = GetType(PrintCalculationTable).GetNestedType("EColKeys", BindingFlags.NonPublic)
-                Dim col As Object = CType(Field(report, "_colsE"), IDictionary)(System.Enum.Parse(keyType, "配管相当長_相当長"))
-                Dim left As Single = CSng(col.GetType().GetField("Left").GetValue(col))
-                Dim right As Single = CSng(col.GetType().GetField("Right").GetValue(col))
-                Dim center As Single = CSng(col.GetType().GetField("Center").GetValue(col))
                 ' The indoor unit's row lies under the outdoor unit's row (two lines and two top
                 ' spaces) and the separator's top space.
-                Dim rowTop As Single = area.Top + h * 2 + space * 3
-                Using printed As New Drawing.Bitmap(CInt(area.Right) + 1, CInt(area.Bottom) + 1), g As Drawing.Graphics = Drawing.Graphics.FromImage(printed),
-                      drawn As New Drawing.Bitmap(printed.Width, printed.Height), g2 As Drawing.Graphics = Drawing.Graphics.FromImage(drawn)
-                    DetailsBlock(report, "E", ts, g, area.Top)
-                    g2.DrawString(expected, font, Drawing.Brushes.Black, center - g2.MeasureString(expected, font).Width / 2, rowTop + space)
-                    For x As Integer = CInt(left) + 2 To CInt(right) - 2
-                        For y As Integer = CInt(rowTop) + 2 To CInt(rowTop + h * 2)
-                            Assert.Equal(drawn.GetPixel(x, y), printed.GetPixel(x, y))
-                        Next
-                    Next
-                End Using
+                AssertEquivalentLengthCell("E", 2, 3, expected, Sub(report, g, area) DetailsBlock(report, "E", ts, g, area.Top))
             Finally
                 restore()
             End Try
@@ -427,44 +430,21 @@ Namespace PrintTests
         <Fact>
         Public Sub CalculationDllTablePrintsTheOutdoorUnitsEquivalentLength()
             Dim host As ProgramHost = ProgramHost.Instance
-            Dim ts As TubingSystem = host.NewDocument().ActiveSystem
-            host.BuildSampleSystem(ts)
-            host.AfterEdit()
-            For Each t As Tube In ts.Tubes
-                t.Length = 10
-            Next
+            Dim ts As TubingSystem = host.NewSampleSystemOn10mTubes()
             Dim division As FixedDataObjects.FixedOutdoorUnitDivision = ts.OutdoorUnitDivision
             Dim pattern As CalcPatternKeys = division.CalcPatternKey
             division.CalcPatternKey = CalcPatternKeys.能力計算DLL
             Try
                 Dim calc As CalculationActualCapacity = ts.Calculation(CalculatingExceptionMode.None, EnergyTypes.All, Nothing)
-                Dim expected As String = calc.SystemCalcResult.EquivLength(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0"))
-                Assert.NotEqual(calc.SystemCalcResult.OutdoorUnitRatedCacityTotal(CoolHeatKeys.冷房).ToString(ConvertFormat("0.0")), expected)
+                Dim expected As String = ProgramHost.EquivalentLengthText(calc)
 
-                Dim report As New PrintCalculationTable(host)
-                Assert.Equal(1, PreviewPages(report))
-                Dim area As Drawing.RectangleF = CType(Field(report, "_drawArea"), Drawing.RectangleF)
-                Dim h As Single = CSng(Field(report, "_normalFontHeight"))
-                Dim space As Single = CSng(Field(report, "_normalFontTopSpace"))
-                Dim font As Drawing.Font = CType(GetType(PrintDocumentBase).GetField("_normalFont", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(report), Drawing.Font)
-                Dim keyType As Type = GetType(PrintCalculationTable).GetNestedType("DColKeys", BindingFlags.NonPublic)
-                Dim col As Object = CType(Field(report, "_colsD"), IDictionary)(System.Enum.Parse(keyType, "配管相当長_相当長"))
-                Dim left As Single = CSng(col.GetType().GetField("Left").GetValue(col))
-                Dim right As Single = CSng(col.GetType().GetField("Right").GetValue(col))
-                Dim center As Single = CSng(col.GetType().GetField("Center").GetValue(col))
-                Dim page As Drawing.Rectangle = Drawing.Rectangle.Round(area)
-                Using printed As New Drawing.Bitmap(CInt(area.Right) + 1, CInt(area.Bottom) + 1), g As Drawing.Graphics = Drawing.Graphics.FromImage(printed),
-                      drawn As New Drawing.Bitmap(printed.Width, printed.Height), g2 As Drawing.Graphics = Drawing.Graphics.FromImage(drawn)
-                    SetField(report, "_currentY", area.Top)
-                    GetType(PrintCalculationTable).GetMethod("SetOutdoorUnit_能力計算DLL", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(report,
-                        New Object() {New PrintPageEventArgs(g, page, page, report.PrintDocument.DefaultPageSettings), calc, ts, ts.OutdoorUnits.ItemAt(0), True, False})
-                    g2.DrawString(expected, font, Drawing.Brushes.Black, center - g2.MeasureString(expected, font).Width / 2, area.Top + space)
-                    For x As Integer = CInt(left) + 2 To CInt(right) - 2
-                        For y As Integer = CInt(area.Top) + 2 To CInt(area.Top + h * 2)
-                            Assert.Equal(drawn.GetPixel(x, y), printed.GetPixel(x, y))
-                        Next
-                    Next
-                End Using
+                AssertEquivalentLengthCell("D", 0, 0, expected,
+                    Sub(report, g, area)
+                        Dim page As Drawing.Rectangle = Drawing.Rectangle.Round(area)
+                        SetField(report, "_currentY", area.Top)
+                        GetType(PrintCalculationTable).GetMethod("SetOutdoorUnit_能力計算DLL", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(report,
+                            New Object() {New PrintPageEventArgs(g, page, page, report.PrintDocument.DefaultPageSettings), calc, ts, ts.OutdoorUnits.ItemAt(0), True, False})
+                    End Sub)
             Finally
                 division.CalcPatternKey = pattern
                 host.NewDocument()

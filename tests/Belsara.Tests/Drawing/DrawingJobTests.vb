@@ -226,7 +226,6 @@ Namespace DrawingLibrary
 
         <Fact>
         Public Sub PageExportedToDxfReadsBackItsEntities()
-            Dim template As String = FindRepoFile("Belsara/src/MasterData/ACLT2000.dxf")
             Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "h2_export_" & Guid.NewGuid().ToString("N") & ".dxf")
             Try
                 Using root As New SdoRoot
@@ -235,13 +234,7 @@ Namespace DrawingLibrary
                     page.Shapes.AddLine(0, 0, 100, 0, 5).LineColor = Color.Red
                     page.Shapes.AddCircle(50, 50, 20, 5)
                     page.Shapes.AddText(10, 10, "ABC", 5)
-
-                    Dim stream As New DirectDXFStream
-                    stream.LoadFile(template)
-                    Dim pageDxf As New DirectDXFforPage(page)
-                    pageDxf.Append(stream, exportFile)
-                    Assert.True(stream.SaveFile(exportFile))
-                    stream.Dispose()
+                    ExportToDxf(page, exportFile)
 
                     Dim text As String = IO.File.ReadAllText(exportFile)
                     Assert.Contains(vbLf & "LINE", text.Replace(vbCr, ""))
@@ -271,17 +264,12 @@ Namespace DrawingLibrary
 
         <Fact>
         Public Sub HorizontalTextOfTwoLinesExportsWithTheHorizontalStyle()
-            Dim template As String = FindRepoFile("Belsara/src/MasterData/ACLT2000.dxf")
             Dim exportFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "mtext_style_" & Guid.NewGuid().ToString("N") & ".dxf")
             Try
                 Using root As New SdoRoot
                     Dim page As SdoPage = NewPage(root)
                     page.Shapes.AddText(10, 10, "A" & vbCrLf & "B")
-                    Dim stream As New DirectDXFStream
-                    stream.LoadFile(template)
-                    Call New DirectDXFforPage(page).Append(stream, exportFile)
-                    Assert.True(stream.SaveFile(exportFile))
-                    stream.Dispose()
+                    ExportToDxf(page, exportFile)
 
                     ' The group 7 pair after the MTEXT entity names its text style.
                     Dim lines As String() = IO.File.ReadAllLines(exportFile).Select(Function(l) l.Trim()).ToArray()
@@ -489,6 +477,15 @@ Namespace DrawingLibrary
                 Assert.Equal(dx, child.Pin.X - childPin.X, 6)
                 Assert.Equal(other.Pin.Y - otherPin.Y, child.Pin.Y - childPin.Y, 6)
             End Using
+        End Sub
+
+        ''' <summary>The page appended to the DXF template and saved as exportFile.</summary>
+        Private Shared Sub ExportToDxf(page As SdoPage, exportFile As String)
+            Dim stream As New DirectDXFStream
+            stream.LoadFile(FindRepoFile("Belsara/src/MasterData/ACLT2000.dxf"))
+            Call New DirectDXFforPage(page).Append(stream, exportFile)
+            Assert.True(stream.SaveFile(exportFile))
+            stream.Dispose()
         End Sub
 
         Private Shared Sub Near(expected As SdoPoint, actual As SdoPoint)
